@@ -1,0 +1,47 @@
+Partial Friend Class QUAVOVEXTreeViewBold
+    Inherits System.Windows.Forms.TreeView
+
+#Region " Component Designer generated code "
+
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Public Sub New(ByVal container As System.ComponentModel.IContainer)
+        MyClass.New()
+
+        'Required for Windows.Forms Class Composition Designer support
+        If Not container Is Nothing Then
+            container.Add(Me)
+        End If
+
+    End Sub
+
+    'Control overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Component Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Component Designer
+    'It can be modified using the Component Designer.  Do not modify it
+    'using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.SuspendLayout()
+        '
+        'QUAVOVEXTreeViewBold
+        '
+        Me.DrawMode = System.Windows.Forms.TreeViewDrawMode.OwnerDrawText
+        Me.ResumeLayout(False)
+
+    End Sub
+
+#End Region
+
+End Class

@@ -1,0 +1,55 @@
+Partial Public Class ucAnnotationControl
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents ilTreeview As System.Windows.Forms.ImageList
+    Friend WithEvents mnu As System.Windows.Forms.MenuStrip
+    Friend WithEvents mnuFile As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFileOpen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFileExit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuTools As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolsAlwaysOnTop As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolsFind As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsMain As System.Windows.Forms.ToolStrip
+    Friend WithEvents tsbOpen As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsbTopMost As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbFind As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents wbStartUp As System.Windows.Forms.WebBrowser
+    Friend WithEvents mnuFileClose As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolsAnnoReport As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsbClose As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsbCopy As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsbClause As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbGuidance As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbManuf As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tss_showHide As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsbExport As System.Windows.Forms.ToolStripButton
+    Friend WithEvents mnuHelp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelpContents As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tcMain As System.Windows.Forms.TabControl
+    Friend WithEvents tpClause As System.Windows.Forms.TabPage
+    Friend WithEvents Panel5 As System.Windows.Forms.Panel
+    Friend WithEvents tsClauseFind As System.Windows.Forms.ToolStrip
+    Friend WithEvents tsCFClose As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripLabel1 As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents tsCFQuery As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents tsCFNext As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsCFPrevious As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsCFHighlightAll As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsCFCount As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents btnCopy As System.Windows.Forms.Button
+    Friend WithEvents btnHelp As System.Windows.Forms.Button
+    Friend WithEvents btnClose As System.Windows.Forms.Button
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents Panel4 As System.Windows.Forms.Panel
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents tsbReport As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripLine1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFileExport As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolsClause As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolsGuidance As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,68 @@
+Friend Class ClauseNumberItemComparer
+    Implements IComparer ' Implement the IComparer interface.
+
+    ''' <summary>
+    ''' Orders clause numbers with an optional one-letter suffix: the digits are compared as
+    ''' integers, and on a tie the bare number sorts before the lettered one. For example, "12" &lt;
+    ''' "12a" &lt; "12b" &lt; "13".
+    ''' </summary>
+    Public Function [Compare](ByVal x As Object, ByVal y As Object) As Integer _
+            Implements IComparer.Compare
+
+        Dim intX As Integer
+        Dim intY As Integer
+
+        ' Stays 0 if anything below throws, such as a body that isn't numeric, so unparseable
+        ' clauses count as equal.
+        Compare = 0
+
+        Try
+            If x = y Then
+                'If clauses are the same, return as equal
+                [Compare] = String.Compare(x, y)
+                Exit Function
+            End If
+
+            If IsNumeric(Right(x, 1)) = True Then
+                intX = x
+            Else
+                ' Drops only the last character, so a suffix must be exactly one character long.
+                intX = Left(x, x.Length - 1)
+            End If
+
+            If IsNumeric(Right(y, 1)) = True Then
+                intY = y
+            Else
+                intY = Left(y, y.Length - 1)
+            End If
+
+            If intX = intY Then
+                If IsNumeric(Right(x, 1)) = True Then
+                    ' Equal bodies and x has no suffix: lowering intX makes x sort first, so "12"
+                    ' comes before "12a".
+                    intX -= 1
+                Else
+                    If IsNumeric(Right(y, 1)) = True Then
+                        intY -= 1
+                    Else
+                        If Right(x, 1) <> Right(y, 1) Then
+                            If IsNumeric(Right(x, 1)) = False Then
+                                ' Both suffixed with the same body: the suffix letters decide the
+                                ' order.
+                                Return String.Compare(Right(x, 1), Right(y, 1))
+                            End If
+                        End If
+                        If Right(x, 1) <> Right(y, 1) Then
+                            If IsNumeric(Right(y, 1)) = False Then
+                                Return String.Compare(Right(y, 1), Right(x, 1))
+                            End If
+                        End If
+                    End If
+                End If
+            End If
+            Return Decimal.Compare(intX, intY)
+        Catch ex As Exception
+
+        End Try
+    End Function
+End Class

@@ -1,0 +1,5 @@
+Partial Public Class frmPrintOptions
+    Inherits System.Windows.Forms.Form
+
+
+End Class

@@ -1,0 +1,4 @@
+Partial Public Class frmPrintOptions
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,55 @@
+Partial Class frmPrintOptions
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents tpContent As System.Windows.Forms.TabPage
+    Friend WithEvents tpLayout As System.Windows.Forms.TabPage
+    Friend WithEvents tpStyles As System.Windows.Forms.TabPage
+    Friend WithEvents tpHeaderFooters As System.Windows.Forms.TabPage
+    Friend WithEvents radContentWhole As System.Windows.Forms.RadioButton
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents radContentSections As System.Windows.Forms.RadioButton
+    Friend WithEvents radContentFullTrades As System.Windows.Forms.RadioButton
+    Friend WithEvents tvSections As System.Windows.Forms.TreeView
+    Friend WithEvents tvTrades As System.Windows.Forms.TreeView
+    Friend WithEvents radTrades As System.Windows.Forms.RadioButton
+    Friend WithEvents chkAutoTrades As System.Windows.Forms.CheckBox
+    Friend WithEvents btnPrint As System.Windows.Forms.Button
+    Friend WithEvents btnPrintPreview As System.Windows.Forms.Button
+    Friend WithEvents btnOK As System.Windows.Forms.Button
+    Friend WithEvents btnApply As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents radTitlePageCustom As System.Windows.Forms.RadioButton
+    Friend WithEvents radTitlePageDefault As System.Windows.Forms.RadioButton
+    Friend WithEvents btnBrowseCustomTitlePage As System.Windows.Forms.Button
+    Friend WithEvents txtCustomTitlePage As System.Windows.Forms.TextBox
+    Friend WithEvents radTitlePageNone As System.Windows.Forms.RadioButton
+    Friend WithEvents comboLayoutSymbol As System.Windows.Forms.ComboBox
+    Friend WithEvents lblLayoutCurrencySymbol As System.Windows.Forms.Label
+    Friend WithEvents chkLayoutCrossRefRS As System.Windows.Forms.CheckBox
+    Friend WithEvents chkLayoutDisplayTOC As System.Windows.Forms.CheckBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents nudLayoutTop As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents nudLayoutRight As System.Windows.Forms.NumericUpDown
+    Friend WithEvents nudLayoutLeft As System.Windows.Forms.NumericUpDown
+    Friend WithEvents nudLayoutBottom As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents chkLayoutSpecifyIssueDate As System.Windows.Forms.CheckBox
+    Friend WithEvents comboLayoutIssueDateFormat As System.Windows.Forms.ComboBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents txtLayoutPageNumberStart As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents rtbHeaderRight As System.Windows.Forms.RichTextBox
+    Friend WithEvents rtbHeaderCentre As System.Windows.Forms.RichTextBox
+End Class

@@ -1,0 +1,56 @@
+Partial Class ucDocumentViewer
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents ilTreeview As System.Windows.Forms.ImageList
+    Friend WithEvents tscToolStripContainer As System.Windows.Forms.ToolStripContainer
+    Friend WithEvents scSplitContainer As System.Windows.Forms.SplitContainer
+    Friend WithEvents tvDocumentStructure As System.Windows.Forms.TreeView
+    Friend WithEvents wbInfoWebBrowser As System.Windows.Forms.WebBrowser
+    Friend WithEvents tsToolStrip As System.Windows.Forms.ToolStrip
+    Friend WithEvents tsbOpen As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbPublish As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tssHelpSeparator As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsbOpenInBuilding As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ofdOpenDocument As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents tssArSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsbArZoom As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents timReportDelay As System.Windows.Forms.Timer
+    Friend WithEvents ssStatus As System.Windows.Forms.StatusStrip
+    Friend WithEvents pnlDocumentSummaryTop As System.Windows.Forms.Panel
+    Friend WithEvents tsDocSummaryToolbar As System.Windows.Forms.ToolStrip
+    Friend WithEvents pnlDocSummaryTitle As System.Windows.Forms.Panel
+    Friend WithEvents picDocumentType As System.Windows.Forms.PictureBox
+    Friend WithEvents tsbDocSummaryTreeView As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbDocSummaryListView As System.Windows.Forms.ToolStripButton
+    Friend WithEvents lblDocSummaryTitle As System.Windows.Forms.Label
+    Friend WithEvents tsslStatusLabel As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lvDocumentStructure As System.Windows.Forms.ListView
+    Friend WithEvents colTitle As System.Windows.Forms.ColumnHeader
+    Friend WithEvents tsbPin As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbAlwaysOnTop As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tssNewSeparator As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsbNew As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsProgressBar As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents pnlActiveReportsViewer As System.Windows.Forms.Panel
+    Friend WithEvents pnlActiveReportsToolStrip As System.Windows.Forms.Panel
+    Friend WithEvents tsbArZoomOut As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbArZoomIn As System.Windows.Forms.ToolStripButton
+    Friend WithEvents flpArToolStrip As System.Windows.Forms.FlowLayoutPanel
+    Friend WithEvents nbsbFirstPage As RALLEDOR.ucQUAVOVEXButton
+    Friend WithEvents nbsbPreviousPage As RALLEDOR.ucQUAVOVEXButton
+    Friend WithEvents nbsbNextPage As RALLEDOR.ucQUAVOVEXButton
+    Friend WithEvents nbsbLastPage As RALLEDOR.ucQUAVOVEXButton
+    Friend WithEvents pnlWebBrowser As System.Windows.Forms.Panel
+    Friend WithEvents pnlProgressBar As System.Windows.Forms.Panel
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents tsbOpenInEngineering As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbOpenInLandscape As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbOpenInScheduler As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsProgressBar2 As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents txtPageNum As System.Windows.Forms.TextBox
+    Friend WithEvents tsbOpenInCA As System.Windows.Forms.ToolStripButton
+    Friend WithEvents pnlZipViewer As System.Windows.Forms.Panel
+    Friend WithEvents zvZipViewer As WELRONOR.Perspective.ZipViewer.ZipViewer
+    Friend WithEvents msMenu As System.Windows.Forms.MenuStrip
+    Friend WithEvents mnuFile As System.Windows.Forms.ToolStripMenuItem
+End Class
