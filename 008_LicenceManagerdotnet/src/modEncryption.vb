@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Module modEncryption
+Module clsQUAVOVEXEncrypt
 
     Private Function ApplyEquation(ByRef strOriginal As String, ByRef intKey As Short) As String
         On Error GoTo Err_ApplyEquation
