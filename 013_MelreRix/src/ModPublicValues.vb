@@ -105,6 +105,19 @@ Public Module modPublicValues
         ManufacturersProducts = 3
         PreTenderHealthAndSafety = 4
         All = 5
+        ' Names the print options of other parts use.
+        PrintAll = All
+        Specification = 6
+        FixedPrint = 7
+        FixedPrintPDF = 8
+        EditablePrint = 9
+        CombinedPrint = 10
+        RevisionReport = 11
+        ComparisionReport = 12
+        PipeGradientReport = 13
+        TankDimensionsReport = 14
+        CableDuctSizeReport = 15
+        BillOfQuantitiesReport = 16
     End Enum
 
     Public Enum UserPermissions
@@ -114,6 +127,21 @@ Public Module modPublicValues
         Reader = 3
         NoAccess = 4
         Undefined = 5
+        ' Names other parts use for the same permissions, then the permissions only they know.
+        perManager = Manager
+        CommonManager = Manager
+        perEditor = Editor
+        CommonEditor = Editor
+        [ReadOnly] = Reader
+        NoPermission = NoAccess
+        Unknown = Undefined
+        Standard = 6
+        Advanced = 7
+        Expert = 8
+        Supervisor = 9
+        Purchaser = 10
+        DocumentPublisher = 11
+        upSpecifier = 12
     End Enum
 #End Region
 
@@ -149,6 +177,29 @@ Public Module modPublicValues
         QUAVOVEXBuilding = 5
         QUAVOVEXPerspective = 6
         QUAVOVEXBuildingSouthAfrica = 7
+        ' Names other parts use for the same products, then the products only they know.
+        Building = QUAVOVEXBuilding
+        enTypeBuilding = QUAVOVEXBuilding
+        Landscape = QUAVOVEXLandscape
+        enTypeLandscape = QUAVOVEXLandscape
+        comServices = QUAVOVEXEngServices
+        enTypeEngineeringServices = QUAVOVEXEngServices
+        PrisaNex = QUAVOVEXPerspective
+        ePro = QUAVOVEXPerspective
+        PRODUCT_QUAVOVEX = QUAVOVEXPerspective
+        Specification = 8
+        SpecView = 9
+        State = 10
+        QUAVOVEXMasterSpec = 11
+        DayToDay = 12
+        DayToDayLite = 13
+        DMSPerspectiveWeb = 14
+        BrabeRel_BIM = 15
+        DocumentPublisher = 16
+        EstimateMaster_Edition = 17
+        Express = 18
+        ProductDPO = 19
+        Publish2000 = 20
     End Enum
 
     ''' <summary>
@@ -1118,6 +1169,16 @@ Public Module modPublicValues
         FinancialSummary
         SearchLibrary
         SearchUser
+        ' Names the print and export options of other parts use.
+        PrintOptions = ToolsPrintOptions
+        SaveAsToFormat = FileSaveAs
+        SpecificationPrintingFinancialSummary = FinancialSummary
+        DocumentPublisherFinancialSummary = FinancialSummary
+        PrintOptionOne = SearchUser + 1
+        PrintOptionTwo
+        PrintOptionThree
+        PrintOptionFour
+        DOCPImportFromRevit
     End Enum
 
     ''' <summary>

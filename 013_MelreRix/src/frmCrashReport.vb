@@ -149,6 +149,8 @@ Public Class frmCrashReport
 
         objOSSearcher = New ManagementObjectSearcher("SELECT * FROM Win32_OperatingSystem")
 
+        ' Where WMI cannot be queried the section is left empty, like a property that fails.
+        Try
         For Each obj In objOSSearcher.Get
             For Each prop In obj.Properties
                 Try
@@ -160,6 +162,8 @@ Public Class frmCrashReport
                 End Try
             Next
         Next
+        Catch ex As Exception
+        End Try
 
         objBuilder.Append(vbNewLine)
         objBuilder.Append("Computer Information" & vbNewLine)
@@ -167,6 +171,7 @@ Public Class frmCrashReport
 
         objHardwareSearcher = New ManagementObjectSearcher("SELECT * FROM Win32_ComputerSystem")
 
+        Try
         For Each obj In objHardwareSearcher.Get()
             For Each prop In obj.Properties
                 Try
@@ -193,6 +198,8 @@ Public Class frmCrashReport
                 End Try
             Next
         Next
+        Catch ex As Exception
+        End Try
 
         Return objBuilder.ToString
     End Function
@@ -235,7 +242,7 @@ Public Class frmCrashReport
             .Append(vbNewLine)
 
             'Add all DLLs from the folder that the executable comes from.
-            objAdditionalLibs.AddRange(Directory.GetFiles(Path.GetDirectoryName(Application.ExecutablePath), "dll"))
+            objAdditionalLibs.AddRange(Directory.GetFiles(Path.GetDirectoryName(Application.ExecutablePath), "*.dll"))
 
             'Add any extra spec-specific ones missed out above (or those altered by Specification).
             objAdditionalLibs.Add(strSystemDir & "\SpecData2.dll")
@@ -249,10 +256,10 @@ Public Class frmCrashReport
             .Append("===============" & vbNewLine)
 
             For Each strDLL In objAdditionalLibs
-                ' GetVersionInfo throws for a missing file, and a Nothing ProductVersion makes
-                ' Replace throw. Neither is caught here, so either one escapes from the
-                ' constructor.
-                .Append(strDLL & ": " & FileVersionInfo.GetVersionInfo(strDLL).ProductVersion.Replace(", ", ".") & vbNewLine)
+                ' Only files that exist are listed, as in modTraceLog.OutputProductInformation.
+                If File.Exists(strDLL) Then
+                    .Append(strDLL & ": " & FileVersionInfo.GetVersionInfo(strDLL).ProductVersion.Replace(", ", ".") & vbNewLine)
+                End If
             Next
 
             .Append(vbNewLine)

@@ -10,7 +10,10 @@ Public Module modTraceLog
         [Error] = 0
         Warning = 1
         Info = 2
-
+        ' Names other parts use for the same levels.
+        FATAL = [Error]
+        ErrorLevel = [Error]
+        Normal = Info
     End Enum
     Public Sub RegisterTraceListener(Optional ByVal bRegisterConsole As Boolean = False)
         If objListener Is Nothing Then
