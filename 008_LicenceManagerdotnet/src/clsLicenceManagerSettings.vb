@@ -256,6 +256,15 @@ Public Class clsLicenceManagerSettings
         End Set
     End Property
 
+    ''' <summary>
+    ''' The licence store extension without its dot, e.g. "gzd" (set per product by clsLicenceManager).
+    ''' </summary>
+    Public ReadOnly Property LicenceFileExtension() As String
+        Get
+            Return STR_LICSTORE_EXTENSION.TrimStart("."c)
+        End Get
+    End Property
+
     Public ReadOnly Property LicenceFileDriveLetter() As String
         Get
             Try

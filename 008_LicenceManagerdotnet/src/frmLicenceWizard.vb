@@ -214,7 +214,7 @@ Public Class frmLicenceWizard
             Me.WizardPage2.BackButtonVisible = False
         Else
             Dim intDaysToExpiry As Int16
-            intDaysToExpiry = DateDiff(DateInterval.Day, myNow(), Licence.ExpiryDate)
+            intDaysToExpiry = DateDiff(DateInterval.Day, CDate(myNow()), CDate(Licence.ExpiryDate))
 
             If intDaysToExpiry <= -30 Then ' Grace period over, can't cancel
                 If Me.Wizard1.Pages.Contains(Me.WizardPage1) Then

@@ -215,10 +215,9 @@ Module modLicenceManagerGlobal
     Friend Function ConvertToUNC(ByVal strFullPath As String) As String
         'Converts a path on a mapped network drive to its UNC path
         'If string is a standard UNC path, simply returns the string
-        Dim oscriptFileSystem As New Scripting.FileSystemObject
         Dim strDrive As String
-        Dim dvInfo As Scripting.Drive
-        Dim strAbsolutePath As String    'abs path of drive
+        Dim dvInfo As DriveInfo
+        Dim strShareName As String = Nothing
 
         Try
             If strFullPath.Substring(0, 2) = "\\" Then
@@ -226,15 +225,20 @@ Module modLicenceManagerGlobal
             Else
                 'Must have mapped drive letter
                 Dim STR_DRIVE_LEN As String = Mid(strFullPath, 1, 2)
-                strAbsolutePath = oscriptFileSystem.GetAbsolutePathName(STR_DRIVE_LEN)
                 '-----------------------------------------------------------------------
                 ' get a Drive object for the drive in question
+                dvInfo = DriveOfPath(STR_DRIVE_LEN)
 
-                strDrive = oscriptFileSystem.GetDriveName(strAbsolutePath)
-                dvInfo = oscriptFileSystem.GetDrive(strDrive)
+                ' A mapped network drive keeps its share under HKCU\Network\<letter>\RemotePath.
+                If Not dvInfo Is Nothing AndAlso dvInfo.DriveType = DriveType.Network Then
+                    strDrive = dvInfo.Name.Substring(0, 1)
+                    Using objKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Network\" & strDrive)
+                        If Not objKey Is Nothing Then strShareName = CStr(objKey.GetValue("RemotePath"))
+                    End Using
+                End If
 
-                If Not (dvInfo.ShareName Is Nothing) Then
-                    ConvertToUNC = dvInfo.ShareName.ToString & strFullPath.Substring(2, strFullPath.Length - 2)
+                If Not (strShareName Is Nothing) Then
+                    ConvertToUNC = strShareName & strFullPath.Substring(2, strFullPath.Length - 2)
                 Else
                     'No network drive defined, return original string
                     ConvertToUNC = strFullPath
