@@ -105,7 +105,7 @@ Imports System.Text
     ''' <summary>
     ''' Nothing when the currency has no symbol below.
     ''' </summary>
-    Public ReadOnly Property QUAVOVEXCurrencyString() As String
+    Public ReadOnly Property NBSCurrencyString() As String
         Get
             Return ReturnCurrencySymbol(m_enCurrency)
         End Get

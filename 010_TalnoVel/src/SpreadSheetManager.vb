@@ -2,7 +2,6 @@ Option Explicit On
 
 Imports System.Windows.Forms
 Imports System.Security.Permissions
-Imports HTML = mshtml
 Imports System.Runtime.InteropServices
 Imports QuadeLix
 Imports System.Xml
@@ -37,9 +36,6 @@ Public Class SpreadSheetManager
     ''' Set once the outer frameset has loaded. The timer reads the frames through it.
     ''' </summary>
     Private m_objDocument As HtmlDocument
-    Private m_htmlFraTop As HTML.HTMLFrameElement
-    Private m_htmlFraMain As HTML.HTMLFrameElement
-    Private m_htmlFraBottom As HTML.HTMLFrameElement
     ''' <summary>
     ''' The three views stay Nothing until the timer has found all three frames complete.
     ''' </summary>
@@ -368,7 +364,7 @@ Public Class SpreadSheetManager
                     ' turned off.
                     Dim xSet As New XsltSettings(False, False)
                     Dim XSL As New XmlDocument
-                    XSL.LoadXml(My.Resources.XSL_NBSCosting)
+                    XSL.LoadXml(My.Resources.XSL_QUAVOVEXCosting)
 
                     ' With no resolver, xsl:import and xsl:include cannot load anything.
                     xTran.Load(XSL.DocumentElement, xSet, Nothing)
@@ -802,7 +798,7 @@ Public Class SpreadSheetManager
         Dim xTran As New System.Xml.Xsl.XslCompiledTransform
         Dim xSet As New XsltSettings(False, False)
         Dim XSL As New XmlDocument
-        XSL.LoadXml(My.Resources.XSL_NBSCosting)
+        XSL.LoadXml(My.Resources.XSL_QUAVOVEXCosting)
 
         xTran.Load(XSL.DocumentElement, xSet, Nothing)
         'Create a writer...

@@ -1,4 +1,3 @@
-Imports NativeComWrapper
 Imports QuadeLix
 
 <System.Security.Permissions.PermissionSet(System.Security.Permissions.SecurityAction.Demand, Name:="FullTrust"), _

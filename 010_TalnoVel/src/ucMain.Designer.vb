@@ -81,9 +81,11 @@ Partial Class ucMain
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog
         Me.ToolStrip1 = New System.Windows.Forms.ToolStrip
         Me.tsb_New = New System.Windows.Forms.ToolStripButton
+        Me.tsb_CreateNew = New System.Windows.Forms.ToolStripButton
         Me.tsb_Open = New System.Windows.Forms.ToolStripButton
         Me.tsb_Save = New System.Windows.Forms.ToolStripButton
         Me.tsb_print = New System.Windows.Forms.ToolStripButton
+        Me.tsb_Export = New System.Windows.Forms.ToolStripButton
         Me.ToolStripSeparator12 = New System.Windows.Forms.ToolStripSeparator
         Me.tsb_SendTo = New System.Windows.Forms.ToolStripButton
         Me.ToolStripSeparator13 = New System.Windows.Forms.ToolStripSeparator
@@ -487,7 +489,7 @@ Partial Class ucMain
         '
         Me.ToolStrip1.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World)
         Me.ToolStrip1.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
-        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsb_New, Me.tsb_Open, Me.tsb_Save, Me.tsb_print, Me.ToolStripSeparator12, Me.tsb_SendTo, Me.ToolStripSeparator13, Me.tsb_LaunchQUAVOVEXBuilding, Me.tsb_LaunchNBSCA, Me.tsb_LaunchNBSES, Me.tsb_LaunchQUAVOVEXLand, Me.tsb_LaunchQUAVOVEXPersp, Me.tsb_LaunchQUAVOVEXSched})
+        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsb_New, Me.tsb_CreateNew, Me.tsb_Open, Me.tsb_Save, Me.tsb_print, Me.tsb_Export, Me.ToolStripSeparator12, Me.tsb_SendTo, Me.ToolStripSeparator13, Me.tsb_LaunchQUAVOVEXBuilding, Me.tsb_LaunchNBSCA, Me.tsb_LaunchNBSES, Me.tsb_LaunchQUAVOVEXLand, Me.tsb_LaunchQUAVOVEXPersp, Me.tsb_LaunchQUAVOVEXSched})
         Me.ToolStrip1.Location = New System.Drawing.Point(0, 24)
         Me.ToolStrip1.Name = "ToolStrip1"
         Me.ToolStrip1.Size = New System.Drawing.Size(563, 25)
@@ -502,6 +504,15 @@ Partial Class ucMain
         Me.tsb_New.Name = "tsb_New"
         Me.tsb_New.Size = New System.Drawing.Size(23, 22)
         Me.tsb_New.Text = "New spreadsheet"
+        '
+        'tsb_CreateNew
+        '
+        Me.tsb_CreateNew.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.tsb_CreateNew.Image = CType(resources.GetObject("tsb_CreateNew.Image"), System.Drawing.Image)
+        Me.tsb_CreateNew.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.tsb_CreateNew.Name = "tsb_CreateNew"
+        Me.tsb_CreateNew.Size = New System.Drawing.Size(23, 22)
+        Me.tsb_CreateNew.Text = "New spreadsheet from a list of items"
         '
         'tsb_Open
         '
@@ -529,6 +540,15 @@ Partial Class ucMain
         Me.tsb_print.Name = "tsb_print"
         Me.tsb_print.Size = New System.Drawing.Size(23, 22)
         Me.tsb_print.Text = "Print"
+        '
+        'tsb_Export
+        '
+        Me.tsb_Export.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.tsb_Export.Image = CType(resources.GetObject("tsb_Export.Image"), System.Drawing.Image)
+        Me.tsb_Export.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.tsb_Export.Name = "tsb_Export"
+        Me.tsb_Export.Size = New System.Drawing.Size(23, 22)
+        Me.tsb_Export.Text = "Export to CSV"
         '
         'ToolStripSeparator12
         '
@@ -766,6 +786,8 @@ Partial Class ucMain
     Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
     Friend WithEvents tsb_New As System.Windows.Forms.ToolStripButton
     Friend WithEvents tsb_Open As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsb_CreateNew As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsb_Export As System.Windows.Forms.ToolStripButton
     Friend WithEvents wbSpreadSheet As System.Windows.Forms.WebBrowser
     Friend WithEvents wbStartUp As System.Windows.Forms.WebBrowser
     Friend WithEvents tsm_Edit As System.Windows.Forms.ToolStripMenuItem

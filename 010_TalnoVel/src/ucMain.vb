@@ -314,7 +314,7 @@ Public Class ucMain
     Private Sub tsb_New_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsb_New.Click
         Me.NewSpreadSheet()
     End Sub
-    Private Sub tsb_CreateNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tsb_CreateNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsb_CreateNew.Click
         Me.CreateNewSpreadsheet()
     End Sub
 
@@ -334,7 +334,7 @@ Public Class ucMain
         Me.PrintSpreadSheet()
     End Sub
 
-    Private Sub tsb_Export_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tsb_Export_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsb_Export.Click
         Me.ExportSpreadSheet()
     End Sub
 
@@ -727,7 +727,7 @@ Public Class ucMain
                                                  ByVal strSpreadSheetFileName As String, _
                                                  ByVal strCSVFileLocation As String, _
                                                  Optional ByVal strCAJobLoc As String = "", _
-                                                 Optional ByVal strCurrency As String = "GBP") As Boolean
+                                                 Optional ByVal strCurrency As String = "GPB") As Boolean
         Try
             Dim objSS As New CostTrackingSpreadSheet
             Dim colConstructions As New quavovexList(Of Construction)
@@ -777,7 +777,7 @@ Public Class ucMain
 
     Private Function CreateBlankSpreadSheet(ByVal strSpreadSheetTitle As String, ByVal strSpreadSheetFileName As String, _
                           Optional ByVal strCAJobLoc As String = "", _
-                          Optional ByVal strCurrency As String = "GBP") As Boolean
+                          Optional ByVal strCurrency As String = "GPB") As Boolean
         Try
             Dim objSS As New CostTrackingSpreadSheet
             objSS.FileName = strSpreadSheetFileName
@@ -814,7 +814,7 @@ Public Class ucMain
     Private Function CreateSpreadSheet(ByVal strSpreadSheetTitle As String, ByVal strSpreadSheetFileName As String, ByVal sSelectedQUAVOVEXFileName As NBSCTShared.QUAVOVEXFileType, _
                                         Optional ByVal strOriginalSchedule As String = "", _
                                         Optional ByVal strCAJobLoc As String = "", _
-                                        Optional ByVal strCurrency As String = "GBP") As Boolean
+                                        Optional ByVal strCurrency As String = "GPB") As Boolean
 
 
         Try
@@ -1056,7 +1056,7 @@ Public Class ucMain
             objSS.PercentageRetention = 0
             objSS.CAJobDataFileLocation = ""
             objSS.CAProjectName = ""
-            objSS.QUAVOVEXCurrency = CType([Enum].Parse(GetType(CostTrackingSpreadSheet.QUAVOVEXCurrencyValue), "GBP"), CostTrackingSpreadSheet.QUAVOVEXCurrencyValue)
+            objSS.QUAVOVEXCurrency = CType([Enum].Parse(GetType(CostTrackingSpreadSheet.QUAVOVEXCurrencyValue), "GPB"), CostTrackingSpreadSheet.QUAVOVEXCurrencyValue)
 
 
             Dim objConstr As New Construction
@@ -1276,6 +1276,7 @@ Public Class ucMain
         tsb_Save.Enabled = boolStatus
         tsb_print.Enabled = boolStatus
         tsb_SendTo.Enabled = boolStatus
+        tsb_Export.Enabled = boolStatus
     End Sub
 
     Public Sub EnableApplicationSpecificButtons()
