@@ -18,34 +18,57 @@ Public Enum smProductID
     smpStandardAgent = 4
 End Enum
 
-''' <summary>Print report types. A clause takes part in a report when the report's name is in
-''' its "reports" attribute; None (and its aliases) prints every clause.</summary>
+''' <summary>Print report types. Callers of different versions name the same report in
+''' different ways; the aliases share a value. A clause takes part in a report when the
+''' report's name is in its Reports attribute; None (and its aliases) prints every clause.</summary>
 Public Enum smReportType
     None = 0
     AllClauses = 0
     smReportNone = 0
     smRTDefault = 0
+    smRTUnknown = 0
+    smSpecification = 0
+    smNone = 0
+    cwCustomReport = 0
+    specCover = 0
     smReportIndex = 1
     smReportEStat = 2
     smReportLFMLReport = 3
     smReportComplete = 4
     smReportQASheet = 5
-    smRTContractAdmin = 6
+    ' Contract administrator's action report
     CAsActions = 6
+    smRTContractAdmin = 6
+    smRTContractAdminAction = 6
+    smAAR = 6
+    smCAAR = 6
     cwCARActionReport = 6
+    ' Main contractor's actions report
+    MCsActions = 7
     smRTContractor = 7
-    smRTMaintenance = 8
+    smRTContractorAction = 7
+    smAR = 7
+    smMAR = 7
+    cwFMActionReport = 7
+    ' Maintenance log
     MaintenanceLog = 8
+    smRTMaintenance = 8
+    smRTMaintenanceLog = 8
+    smML = 8
     cwFMHandoverReport = 8
-    smRTManufacturer = 9
+    ' Manufacturer's product report
     Manufacturer = 9
-    smRTHealthAndSafety = 10
+    smRTManufacturer = 9
+    smRTManufacturersProduct = 9
+    smMPR = 9
+    smPR = 9
+    cwFMO_Report = 9
+    ' Health and safety considerations
     HealthAndSafety = 10
+    smRTHealthAndSafety = 10
+    smHSC = 10
+    smHS = 10
     cwHandSReport = 10
-    MCsActions = 11
-    cwFMActionReport = 11
-    cwFMO_Report = 12
-    cwCustomReport = 13
 End Enum
 
 Public Enum smValidateStatus

@@ -336,9 +336,10 @@ Public Class Specification
         Return xmlOut.OuterXml
     End Function
 
-    Public Sub Save()
+    Public Function Save() As Boolean
         SaveAs(m_strFileName)
-    End Sub
+        Return True
+    End Function
 
     Public Sub SaveAs(ByVal strFile As String)
         m_xmlDoc.Save(strFile)

@@ -240,20 +240,20 @@ Public Class StyleSheet
             Setting("DivideIntoGroups") = value
         End Set
     End Property
-    Public Property StartPageWS As Boolean
+    Public Property StartPageWS As Integer
         Get
-            Return Setting("StartPageWS")
+            Return CInt(Num(m_el, "StartPageWS", 1))
         End Get
-        Set(ByVal value As Boolean)
-            Setting("StartPageWS") = value
+        Set(ByVal value As Integer)
+            SetNum(m_el, "StartPageWS", value)
         End Set
     End Property
-    Public Property StartPageCont As Boolean
+    Public Property StartPageCont As Integer
         Get
-            Return Setting("StartPageCont")
+            Return CInt(Num(m_el, "StartPageCont", 1))
         End Get
-        Set(ByVal value As Boolean)
-            Setting("StartPageCont") = value
+        Set(ByVal value As Integer)
+            SetNum(m_el, "StartPageCont", value)
         End Set
     End Property
     Public Property ShowIncompleteWarning As Boolean
@@ -318,6 +318,94 @@ Public Class StyleSheet
         End Get
         Set(ByVal value As Boolean)
             Setting("ShowRevisionHistory") = value
+        End Set
+    End Property
+    Public Property ShowHeaderFooterOnTOC As Boolean
+        Get
+            Return Setting("ShowHeaderFooterOnTOC")
+        End Get
+        Set(ByVal value As Boolean)
+            Setting("ShowHeaderFooterOnTOC") = value
+        End Set
+    End Property
+    Public Property ShowCover As Boolean
+        Get
+            Return Setting("ShowCover")
+        End Get
+        Set(ByVal value As Boolean)
+            Setting("ShowCover") = value
+        End Set
+    End Property
+    Public Property ShowCoverCustom As Boolean
+        Get
+            Return Setting("ShowCoverCustom")
+        End Get
+        Set(ByVal value As Boolean)
+            Setting("ShowCoverCustom") = value
+        End Set
+    End Property
+    Public Property ShowTableOfContent As Boolean
+        Get
+            Return Setting("ShowTableOfContent")
+        End Get
+        Set(ByVal value As Boolean)
+            Setting("ShowTableOfContent") = value
+        End Set
+    End Property
+    Public Property ShowSectionSeparatorPage As Boolean
+        Get
+            Return Setting("ShowSectionSeparatorPage")
+        End Get
+        Set(ByVal value As Boolean)
+            Setting("ShowSectionSeparatorPage") = value
+        End Set
+    End Property
+    Public Property ShowGroupSeparatorPage As Boolean
+        Get
+            Return Setting("ShowGroupSeparatorPage")
+        End Get
+        Set(ByVal value As Boolean)
+            Setting("ShowGroupSeparatorPage") = value
+        End Set
+    End Property
+    Public Property IsStartWSNewPage As Boolean
+        Get
+            Return Setting("IsStartWSNewPage")
+        End Get
+        Set(ByVal value As Boolean)
+            Setting("IsStartWSNewPage") = value
+        End Set
+    End Property
+    Public Property ShowDocumentSubtitle As Boolean
+        Get
+            Return Setting("ShowDocumentSubtitle")
+        End Get
+        Set(ByVal value As Boolean)
+            Setting("ShowDocumentSubtitle") = value
+        End Set
+    End Property
+    Public Property ShowRevisionDetails As Boolean
+        Get
+            Return Setting("ShowRevisionDetails")
+        End Get
+        Set(ByVal value As Boolean)
+            Setting("ShowRevisionDetails") = value
+        End Set
+    End Property
+    Public Property HighlightRevisedClauses As Boolean
+        Get
+            Return Setting("HighlightRevisedClauses")
+        End Get
+        Set(ByVal value As Boolean)
+            Setting("HighlightRevisedClauses") = value
+        End Set
+    End Property
+    Public Property DocumentSubtitle As String
+        Get
+            Return Text("DocumentSubtitle")
+        End Get
+        Set(ByVal value As String)
+            Text("DocumentSubtitle") = value
         End Set
     End Property
     Public Property CoverSheetPath As String

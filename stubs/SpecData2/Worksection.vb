@@ -101,6 +101,12 @@ Public Class Worksection
         End Get
     End Property
 
+    Public ReadOnly Property LastRevisionCode As String
+        Get
+            Return m_objRevisions.LastRevisionCode
+        End Get
+    End Property
+
     ''' <summary>The worksection as stored in the file.</summary>
     Public ReadOnly Property XML As String
         Get
