@@ -2892,6 +2892,11 @@ Public Module modPublicValues
         Prelim = 4
         PrelimOfficeStandard = 5
         PrelimLibrary = 6
+        ' Names 011 uses for the same types.
+        SpecificationFile = Spec
+        OfficeStandard = SpecOfficeStandard
+        PreliminariesFile = Prelim
+        PreliminariesOfficeStandard = PrelimOfficeStandard
     End Enum
 
     ''' <summary>
