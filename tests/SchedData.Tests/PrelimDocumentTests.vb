@@ -1,0 +1,60 @@
+Imports System.IO
+Imports System.Xml
+Imports SchedData
+Imports Xunit
+
+Public Class PrelimDocumentTests
+
+    <Fact>
+    Public Sub OpenPrelims_MergesTheDefaultIntoTheSummary()
+        Dim strFile As String = MakePrelims(True)
+        Using doc As New clsPrelimDocument(strFile)
+            Assert.Equal(New String() {"A10", "A20"}, doc.AllSections().Select(Function(s) s.SectionKey).ToArray())
+            Dim sect As clsPrelimSection = doc.PrintableSections().Single()
+            Assert.Equal("A10", sect.SectionKey)
+            Assert.Equal(New String() {"Heading one", "Site address"}, sect.ListOfClauseTitlesToPrint.ToArray())
+            Assert.Equal(New String() {"c1", "c2"}, sect.ListOfClauseIDsToPrint.ToArray())
+            sect.SetStyleSheetElement(doc.GetNamedPrintStyleSheet("Prelims").RetrieveStyleSheet().DocumentElement)
+            Dim clause = sect.GetNamedClause("Site address")
+            Assert.NotNull(clause.SelectSingleNode("/Fragment/StyleSheet/TitleStyle"))
+            Assert.Equal("c2", clause.SelectSingleNode("/Fragment/Clause/@id").Value)
+            Assert.Equal("c1", sect.GetNamedClauseFromID("c1").SelectSingleNode("/Fragment/Clause/@id").Value)
+        End Using
+        File.Delete(strFile)
+    End Sub
+
+    <Fact>
+    Public Sub BuildFromXml_Reload_AndTextExportKeepsOnlyChosenClauses()
+        Dim strFile As String = MakePrelims(False)
+        Dim raw As New XmlDocument
+        raw.LoadXml(PRELIM_DEFAULT)
+        Using doc As New clsPrelimDocument(strFile, raw)
+            Dim export = doc.GetSectionsForTextExport()
+            Assert.Equal(New String() {"c2"},
+                export.SelectNodes("/TextExport/SectionHeading/Clause").Cast(Of XmlElement)().Select(Function(e) e.GetAttribute("id")).ToArray())
+            Assert.Single(doc.GetSectionsForTextExport(New List(Of String) From {"A10"}).SelectNodes("/TextExport/SectionHeading"))
+
+            raw.LoadXml(PRELIM_SUMMARY)
+            doc.Reload(raw)
+            Assert.Equal(2, doc.AllSections().Count)
+            Assert.Empty(doc.GetSectionsForTextExport().SelectNodes("//Clause"))
+        End Using
+        File.Delete(strFile)
+    End Sub
+
+    <Fact>
+    Public Sub PrintStyleSheet_SavedToTheFile()
+        Dim strFile As String = MakePrelims(True)
+        Using doc As New clsPrelimDocument(strFile)
+            Dim sheet As clsPrintStyleSheet = DirectCast(doc.GetNamedPrintStyleSheet("Prelims").Clone(), clsPrintStyleSheet)
+            sheet.FooterRight = "Page"
+            doc.ReplaceNamedPrintStyleSheet("Prelims", sheet)
+            doc.SavePrintSettingsToFile()
+        End Using
+        Using doc As New clsPrelimDocument(strFile)
+            Assert.Equal("Page", doc.GetNamedPrintStyleSheet("Prelims").FooterRight)
+        End Using
+        File.Delete(strFile)
+    End Sub
+
+End Class
