@@ -42,6 +42,8 @@ Public Module NBSCTShared
 #Region "Registry"
     Public Sub SetKeyValue(ByVal sKeyName As String, ByVal sValueName As String, ByVal vValueSetting As Object, ByVal lValueType As Long)
         ' Only strings and DWORDs are written; their values equal the RegistryValueKind members.
+        ' A number stored as a string is written as its text.
+        If lValueType = REG_SZ Then vValueSetting = CStr(vValueSetting)
         If lValueType = REG_SZ Or lValueType = REG_DWORD Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\" & CONST_REG_ROOT & "\" & sKeyName, sValueName, vValueSetting, CType(lValueType, RegistryValueKind))
         End If
