@@ -1207,8 +1207,8 @@ Partial Public Class clsLicenceManager
             ' The name is given without an extension, and the settings' extension is appended
             ' after a dot.
             m_objLicenceManagerSettings.LicenceFileName = licenceStoreFileName & "." & m_objLicenceManagerSettings.LicenceFileExtension
-            configFile = System.IO.Path.Combine(m_objLicenceManagerSettings.LicenceFileDirectory, _
-                                                   m_objLicenceManagerSettings.LicenceFileName)
+            ' The file is created where OpenStore below opens it.
+            configFile = m_objLicenceManagerSettings.LicenceFilePath
             'If file  doesn't exist, assume we are installation and attempt to create
             If System.IO.File.Exists(configFile) = False Then
                 ' The store can be Nothing when the component was never initialised, as during
@@ -1223,6 +1223,7 @@ Partial Public Class clsLicenceManager
             If m_bHasToken = True Then
                 RequestLicenceToken(m_strProduct)
             End If
+            Return True
 
         Catch ex As clsLicenceManagerException
             Me.ErrorManager(ex)
