@@ -168,7 +168,7 @@ Public Class clsPublisher
         ' This starts with no flags set; each ticked box below adds one flag.
         Dim objSpecExportOptions As clsSpecExporter.ExportOptions
 
-        If floader.ShowDialog() = DialogResult.OK Then
+        If floader.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             'Process export of the document
             Select Case floader.ExportChosenType
                 Case frmExportOptions.ExportType.ExportPDF
@@ -355,7 +355,7 @@ Public Class clsPublisher
 
                 If MessageBox.Show(strMsgForExportStatusMessageBox, GetProductName(), _
                    MessageBoxButtons.YesNo, MessageBoxIcon.Question, _
-                   MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
+                   MessageBoxDefaultButton.Button1) = System.Windows.Forms.DialogResult.Yes Then
                     'Open Exported file
                     Try
                         ' Starting a process on a file name opens it through the shell's file
@@ -707,7 +707,7 @@ Public Class clsPublisher
 
             If MessageBox.Show(strMessage, GetProductName(), _
                 MessageBoxButtons.YesNo, MessageBoxIcon.Question, _
-                MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
+                MessageBoxDefaultButton.Button1) = System.Windows.Forms.DialogResult.Yes Then
                 'Open the exported file
                 Try
                     Dim objOpenExportedFile As New Diagnostics.Process

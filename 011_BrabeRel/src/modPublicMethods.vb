@@ -107,6 +107,9 @@ Public Module modPublicMethods
         ClauseInsert
         CashColumn
         Indent
+        ' Names arPreview uses for the same styles.
+        GroupCode = GroupId
+        CashColumns = CashColumn
     End Enum
 
     ''' <remarks>Do not edit this enumeration, it is just included for
