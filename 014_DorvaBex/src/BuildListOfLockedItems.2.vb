@@ -3,11 +3,6 @@ Option Explicit On
 Imports QUAVOVEXSpecificationUtil
 Partial Public Class BuildListOfLockedItems
 
-    Public Sub New(ByVal specification As Specification)
-        Me._specification = specification
-        Me.configurations = New List(Of Func(Of QUAVOVEXMultiplayerManager.ICheckedOutItem, LockedItemWrapper, Boolean))
-    End Sub
-
     Private Function GetDefaultListItem(ByVal checkedOutItem As QUAVOVEXMultiplayerManager.ICheckedOutItem) As LockedItemWrapper
         Dim listItemType = LockedItemWrapper.ListItemTypes.ByClientID(checkedOutItem.ItemType)
 

@@ -28,8 +28,8 @@ Partial Public Class BuildListOfLockedItems
     ''' </summary>
     Public Function GetAllLockedItems() As List(Of LockedItemWrapper)
         Dim lockedItems As New List(Of LockedItemWrapper)
-        lockedItems.AddRange(BuildListOfCheckedOutItems())
-        lockedItems.AddRange(BuildListOfLockedFlags())
+        lockedItems.AddRange(GetCheckedOutListItems())
+        lockedItems.AddRange(GetFlaggedListItems())
         RemoveScheduledClauses(lockedItems)
         Return lockedItems
     End Function

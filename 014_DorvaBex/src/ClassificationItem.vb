@@ -154,7 +154,7 @@ Public Class ClassificationItem
        ''' Gets or sets the GenericId
        ''' </summary>
        ''' <value>A Guid</value>
-       Public Property GenericId() As Guid
+       Public Property GenericId() As Guid Implements IHasUserGuidance.GenericId
            Get
                Return Me.ClassificationItemID
            End Get
@@ -410,7 +410,7 @@ Public Class ClassificationItem
        End Property
 
 	'Direct match to Database field
-       Public Overridable Property CheckedOutMachine() As String
+       Public Overridable Property CheckedOutMachine() As String Implements ICheckOutable.CheckedOutMachine
            Get
                Return m_strCheckedOutMachine
            End Get

@@ -74,7 +74,7 @@ Public Class ContractViewModel
     ''' Returns True when a contract checkout flag exists. Otherwise the user, machine and time are
     ''' cleared. The lock count is never touched here.
     ''' </summary>
-    Public Function UpdateCheckedOutInformation() As Boolean Implements ICheckOutable.UpdateCheckedOutInformation
+    Public Function UpdateCheckedOutInformation() As Boolean
         Dim objCheckOutInfo As IFlagItem = ParentSpec.MultiplayerManager.GetFlag(BinaryFlagType.ContractCheckout)
         If objCheckOutInfo IsNot Nothing Then
             ' The flag item must also implement IBinaryFileItem, or DirectCast throws

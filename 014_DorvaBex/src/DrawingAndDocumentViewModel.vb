@@ -148,7 +148,7 @@ Public Class DrawingAndDocumentViewModel
     ''' Same as the contract view but reads the DocumentCheckout flag. It returns False and clears
     ''' the lock fields when there is no flag.
     ''' </summary>
-    Public Function UpdateCheckedOutInformation() As Boolean Implements iCheckOutable.UpdateCheckedOutInformation
+    Public Function UpdateCheckedOutInformation() As Boolean
         Dim objCheckOutInfo As IFlagItem = ParentSpec.MultiplayerManager.GetFlag(BinaryFlagType.DocumentCheckout)
         If objCheckOutInfo IsNot Nothing Then
             ' DirectCast throws InvalidCastException if the flag item does not also implement

@@ -5,7 +5,7 @@ Partial Public MustInherit Class Entity
 
 #Region "Public Methods"
 
-    Public Sub Checkin() Implements ICheckOutable.Checkin
+    Public Sub Checkin()
         Try
             Dim userId = UserUtility.LoggedInUserID
             ' With no logged-in user, nothing is sent to the lock service and no exception is
@@ -143,7 +143,7 @@ Partial Public MustInherit Class Entity
         Return ParentSpec.MultiplayerManager.AddClause(EntityID, parentEntity, Notation, suffix, checkout)
     End Function
 
-    Public ReadOnly Property IsCheckedOutToCurrentUser As Boolean Implements ICheckOutable.IsCheckedOutToCurrentUser
+    Public ReadOnly Property IsCheckedOutToCurrentUser As Boolean
         Get
             UpdateCheckedOutInformation()
             ' This is true in three cases: no machine is recorded, or the lock is on this

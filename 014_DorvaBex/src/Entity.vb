@@ -114,7 +114,7 @@ Partial Public MustInherit Class Entity
     ''' Alias of EntityID. Setting it goes through EntityID and so raises an "EntityID" event, not a
     ''' "GenericId" one.
     ''' </summary>
-    Public Property GenericId As Guid
+    Public Property GenericId As Guid Implements IHasUserGuidance.GenericId
         Get
             Return EntityID
         End Get
@@ -903,7 +903,7 @@ Partial Public MustInherit Class Entity
     ''' </summary>
     ''' <value>The CheckedOutLockCount value.</value>
     ''' <returns>The current value of this clause's CheckedOutLockCount.</returns>
-    Public Overridable Property CheckedOutLockCount() As Integer?
+    Public Overridable Property CheckedOutLockCount() As Integer? Implements ICheckOutable.CheckedOutLockCount
         Get
             Return m_intCheckedOutLockCount
         End Get

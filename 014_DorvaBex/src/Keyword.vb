@@ -172,7 +172,7 @@ Partial Public Class Keyword
     ''' <summary>
     ''' Alias of KeywordID. Setting it raises the KeywordID change.
     ''' </summary>
-    Public Property GenericId() As Guid
+    Public Property GenericId() As Guid Implements IHasUserGuidance.GenericId
         Get
             Return Me.KeywordID
         End Get
@@ -1013,7 +1013,7 @@ Partial Public Class Keyword
         End Set
     End Property
 
-    Public ReadOnly Property UpdateInfoText() As String
+    Public ReadOnly Property UpdateInfoText() As String Implements IHasUserGuidance.UpdateInfoText
         Get
             Dim strUpdateInfoText As String = String.Empty
 

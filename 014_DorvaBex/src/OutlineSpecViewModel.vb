@@ -236,7 +236,7 @@ Public Class OutlineSpecViewModel
         ParentSpec = specification
     End Sub
 
-    Public Function UpdateCheckedOutInformation() As Boolean Implements ICheckOutable.UpdateCheckedOutInformation
+    Public Function UpdateCheckedOutInformation() As Boolean
         ' A missing flag means no one has the outline checked out, so all three check-out fields
         ' are cleared.
         Dim objScopeCheckOutInfo = ParentSpec.MultiplayerManager.GetFlag(QUAVOVEXMultiplayerManager.BinaryFlagType.OutlineSpec)

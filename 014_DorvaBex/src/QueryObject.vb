@@ -107,7 +107,7 @@ Public Class QueryObject
                 ' separator.
                 updateFieldNamesInClause &= String.Format("""{0}"" = @{0},", changedField)
                 specObject.GetChange(CStr(changedField), previousValue, currentValue)
-                updateFieldParams.Add(String.Format("@{0}", changedField), previousValue)
+                updateFieldParams.Add(String.Format("@{0}", changedField), currentValue)
             Next
 
             updateFieldNamesInClause = updateFieldNamesInClause.TrimEnd(","c)

@@ -48,6 +48,7 @@ Public Class SaveListManager
         Update = 1
         SoftDelete = 2
         Delete = 3
+        HardDelete = 3
     End Enum
 
     Public Function HasSaveItems() As Boolean

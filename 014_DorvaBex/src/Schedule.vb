@@ -535,7 +535,7 @@ Partial Public Class Schedule
 
 
 #Region "XML"
-    Public ReadOnly Property ScheduleXML As XDocument Implements ICheckOutable.ScheduleXML
+    Public ReadOnly Property ScheduleXML As XDocument
         Get
             Return Me.GetScheduleXML()
         End Get
@@ -1056,7 +1056,7 @@ Partial Public Class Schedule
     End Sub
 
 
-    Public Sub Checkin() Implements ICheckOutable.Checkin
+    Public Sub Checkin()
         Try
             Dim loggedInUser As String = UserUtility.LoggedInUserID
 

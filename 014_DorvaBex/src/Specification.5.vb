@@ -285,7 +285,7 @@ Partial Public Class Specification
 
     End Sub
 
-    Public Sub CheckoutAllExclusively() Implements ICheckOutable.CheckoutAllExclusively
+    Public Sub CheckoutAllExclusively()
 
         Try
             Dim m As IMultiplayerManager = Me.MultiplayerManager
@@ -306,7 +306,7 @@ Partial Public Class Specification
 
     End Sub
 
-    Public Sub UnCheckoutAllExclusively() Implements ICheckOutable.UnCheckoutAllExclusively
+    Public Sub UnCheckoutAllExclusively()
 
         Try
             Dim m As IMultiplayerManager = Me.MultiplayerManager
@@ -528,7 +528,7 @@ Partial Public Class Specification
         RaiseEvent PrimeCacheWithItems(sender, e)
     End Sub
 
-    Public ReadOnly Property MultiplayerManager As IMultiplayerManager Implements ICheckOutable.MultiplayerManager
+    Public ReadOnly Property MultiplayerManager As IMultiplayerManager
         Get
             If _multiplayerManager Is Nothing Then
                 ' Created on first use. Checkout and checkin share this one instance, so the

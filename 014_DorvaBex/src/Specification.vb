@@ -223,7 +223,7 @@ Partial Public Class Specification
     ''' <summary>
     ''' Fires after a rename has occured to change the title
     ''' </summary>
-    Public Event ChangeTitle()
+    Public Event ChangeTitle As ChangeTitleEventHandler
 
 #End Region
 
@@ -804,7 +804,7 @@ Partial Public Class Specification
     ''' the entity in the original job. Then they want to put the entity into another job. then the original job now longer has that entiity checked out.
     ''' If you check in the newly added (3d party) entitiy.
     ''' </remarks>
-    Public Property CheckedOutTime() As Nullable(Of System.DateTime)
+    Public Property CheckedOutTime() As Nullable(Of System.DateTime) Implements ICheckOutable.CheckedOutTime
         Get
             Return Me.m_objCheckedOutTime
         End Get
@@ -830,7 +830,7 @@ Partial Public Class Specification
         End Set
     End Property
 
-    Public Property CheckedOutLockCount() As Nullable(Of Integer)
+    Public Property CheckedOutLockCount() As Nullable(Of Integer) Implements ICheckOutable.CheckedOutLockCount
         Get
             Return Me.m_intCheckedOutLockCount
         End Get

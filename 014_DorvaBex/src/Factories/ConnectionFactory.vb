@@ -1,6 +1,5 @@
 Imports System.Data
 Imports System.Data.SqlClient
-Imports DorvaBex.IRepository
 Imports QUAVOVEXSpecificationUtil
 Imports QUAVOVEXLogging
 

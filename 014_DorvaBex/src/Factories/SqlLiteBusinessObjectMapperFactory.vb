@@ -459,7 +459,7 @@ Public Class SqlLiteBusinessObjectMapperFactory
     ''' directly on this class. Each mapper in this class declared Public without Implements is
     ''' reachable the same way.
     ''' </summary>
-    Public Function MapEntityParentSystemLinkInfo(objDALObject As IDataReader) As EntityParentSystemLinkInfo
+    Public Function MapEntityParentSystemLinkInfo(objDALObject As IDataReader) As EntityParentSystemLinkInfo Implements IBusinessObjectMapperFactory.MapEntityParentSystemLinkInfo
         Try
             Dim objEntityInstance = New EntityParentSystemLinkInfo
             With objEntityInstance
@@ -794,7 +794,7 @@ Public Class SqlLiteBusinessObjectMapperFactory
     ''' <summary>
     ''' Create a new instance
     ''' </summary>
-    Public Function MapScheduleLinkInfo(objDALObject As IDataReader) As ScheduleLinkInfo
+    Public Function MapScheduleLinkInfo(objDALObject As IDataReader) As ScheduleLinkInfo Implements IBusinessObjectMapperFactory.MapScheduleLinkInfo
         ' Maps one link between an entity and a schedule, with its Excluded flag.
         Try
             Dim objScheduleLinkInfoInstance = New ScheduleLinkInfo
