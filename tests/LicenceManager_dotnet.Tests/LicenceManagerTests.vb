@@ -67,9 +67,12 @@ Public Class LicenceManagerTests
     End Sub
 
     ' Each licence fails one check: expiry past the grace period (refused silently with dialogs
-    ' hidden), a clock rolled back from the last use, a licence in date on another volume.
+    ' hidden), a clock rolled back from the last use, a licence in date on another volume. Inside
+    ' the grace period, and in the last month, the expiry box warns before the volume check refuses.
     <Theory>
     <InlineData(-60, 0, "")>
+    <InlineData(-10, 0, "end of the grace period in 20 day(s)")>
+    <InlineData(10, 0, "will soon expire")>
     <InlineData(365, 120, "clock has been rolled back")>
     <InlineData(365, 0, "not stored on the machine")>
     Public Sub RequestIsRefusedForALicenceThatFailsItsChecks(ByVal expiryDays As Integer, ByVal lastUsedMinutesAhead As Integer, ByVal message As String)

@@ -29,10 +29,14 @@ Public NotInheritable Class DialogCloser
             ' A message box keeps its text in its own fields rather than in a control.
             Dim texts = frm.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic) _
                 .Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(frm)))
-            Shown.Add(frm.GetType().Name & ": " & frm.Text & " " & String.Join(" ", texts))
+            Shown.Add(frm.GetType().Name & ": " & frm.Text & " " & String.Join(" ", texts.Concat(ControlTexts(frm))))
             frm.Close()
         Next
     End Sub
+
+    Private Shared Function ControlTexts(ByVal parent As Control) As IEnumerable(Of String)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c.Text}.Concat(ControlTexts(c)))
+    End Function
 
     Public ReadOnly Property AllText As String
         Get
