@@ -15,6 +15,8 @@ Namespace Grid
         Private m_intInit As Integer
         ''' <summary>The grid's row for each line of the view; Nothing for a group header.</summary>
         Private ReadOnly m_lstLines As New List(Of DataRow)
+        ''' <summary>The columns in the order of their VisibleIndex, as the view shows them.</summary>
+        Private m_lstShown As New List(Of Column)
 
         Public ReadOnly Property Columns As New ColumnList
         Public ReadOnly Property DataRows As New List(Of DataRow)
@@ -139,11 +141,11 @@ Namespace Grid
             ShowRows()
         End Sub
 
+        ''' <summary>The first shown column wide enough for a group title, else the first shown one.</summary>
         Private Function FirstShownColumn() As Integer
-            For i As Integer = 0 To m_objView.Columns.Count - 1
-                If m_objView.Columns(i).Visible Then Return i
-            Next
-            Return 0
+            Dim nFirst As Integer = m_lstShown.FindIndex(Function(c) c.Visible)
+            Dim nWide As Integer = m_lstShown.FindIndex(Function(c) c.Visible AndAlso c.Width >= 100)
+            Return Math.Max(0, If(nWide >= 0, nWide, nFirst))
         End Function
 
         ''' <summary>Lays the columns and lines out on the view, one header line before each group.</summary>
@@ -152,17 +154,15 @@ Namespace Grid
             m_objView.Columns.Clear()
             m_lstLines.Clear()
             m_objView.ColumnHeadersVisible = FixedHeaderRows.Exists(Function(r) TypeOf r Is ColumnManagerRow AndAlso r.Visible)
-            For Each objColumn As Column In Columns
+            m_lstShown = Columns.OrderBy(Function(c) c.VisibleIndex).ToList()
+            For Each objColumn As Column In m_lstShown
                 Dim objViewColumn As New DataGridViewTextBoxColumn
                 objViewColumn.HeaderText = objColumn.Title
+                objViewColumn.MinimumWidth = 2
                 objViewColumn.Visible = objColumn.Visible
                 objViewColumn.Width = Math.Max(objColumn.Width, 2)
                 objViewColumn.SortMode = DataGridViewColumnSortMode.NotSortable
                 m_objView.Columns.Add(objViewColumn)
-            Next
-            Dim lstShown As List(Of Column) = Columns.OrderBy(Function(c) c.VisibleIndex).ToList()
-            For i As Integer = 0 To lstShown.Count - 1
-                m_objView.Columns(Columns.IndexOf(lstShown(i))).DisplayIndex = i
             Next
 
             Dim objGroup As Group = GroupTemplates.FirstOrDefault()
@@ -190,19 +190,19 @@ Namespace Grid
         End Sub
 
         Private Sub AddLine(ByVal objRow As DataRow)
-            Dim nLine As Integer = m_objView.Rows.Add(objRow.Cells.Select(Function(c) c.Value).ToArray())
+            Dim nLine As Integer = m_objView.Rows.Add(m_lstShown.Select(Function(c) objRow.Cells(Columns.IndexOf(c)).Value).ToArray())
             m_objView.Rows(nLine).Height = Math.Max(objRow.Height, 2)
             m_lstLines.Add(objRow)
         End Sub
 
         Friend Sub ShowColumnWidth(ByVal objColumn As Column)
-            Dim nColumn As Integer = Columns.IndexOf(objColumn)
+            Dim nColumn As Integer = m_lstShown.IndexOf(objColumn)
             If nColumn >= 0 AndAlso nColumn < m_objView.Columns.Count Then m_objView.Columns(nColumn).Width = Math.Max(objColumn.Width, 2)
         End Sub
 
         Private Function CellAt(ByVal nLine As Integer, ByVal nColumn As Integer) As Cell
             If nLine < 0 OrElse nColumn < 0 OrElse m_lstLines(nLine) Is Nothing Then Return Nothing
-            Return m_lstLines(nLine).Cells(nColumn)
+            Return m_lstLines(nLine).Cells(Columns.IndexOf(m_lstShown(nColumn)))
         End Function
 
         Private Sub View_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
