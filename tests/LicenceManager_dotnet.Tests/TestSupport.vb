@@ -104,11 +104,9 @@ Public MustInherit Class StoreTestBase
             .HostComputerID = "00000000"}
     End Function
 
+    ''' <summary>Installs the licence as the wizard's Finish does, creating the store file.</summary>
     Protected Sub StoreLicence(ByVal licence As clsLicence)
-        Dim store As clsLicenceStore = NewStore()
-        store.CreateLicenceStorage(PRODUCT)
-        store.SetLicenceInStore(PRODUCT, licence)
-        store.Commit()
+        Call New clsLicenceManager().CreateLicence(licence)
     End Sub
 
     ''' <summary>A manager started from the test's settings key with dialogs hidden.</summary>
