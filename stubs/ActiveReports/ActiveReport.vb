@@ -348,6 +348,8 @@ Public Class ActiveReport
     Friend Sub PrintSection(ByVal sec As ReportSection, ByVal w As PageWriter)
         If sec Is Nothing OrElse m_cancelled OrElse w.Cancelled Then Return
         For Each c As ARControl In sec.Controls
+            Dim rtb As RichTextBox = TryCast(c, RichTextBox)
+            If rtb IsNot Nothing AndAlso rtb.DataField <> "" Then rtb.RTF = CStr(If(FieldValue(rtb.DataField), ""))
             Dim tb As TextBox = TryCast(c, TextBox)
             If tb Is Nothing Then Continue For
             If tb.DataField <> "" Then tb.Value = FieldValue(tb.DataField)

@@ -41,7 +41,7 @@
 ' - Specification.GroupsXML:  <Groups><Group Key Title IsSchedule/>...</Groups>
 ' - Group.SectionsXML:        <Sections><Section GroupKey SectionKey SectionTitle/>...</Sections>
 ' - Worksection.GetPrintXML:  <Section GroupKey SectionKey SectionTitle><StyleSheet .../>
-'                             <Clauses><Clause Number Suffix Title HeadingOrder Status ...>
+'                             <Clauses><Clause Number Suffix Title HeadingOrder Status Pointer ...>
 '                             <ClauseBody>...</ClauseBody></Clause>...</Clauses></Section>
 ' - GenerateDocumentPreview:  <Specification title hasCoverSheet customCoverSheetPath>
 '                             <Group key title isScheduleGroup fractcomplete signedoff>

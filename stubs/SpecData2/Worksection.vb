@@ -180,12 +180,16 @@ Public Class Worksection
         elRoot.SetAttribute("SectionTitle", Title)
         elRoot.AppendChild(xmlOut.ImportNode(m_objGroup.Specification.StyleSheet.Element, True))
         Dim elClauses As XmlElement = CType(elRoot.AppendChild(xmlOut.CreateElement("Clauses")), XmlElement)
+        Dim nPointer As Integer = 0
         For Each objClause As Clause In m_colClauses
+            nPointer += 1
             Dim strStatus As String = objClause.Status
             If (strStatus = STATUS_INCLUDED AndAlso bIncluded) OrElse (strStatus = STATUS_PENDING AndAlso bPending) _
                OrElse (strStatus = STATUS_EXCLUDED AndAlso bExcluded) Then
                 If enuReport = smReportType.None OrElse objClause.InReport(enuReport) Then
                     Dim elClause As XmlElement = CType(elClauses.AppendChild(xmlOut.ImportNode(objClause.Element, True)), XmlElement)
+                    ' Pointer: the clause's position in the worksection, unless the file gives one.
+                    If Not elClause.HasAttribute("Pointer") Then elClause.SetAttribute("Pointer", nPointer.ToString())
                     For Each elGuidance As XmlNode In elClause.SelectNodes("Guidance")
                         elClause.RemoveChild(elGuidance)
                     Next
