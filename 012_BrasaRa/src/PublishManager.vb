@@ -628,7 +628,7 @@ Public Class PublishManager
     ''' <returns>generated prelims report document</returns>
     ''' <remarks></remarks>
     Private Function GenerateReportPrelims(Optional ByVal exportSheet As clsPrintStyleSheet = Nothing) As Document
-        If m_objQUAVOVEXDocument.documentType = iQUAVOVEXDocument.QUAVOVEXDocumentType.Preliminaries Then
+        If m_objQUAVOVEXDocument.documentType = iQUAVOVEXDocument.QUAVOVEXDocumentType.Prelims Then
             Dim documentClass As clsPrelimDocument
             documentClass = m_objQUAVOVEXDocument
 

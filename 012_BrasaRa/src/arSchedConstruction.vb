@@ -225,7 +225,7 @@ Public Class arSchedConstruction
                 ' elements.
                 If itm.Hidden = False Then
                     xmlElem = m_docWIToTransform.CreateElement("Property")
-                    xmlElem.SetAttribute("name", itm.Name)
+                    xmlElem.SetAttribute("name", itm.Title)
                     xmlElem.SetAttribute("value", itm.Value)
                     xmlElemWI.AppendChild(xmlElem)
                 End If

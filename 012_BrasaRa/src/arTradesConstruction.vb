@@ -299,7 +299,7 @@ Public Class arTradesConstruction
                         objNode = m_docNRWIToTransform.CreateElement("Property")
                     End If
 
-                    objNode.SetAttribute("name", objProp.Name)
+                    objNode.SetAttribute("name", objProp.Title)
                     objNode.SetAttribute("value", objProp.Value)
                     objRoot.AppendChild(objNode)
                 End If

@@ -50,7 +50,7 @@ Partial Public Class frmPrintOptions
                 Me.comboHFName.SelectedItem = "Header Right"
             Case "rtbFooterLeft"
                 Me.comboHFName.SelectedItem = "Footer Left"
-            Case "rtbFooterMiddle"
+            Case "rtbFooterCentre"
                 Me.comboHFName.SelectedItem = "Footer Centre"
             Case "rtbFooterRight"
                 Me.comboHFName.SelectedItem = "Footer Right"

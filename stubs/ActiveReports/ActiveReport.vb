@@ -25,7 +25,9 @@
 ' GroupHeader counted from the inside. Report.Sections("Name") finds a section by Name and
 ' Section.Controls(i) returns the controls in the order they are listed. A Line uses X1, Y1, X2, Y2.
 ' A TextBox with SummaryType="PageCount" shows the page number (SummaryRunning Group or All) or the
-' number of pages so far (None).
+' report's page total (None). The total is known only when the run ends: until then the box holds
+' the mark 9000000, and every recorded number from 8999000 to 9099999 (the mark plus an offset the
+' report code added) is then rewritten to the total plus that offset.
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Reflection
@@ -231,6 +233,7 @@ Public Class ActiveReport
         Try
             RunBody(m_writer)
             m_writer.Finish()
+            m_writer.ResolvePageTotal()
             RaiseEvent ReportEnd(Me, EventArgs.Empty)
         Finally
             m_writer = Nothing
@@ -353,7 +356,9 @@ Public Class ActiveReport
             Dim tb As TextBox = TryCast(c, TextBox)
             If tb Is Nothing Then Continue For
             If tb.DataField <> "" Then tb.Value = FieldValue(tb.DataField)
-            If tb.SummaryType = SummaryType.PageCount Then tb.Value = Math.Max(1, w.PageNumber)
+            If tb.SummaryType = SummaryType.PageCount Then
+                tb.Value = If(tb.SummaryRunning = SummaryRunning.None, PageWriter.PageTotalMark, Math.Max(1, w.PageNumber))
+            End If
         Next
         sec.OnFormat()
         If Not sec.Visible OrElse m_cancelled Then Return
@@ -461,6 +466,19 @@ Friend Class PageWriter
             End If
         Next
         sec.OnAfterPrint()
+    End Sub
+
+    Friend Const PageTotalMark As Integer = 9000000
+
+    ''' <summary>Rewrites the page-total mark (plus any offset) in the recorded texts to the real total.</summary>
+    Public Sub ResolvePageTotal()
+        Dim total As Integer = m_doc.Pages.Count
+        Dim rx As New Text.RegularExpressions.Regex("\b(899\d{4}|90\d{5})\b")
+        For Each p As Document.Page In m_doc.Pages
+            For Each it As Document.PageItem In p.Items
+                If it.Text <> "" Then it.Text = rx.Replace(it.Text, Function(m) CStr(CInt(m.Value) - PageTotalMark + total))
+            Next
+        Next
     End Sub
 
     Public Sub Finish()
