@@ -23,6 +23,9 @@ Public Class ClassificationItem
            PrelimContractSpecific = 1
            PrelimContractCommon = 2
            WorkSection = 3
+           NRM2_Group = 4
+           NRM2_Preliminaries = 5
+           NRM2_Employers_Requirements = 6
        End Enum
 
        ''' <summary>

@@ -20,6 +20,17 @@ Partial Public MustInherit Class Entity
         SystemCompletion = 5
         FacilitiesManagement = 6
         Preliminary = 8
+        Product = ManufacturerProduct
+        Performance = SystemPerformance
+        Level = 20
+        Outline = 21
+        Section = 22
+        User = 23
+        Description = 24
+        Legal = 25
+        AdditionalInformation = 26
+        SuperGuidance = 27
+        Keyword = 28
     End Enum
 
     ''' <summary>

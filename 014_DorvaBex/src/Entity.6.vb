@@ -242,7 +242,7 @@ Partial Public MustInherit Class Entity
 #End Region
 
     Public Function HasOutstandingRenumberValidateAction() As Boolean
-        Dim pollingIDOfActiveValidateOperation As String = ParentSpec.GetIncompleteValidatePollingIDOrEmpty
+        Dim pollingIDOfActiveValidateOperation As String = ParentSpec.GetIncompleteValidatePollingIDOrEmpty.ToString()
         ' Only renumber actions of the currently incomplete validate operation that target
         ' this entity count.
         If ParentSpec.CacheAccessor.Read(Of ValidateAction).Where(Function(va) va.PollingID = pollingIDOfActiveValidateOperation AndAlso va.ItemID = Me.EntityID AndAlso va.IsReNumber).Any Then

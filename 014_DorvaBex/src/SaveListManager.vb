@@ -840,8 +840,8 @@ Public Class SaveListManager
         Dim sysOutlines = m_objSpec.CacheAccessor.ReadDirtyItems(Of SystemEntity)()
         Dim discarded = From systems As SystemEntity In sysOutlines
                         Where Not HasSaveItems(systems.EntityID)
-        For Each system In discarded
-            system.IsDirty = False
+        For Each objSystem In discarded
+            objSystem.IsDirty = False
         Next
         StopReminder()
     End Sub

@@ -394,7 +394,7 @@ Partial Public Class Specification
     Public Function GetSystemOutlines() As Entity()
         ' Returns every entity whose System property is set, whatever that system's state.
         Return (From objSystem As Entity In Me.CacheAccessor.Read(Of Entity)()
-                Where objSystem.System IsNot Nothing).ToArray()
+                Where objSystem.ParentSystem IsNot Nothing).ToArray()
     End Function
 
     ''' <summary>
