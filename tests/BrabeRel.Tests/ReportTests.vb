@@ -9,7 +9,6 @@ Public Class ReportTests
         Dim objReport As New arMainReport(objSpec, colSections, Nothing, Nothing)
         objReport.Run()
         Dim strText As String = String.Join(vbLf, objReport.Document.Pages.Cast(Of DataDynamics.ActiveReports.Document.Page).Select(Function(p) p.Text))
-        System.IO.File.WriteAllText("/tmp/preview.txt", strText)
         Assert.Contains("Project particulars", strText)
         Assert.DoesNotContain("Tender and contract documents", strText)
     End Sub
