@@ -13,3 +13,12 @@ Partial Public Class ClassificationItem
     End Property
 
 End Class
+
+Partial Public Class ClassificationItem
+
+    ''' <summary>
+    ''' The validate flag of guidance that adds a clause.
+    ''' </summary>
+    Private Const quavovexVFAddClause As Integer = ValidateGuidance.enumValidateFlagType.ClauseAdded
+
+End Class

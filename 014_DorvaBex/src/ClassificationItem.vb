@@ -2023,7 +2023,7 @@ Public Class ClassificationItem
                                                        va.ParentSystemOrPrelimNotation.StartsWith(Me.Notation) AndAlso
                                                        Not va.IsParked AndAlso
                                                        va.ValidateGuidanceLink.ValidatePollingID <> pollingID AndAlso
-                                                       va.ActionStatus = ValidateAction.ActionStatus.Incomplete _
+                                                       va.ActionStatus = ValidateAction.ValidateActionStatus.Incomplete _
                                                    Into Any()
 
                Return hasOutstandingAdds
@@ -2050,7 +2050,7 @@ Public Class ClassificationItem
                                                                                     Where _
                                                                                         va.ParentSystemOrPrelimID = Me.ClassificationItemID AndAlso
                                                                                         va.ValidateGuidanceLink.ValidateFlagType = quavovexVFAddClause AndAlso
-                                                                                        va.ActionStatus = ValidateAction.ActionStatus.Incomplete _
+                                                                                        va.ActionStatus = ValidateAction.ValidateActionStatus.Incomplete _
                                                                                     Select va
 
 

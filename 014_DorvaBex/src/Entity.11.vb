@@ -9,6 +9,11 @@ End Enum
 Partial Public MustInherit Class Entity
 
     ''' <summary>
+    ''' ValidateAction.Reference of an action that moves a clause.
+    ''' </summary>
+    Public Const ERROR_ENTITY_MOVED As String = "ERROR_ENTITY_MOVED"
+
+    ''' <summary>
     ''' The classification code of this clause at one level (group, subgroup, work section, clause).
     ''' </summary>
     Default Public ReadOnly Property Item(ByVal objCawsLevel As ClassificationItem.enumCawsLevel) As String

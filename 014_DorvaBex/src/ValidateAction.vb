@@ -37,6 +37,8 @@ Public Class ValidateAction
         Pending
         Accepted
         Rejected
+        Unconfirmed = Pending
+        Incomplete = Pending
     End Enum
 
     Public Property ValidateActionID() As Guid

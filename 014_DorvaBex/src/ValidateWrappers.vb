@@ -60,6 +60,12 @@ End Class
 ''' </summary>
 Public Class ValidateOMGuidanceWrapper
 
+    Public Property EntityID As Guid
+    Public Property SourceEntityID As Guid?
+    Public Property EntityType As Entity.enumEntityType
+    Public Property Notation As String
+    Public Property Title As String
+
 End Class
 
 ''' <summary>
