@@ -1,0 +1,106 @@
+Imports System.IO
+Imports OpenMcdf
+Imports SchedData
+Imports System.Xml
+
+''' <summary>
+''' Schedule and prelims files made through SchedData's own clsFileAccessor, and a driver for the
+''' modal windows the print wizard opens.
+''' </summary>
+Friend Module Samples
+
+    ''' <summary>
+    ''' A schedule of two headings with one construction each, built by SchedData from its XML on
+    ''' a new compound file; bIncomplete leaves an "Insert Name" property in it.
+    ''' </summary>
+    Friend Function MakeSchedule(Optional ByVal bIncomplete As Boolean = False) As clsScheduleDocument
+        Dim raw As New XmlDocument
+        raw.LoadXml("<Outline>" &
+            "<Heading ID='H10' Title='Groundworks' Code='10'><Construction ID='C1' Title='Walls' Number='1'>" &
+            "<WorkItem ID='W1' Trade='Bricklayer' Title='Lay bricks'><Property ID='P1' Name='Colour' Value='Red' Hidden='False'/></WorkItem></Construction></Heading>" &
+            "<Heading ID='H20' Title='Plumbing' Code='20'><Construction ID='C2' Title='Pipes' Number='2'>" &
+            "<WorkItem ID='W2' Trade='Plumber' Title='Run pipes'><Property ID='P2' Name='" & If(bIncomplete, "Insert Name", "Size") & "' Value='15mm' Hidden='False'/></WorkItem></Construction></Heading>" &
+            "<RefSpecRoot><Specification/></RefSpecRoot></Outline>")
+        Return New clsScheduleDocument(NewFile(".sdl", "Schedules", "default"), raw)
+    End Function
+
+    Friend Function MakePrelims() As clsPrelimDocument
+        Dim raw As New XmlDocument
+        raw.LoadXml("<Prelims><SectionHeading key='A10' title='Project particulars' chk='1'>" &
+            "<Clause id='c1' title='Site address' chk='1' disabled='0'/></SectionHeading>" &
+            "<SectionHeading key='A20' title='Contract' chk='0'/></Prelims>")
+        Return New clsPrelimDocument(NewFile(".plm", "Prelims"), raw)
+    End Function
+
+    ''' <summary>An empty compound file with the nested storages the document keeps its settings in.</summary>
+    Private Function NewFile(ByVal strExt As String, ParamArray storages As String()) As String
+        Dim strFile As String = Path.Combine(Path.GetTempPath(), "br" & Guid.NewGuid().ToString("N") & strExt)
+        Using root As RootStorage = RootStorage.Create(strFile, OpenMcdf.Version.V3, StorageModeFlags.None)
+            Dim stg As Storage = root
+            For Each strName As String In storages
+                stg = stg.CreateStorage(strName)
+            Next
+        End Using
+        Return strFile
+    End Function
+
+    ''' <summary>
+    ''' Runs body while a timer hands each newly shown form to onForm (posted, so that a modal
+    ''' window it opens runs its own loop). After 60 seconds every open form is closed, so no
+    ''' test can hang on a dialog.
+    ''' </summary>
+    Friend Sub WithForms(ByVal body As Action, ByVal onForm As Action(Of Form))
+        Dim seen As New HashSet(Of Form)
+        Dim started As DateTime = DateTime.Now
+        Dim t As New Timer With {.Interval = 150}
+        AddHandler t.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                    If (DateTime.Now - started).TotalSeconds > 60 Then
+                        f.Close()
+                    ElseIf f.Visible AndAlso seen.Add(f) Then
+                        Dim frm As Form = f
+                        frm.BeginInvoke(Sub() onForm(frm))
+                    End If
+                Next
+            End Sub
+        t.Start()
+        Try
+            body()
+        Finally
+            t.Stop()
+            t.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>The message text of a Mono message box form ("" for other forms).</summary>
+    Friend Function MessageText(ByVal f As Form) As String
+        Dim fld = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Return If(fld Is Nothing, "", CStr(fld.GetValue(f)))
+    End Function
+
+    ''' <summary>Clicks the button of a form whose text is one of the given captions.</summary>
+    Friend Sub ClickButton(ByVal f As Form, ParamArray captions As String())
+        For Each c As Control In AllControls(f)
+            If TypeOf c Is Button AndAlso captions.Contains(c.Text.Replace("&", "")) Then
+                DirectCast(c, Button).PerformClick()
+                Return
+            End If
+        Next
+        f.Close()
+    End Sub
+
+    Friend Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        Dim result As New List(Of Control)
+        For Each c As Control In parent.Controls
+            result.Add(c)
+            result.AddRange(AllControls(c))
+        Next
+        Return result
+    End Function
+
+    Friend Function PrivateField(ByVal obj As Object, ByVal name As String) As Object
+        Return obj.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(obj)
+    End Function
+
+End Module
