@@ -202,7 +202,7 @@ Public Class clsDocumentPreviewView
              bHasGroupSeperator, smReportType.specCover, False, "", False, False, False, False, _
              False, bShowClauseAmendments, False, "", False, False, bShowHeaderFooterOnSeparatorPage, True, _
              "", False, objStyleSheet.CashColumnCount, 0, False, _
-             objStyleSheet.CashColumnWidth / 1440 * 2.54, 0, 0, 0, 0, False, False, ExportType.ExportPDF, bShowRevisionHistory, _
+             objStyleSheet.CashColumnWidth / 1440 * 2.54, 0, 0, 0, 0, False, False, ExportType.PDF, bShowRevisionHistory, _
              0, False, False, Nothing)
 
             objPrintOptions.PreviewForPerspective = True
@@ -218,7 +218,7 @@ Public Class clsDocumentPreviewView
 
             'If the specifier Prelims then remove the "A" at the start of the group key
             'so that the test in arMainReport for printing a single worksection works
-            If objDocument.FileType = FileTypes.SpecifierPrelims Then
+            If objDocument.FileType = clsQUAVOVEXDocument.FileTypes.SpecifierPrelims Then
                 ' Only the last character is kept, so "A5" becomes "5". objItemDetails.GroupKey
                 ' was already set from the untrimmed key, so the trim affects only
                 ' m_strWorksectionId. An empty key throws here and is reported by the catch below.
@@ -273,7 +273,7 @@ Public Class clsDocumentPreviewView
              objStyleSheet.CashColumnCount, 0, False, objStyleSheet.CashColumnWidth / 1440 * 2.54, _
              0, 0, 0, 0, _
              False, False, _
-             ExportType.ExportPDF, False, _
+             ExportType.PDF, False, _
              0, False, False, Nothing)
 
             'call function to generate the report
@@ -341,7 +341,7 @@ Public Class clsDocumentPreviewView
              False, "", (Not bUseCustomTitlePage), False, False, _
              False, False, False, bUseCustomTitlePage, strCustomTitlePagePath, bShowHFonTitlePage, False, False, True, _
              "", False, objStyleSheet.CashColumnCount, 0, False, objStyleSheet.CashColumnWidth / 1440 * 2.54, _
-             0, 0, 0, 0, False, False, ExportType.ExportPDF, False, _
+             0, 0, 0, 0, False, False, ExportType.PDF, False, _
              0, False, False, Nothing)
 
             ' DisplayPageNumber uses this text as the page label, giving labels such as "Title

@@ -58,7 +58,7 @@ Option Explicit On
                 DisplaySchedulerDocumentSummary()
             Case clsQUAVOVEXDocument.FileTypes.SpecifierPrelims, clsQUAVOVEXDocument.FileTypes.SpecifierSpec, clsQUAVOVEXDocument.FileTypes.SpecifierStdPrelims, clsQUAVOVEXDocument.FileTypes.SpecifierStdSpec
                 DisplaySpecifierDocumentSummary()
-            Case clsQUAVOVEXDocument.FileTypes.AssistantQUAVOVEX
+            Case clsQUAVOVEXDocument.FileTypes.AssistantNBS
                 DisplayAssistantDocumentSummary()
             Case clsQUAVOVEXDocument.FileTypes.JobData
                 DisplayJobDataSummary()

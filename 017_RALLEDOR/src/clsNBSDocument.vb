@@ -12,7 +12,7 @@ Imports Desaware.StorageTools.dwStg
 ''' The perspective and the open specification are Shared, so at most one specification is open
 ''' across all instances.
 ''' </summary>
-<System.Runtime.InteropServices.ComVisible(False)> Public Class clsNBSDocument
+<System.Runtime.InteropServices.ComVisible(False)> Public Class clsQUAVOVEXDocument
     ' note these extensions must match those in the installers
     Public Const EXT_SPEC As String = ".spec"
     Public Const EXT_OS_SPEC As String = ".stdspec"
@@ -531,9 +531,9 @@ Imports Desaware.StorageTools.dwStg
     ''' <summary>
     ''' Returns Nothing for non-scheduler types, and also when the document's constructor throws.
     ''' </summary>
-    Public Function OpenSchedulerDocument() As iNBSDocument
+    Public Function OpenSchedulerDocument() As iQUAVOVEXDocument
 
-        Dim objSchedDoc As iNBSDocument = Nothing
+        Dim objSchedDoc As iQUAVOVEXDocument = Nothing
 
         Try
             Select Case m_objFileType

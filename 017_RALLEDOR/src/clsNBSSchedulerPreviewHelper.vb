@@ -12,19 +12,19 @@ Imports System.Runtime.InteropServices
 ''' the document and the node tag are set.
 ''' </summary>
 <ComVisible(False)> _
-Friend Class clsNBSSchedulerPreviewHelper
+Friend Class clsQUAVOVEXSchedulerPreviewHelper
 
 #Region "Private Variables"
 
-    Private m_objNBSDocument As clsNBSDocument
+    Private m_objNBSDocument As clsQUAVOVEXDocument
     Private m_objCurrentNodeTag As clsNodeTag
 
 #End Region
 
 #Region "Proprties"
 
-    Friend WriteOnly Property NBSDocument() As clsNBSDocument
-        Set(ByVal value As clsNBSDocument)
+    Friend WriteOnly Property NBSDocument() As clsQUAVOVEXDocument
+        Set(ByVal value As clsQUAVOVEXDocument)
             m_objNBSDocument = value
         End Set
     End Property
@@ -39,7 +39,7 @@ Friend Class clsNBSSchedulerPreviewHelper
 
 #Region "Public Methods"
 
-    Friend Sub New(ByVal objNBSDocument As clsNBSDocument, ByVal objNodeTag As clsNodeTag)
+    Friend Sub New(ByVal objNBSDocument As clsQUAVOVEXDocument, ByVal objNodeTag As clsNodeTag)
         m_objNBSDocument = objNBSDocument
         m_objCurrentNodeTag = objNodeTag
     End Sub
@@ -64,9 +64,9 @@ Friend Class clsNBSSchedulerPreviewHelper
         If m_objCurrentNodeTag Is Nothing OrElse m_objNBSDocument Is Nothing Then Return Nothing
 
         Select Case m_objNBSDocument.FileType
-            Case clsNBSDocument.FileTypes.SchedulerSchedule
+            Case clsQUAVOVEXDocument.FileTypes.SchedulerSchedule
                 Return GenerateSchedulerPreview()
-            Case clsNBSDocument.FileTypes.SchedulerPrelims
+            Case clsQUAVOVEXDocument.FileTypes.SchedulerPrelims
                 Return GenerateSchedulerPrelimsPreview()
         End Select
 
@@ -132,7 +132,7 @@ Friend Class clsNBSSchedulerPreviewHelper
         'Transforming xml documents
         Dim objTransform As XslCompiledTransform
         objTransform = New XslCompiledTransform
-        objTransform.Load(XmlReader.Create(New StringReader(My.Resources.NBSSched_XMLToHtml)))
+        objTransform.Load(XmlReader.Create(New StringReader(My.Resources.QUAVOVEXSched_XMLToHtml)))
 
         Dim memStreamXML As New MemoryStream()
         ' Encoding.Default is the system ANSI code page, so readers of this stream must decode
@@ -239,7 +239,7 @@ Friend Class clsNBSSchedulerPreviewHelper
         'Transforming xml documents
         Dim objTransform As XslCompiledTransform
         objTransform = New XslCompiledTransform
-        objTransform.Load(XmlReader.Create(New StringReader(My.Resources.NBSPrelim_XMLToHtml)))
+        objTransform.Load(XmlReader.Create(New StringReader(My.Resources.QUAVOVEXPrelim_XMLToHtml)))
 
         Dim memStreamXML As New MemoryStream()
         Dim strmWrtrXML As New StreamWriter(memStreamXML, System.Text.Encoding.Default)

@@ -24,7 +24,33 @@ Public Class clsNodeTag
         SchedSubHeading
         SchedConstruction
         SchedPrelimContract
-        NBSLink
+        QUAVOVEXLink
+    End Enum
+
+    ''' <summary>Indices of the tree view images (ilTreeview) that the summary view picks by status</summary>
+    <ComVisible(False)> _
+    Public Enum NodeImageIndices
+        expand_pink0 = 35
+        expand_pink125
+        expand_pink250
+        expand_pink375
+        expand_pink500
+        expand_pink625
+        expand_pink750
+        expand_pink875
+        expand_pink100
+        pink0 = 47
+        pink125
+        pink250
+        pink375
+        pink500
+        pink625
+        pink750
+        pink875
+        pink100
+        spectype_clauseNC = 57
+        spectype_clauseNCP
+        spectype_clauseNCP_NC
     End Enum
 
     Private m_objNodeType As NodeTypes
@@ -67,7 +93,7 @@ Public Class clsNodeTag
     ''' <param name="objXmlElement">The XmlElement to be parsed and stored as attributes to the node</param>
     ''' <param name="objAdditionalInfo">Additional info reference to an object</param>
     ''' <remarks>Create a new hashtable to hold the attributes</remarks>
-    Public Sub New(ByVal objNodeType As NodeTypes, ByVal objParentNodeTag As clsNodeTag, ByVal objXmlElement As XmlElement, ByVal objAdditionalInfo As Object)
+    Public Sub New(ByVal objNodeType As NodeTypes, Optional ByVal objParentNodeTag As clsNodeTag = Nothing, Optional ByVal objXmlElement As XmlElement = Nothing, Optional ByVal objAdditionalInfo As Object = Nothing)
 
         m_objNodeType = objNodeType
         m_objHashTable = New Hashtable

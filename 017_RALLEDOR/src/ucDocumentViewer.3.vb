@@ -63,7 +63,7 @@ Partial Public Class ucDocumentViewer
     ''' the list is written into that page.
     ''' </summary>
     Private Sub m_startUpManager_DocumentComplete() Handles m_startUpManager.DocumentComplete
-        m_objOnlineUpdates = New clsNBSOnlineUpdates(True, "PrisaNex", "")
+        m_objOnlineUpdates = New clsQUAVOVEXOnlineUpdates(True, "PrisaNex", "")
         m_startUpManager.PopulateMRUList(m_MRU.MRUList)
     End Sub
 
@@ -94,14 +94,14 @@ Partial Public Class ucDocumentViewer
         Dim strFile As String = GetProductExePath(m_objDocument.Product)
         If strFile <> "" Then
             Select Case m_objDocument.Product
-                Case clsNBSDocument.ProductTypes.Building, clsNBSDocument.ProductTypes.EngineeringServices, _
-                     clsNBSDocument.ProductTypes.Landscape
+                Case clsQUAVOVEXDocument.ProductTypes.Building, clsQUAVOVEXDocument.ProductTypes.EngineeringServices, _
+                     clsQUAVOVEXDocument.ProductTypes.Landscape
                     ' The file name is wrapped in double quotes so a path with spaces reaches the
                     ' application as one argument after the \os switch.
                     LaunchExternalApp(strFile, "\os " & Chr(34) & m_objDocument.FileName & Chr(34), False)
-                Case clsNBSDocument.ProductTypes.Scheduler, clsNBSDocument.ProductTypes.SchedulerPrelims
+                Case clsQUAVOVEXDocument.ProductTypes.Scheduler, clsQUAVOVEXDocument.ProductTypes.SchedulerPrelims
                     LaunchExternalApp(strFile, Chr(34) & m_objDocument.FileName & Chr(34), False)
-                Case clsNBSDocument.ProductTypes.CA
+                Case clsQUAVOVEXDocument.ProductTypes.CA
                     Dim strProjectID As String = ""
                     Dim xmlSummary As XmlDocument = m_objDocument.GetSummaryXml
                     If xmlSummary IsNot Nothing Then
@@ -134,7 +134,7 @@ Partial Public Class ucDocumentViewer
 
         ' use this to display preview of document
         ' create a new NBS Document object, this will test if file passed is nbs document
-        m_objDocument = New clsNBSDocument(strFilename)
+        m_objDocument = New clsQUAVOVEXDocument(strFilename)
 
         ' Every open-in button is disabled first so that only the one matching this document's
         ' product is enabled below.
@@ -157,7 +157,7 @@ Partial Public Class ucDocumentViewer
         AddItemToMRU(strFilename)
 
         Select Case m_objDocument.Product
-            Case clsNBSDocument.ProductTypes.Building
+            Case clsQUAVOVEXDocument.ProductTypes.Building
                 tscToolStripContainer.ContentPanel.Padding = New Padding(3)
                 tsbOpenInBuilding.Enabled = True
                 tssArSeparator1.Visible = True
@@ -165,16 +165,16 @@ Partial Public Class ucDocumentViewer
                 tsbArZoomOut.Visible = True
                 tsbArZoom.Visible = True
                 Select Case m_objDocument.FileType
-                    Case clsNBSDocument.FileTypes.SpecifierPrelims
+                    Case clsQUAVOVEXDocument.FileTypes.SpecifierPrelims
                         imgDocTypeImage = My.Resources.panelleft_prlm
-                    Case clsNBSDocument.FileTypes.SpecifierSpec
+                    Case clsQUAVOVEXDocument.FileTypes.SpecifierSpec
                         imgDocTypeImage = My.Resources.panelleft_spec
-                    Case clsNBSDocument.FileTypes.SpecifierStdPrelims
+                    Case clsQUAVOVEXDocument.FileTypes.SpecifierStdPrelims
                         imgDocTypeImage = My.Resources.panelleft_stdprlm
-                    Case clsNBSDocument.FileTypes.SpecifierStdSpec
+                    Case clsQUAVOVEXDocument.FileTypes.SpecifierStdSpec
                         imgDocTypeImage = My.Resources.panelleft_stdspec
                 End Select
-            Case clsNBSDocument.ProductTypes.EngineeringServices
+            Case clsQUAVOVEXDocument.ProductTypes.EngineeringServices
                 tscToolStripContainer.ContentPanel.Padding = New Padding(3)
                 tsbOpenInEngineering.Enabled = True
                 tssArSeparator1.Visible = True
@@ -183,16 +183,16 @@ Partial Public Class ucDocumentViewer
                 tsbArZoom.Visible = True
 
                 Select Case m_objDocument.FileType
-                    Case clsNBSDocument.FileTypes.SpecifierPrelims
+                    Case clsQUAVOVEXDocument.FileTypes.SpecifierPrelims
                         imgDocTypeImage = My.Resources.panelleft_prlm_es
-                    Case clsNBSDocument.FileTypes.SpecifierSpec
+                    Case clsQUAVOVEXDocument.FileTypes.SpecifierSpec
                         imgDocTypeImage = My.Resources.panelleft_spec_es
-                    Case clsNBSDocument.FileTypes.SpecifierStdPrelims
+                    Case clsQUAVOVEXDocument.FileTypes.SpecifierStdPrelims
                         imgDocTypeImage = My.Resources.panelleft_stdprlm_es
-                    Case clsNBSDocument.FileTypes.SpecifierStdSpec
+                    Case clsQUAVOVEXDocument.FileTypes.SpecifierStdSpec
                         imgDocTypeImage = My.Resources.panelleft_stdspec_es
                 End Select
-            Case clsNBSDocument.ProductTypes.Landscape
+            Case clsQUAVOVEXDocument.ProductTypes.Landscape
                 tscToolStripContainer.ContentPanel.Padding = New Padding(3)
                 tsbOpenInLandscape.Enabled = True
                 tssArSeparator1.Visible = True
@@ -201,16 +201,16 @@ Partial Public Class ucDocumentViewer
                 tsbArZoom.Visible = True
 
                 Select Case m_objDocument.FileType
-                    Case clsNBSDocument.FileTypes.SpecifierPrelims
+                    Case clsQUAVOVEXDocument.FileTypes.SpecifierPrelims
                         imgDocTypeImage = My.Resources.panelleft_prlm_land
-                    Case clsNBSDocument.FileTypes.SpecifierSpec
+                    Case clsQUAVOVEXDocument.FileTypes.SpecifierSpec
                         imgDocTypeImage = My.Resources.panelleft_spec_land
-                    Case clsNBSDocument.FileTypes.SpecifierStdPrelims
+                    Case clsQUAVOVEXDocument.FileTypes.SpecifierStdPrelims
                         imgDocTypeImage = My.Resources.panelleft_stdprlm_land
-                    Case clsNBSDocument.FileTypes.SpecifierStdSpec
+                    Case clsQUAVOVEXDocument.FileTypes.SpecifierStdSpec
                         imgDocTypeImage = My.Resources.panelleft_stdspec_land
                 End Select
-            Case clsNBSDocument.ProductTypes.Scheduler
+            Case clsQUAVOVEXDocument.ProductTypes.Scheduler
                 tscToolStripContainer.ContentPanel.Padding = New Padding(3)
                 ' The tooltip comes from the button's Tag, which must hold a format string with a
                 ' {0} placeholder for the product name.
@@ -226,7 +226,7 @@ Partial Public Class ucDocumentViewer
                 ' types can only be shown as a tree and the list button is disabled next.
                 tsbDocSummaryTreeView_Click(Me, Nothing)
                 tsbDocSummaryListView.Enabled = False
-            Case clsNBSDocument.ProductTypes.SchedulerPrelims
+            Case clsQUAVOVEXDocument.ProductTypes.SchedulerPrelims
                 tscToolStripContainer.ContentPanel.Padding = New Padding(3)
                 tsbOpenInScheduler.ToolTipText = String.Format(tsbOpenInScheduler.Tag, "NBS Scheduler Preliminaries")
                 tsbOpenInScheduler.Enabled = True
@@ -240,14 +240,14 @@ Partial Public Class ucDocumentViewer
                 tsbDocSummaryListView.Enabled = False
             ' No open-in button is enabled for this product, and the content padding is left as it
             ' was.
-            Case clsNBSDocument.ProductTypes.Assistant
+            Case clsQUAVOVEXDocument.ProductTypes.Assistant
                 tssArSeparator1.Visible = False
                 tsbArZoomIn.Visible = False
                 tsbArZoomOut.Visible = False
                 tsbArZoom.Visible = False
                 tsbDocSummaryTreeView_Click(Me, Nothing)
                 tsbDocSummaryListView.Enabled = False
-            Case clsNBSDocument.ProductTypes.CA
+            Case clsQUAVOVEXDocument.ProductTypes.CA
                 tscToolStripContainer.ContentPanel.Padding = New Padding(3)
                 tssArSeparator1.Visible = False
                 tsbArZoomIn.Visible = False
@@ -255,14 +255,14 @@ Partial Public Class ucDocumentViewer
                 tsbArZoom.Visible = False
                 ' Only JobData gets an open button and a type image. Any other CA file keeps the
                 ' no-document image and is still previewed with no way to open it.
-                If m_objDocument.FileType = clsNBSDocument.FileTypes.JobData Then
+                If m_objDocument.FileType = clsQUAVOVEXDocument.FileTypes.JobData Then
                     tsbOpenInCA.ToolTipText = String.Format(tsbOpenInCA.Tag, "NBS Contract Administrator")
                     tsbOpenInCA.Enabled = True
                     imgDocTypeImage = My.Resources.panelleft_unknowndoc
                     tsbDocSummaryTreeView_Click(Me, Nothing)
                     tsbDocSummaryListView.Enabled = False
                 End If
-            Case clsNBSDocument.ProductTypes.CostTracking
+            Case clsQUAVOVEXDocument.ProductTypes.CostTracking
                 Try
                     ' If the key is missing, the path stays empty and Process.Start throws. The
                     ' Catch swallows that and any other launch failure, and the document is closed
@@ -280,10 +280,10 @@ Partial Public Class ucDocumentViewer
                 ' here, so the viewer closes straight after the launch attempt.
                 mnuFileClose.PerformClick()
                 Exit Sub
-            Case clsNBSDocument.ProductTypes.RecognisedOther
+            Case clsQUAVOVEXDocument.ProductTypes.RecognisedOther
                 ' Do nowt - document is other recognised document
                 m_objDocumentPreviewView.ResetPreviewView(True)
-                If m_objDocument.FileType = clsNBSDocument.FileTypes.ZIP Then
+                If m_objDocument.FileType = clsQUAVOVEXDocument.FileTypes.ZIP Then
                     ''handles only zip
                     'do not test if in archive - instead display zip's contents
                     tscToolStripContainer.ContentPanel.Padding = New Padding(0)

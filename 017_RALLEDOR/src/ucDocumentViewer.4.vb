@@ -11,7 +11,7 @@ Partial Public Class ucDocumentViewer
     ''' Publishes the open document
     ''' </summary>
     Public Sub PublishDocument()
-        Dim frmOptions As frmPrintOptions
+        Dim frmOptions As BrabeRel.frmPrintOptions
         Dim bAlwaysOnTop As Boolean
         Dim objPublish As BrasaRa.PublishManager
         Dim objQUAVOVEXDocument As SchedData.iQUAVOVEXDocument
@@ -74,7 +74,7 @@ Partial Public Class ucDocumentViewer
                         ' Set the document type flag.
                         If m_objDocument.FileType = clsQUAVOVEXDocument.FileTypes.SchedulerSchedule Then
 
-                            udtDocumentType = BrasaRa.modConsts.PrintDocumentType.Schedule
+                            udtDocumentType = BrasaRa.modConsts.PrintDocumentType.ScheduleOfWork
 
                         ElseIf m_objDocument.FileType = clsQUAVOVEXDocument.FileTypes.SchedulerPrelims Then
 
@@ -109,7 +109,7 @@ Partial Public Class ucDocumentViewer
                                         udtDocumentSubType = GetSchedType(m_objDocument.FileName)
 
                                         Select Case udtDocumentSubType
-                                            Case modGlobals.SchedFileTypes.Schedule
+                                            Case modGlobals.SchedFileTypes.Scheduler
                                                 strDocumentType = "schedule of work"
                                             Case modGlobals.SchedFileTypes.Preliminaries
                                                 strDocumentType = "contract preliminaries"

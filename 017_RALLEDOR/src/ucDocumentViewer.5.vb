@@ -50,12 +50,12 @@ Partial Public Class ucDocumentViewer
         Try
 
 
-            ' The range relies on the enum order. Every file type whose value lies from CST
-            ' through ZipArchive opens the specification, and any other type does nothing and
-            ' reports success.
+            ' The range relies on the enum order. Every specifier file type (SpecifierSpec
+            ' through SpecifierStdPrelims) opens the specification, and any other type does
+            ' nothing and reports success.
             Select Case m_objDocument.FileType
 
-                Case clsQUAVOVEXDocument.FileTypes.CST To clsQUAVOVEXDocument.FileTypes.ZipArchive
+                Case clsQUAVOVEXDocument.FileTypes.SpecifierSpec To clsQUAVOVEXDocument.FileTypes.SpecifierStdPrelims
 
                     m_objDocument.OpenSpecification()
 
