@@ -69,7 +69,7 @@ Public Class BaseRepository(Of T As Class)
         Return retObj
     End Function
 
-    Public Overridable Function GetAll(predicate As Func(Of T, Boolean)) As List(Of T) Implements IRepository(Of T).GetAll
+    Public Overridable Function GetAll(Optional predicate As Func(Of T, Boolean) = Nothing) As List(Of T) Implements IRepository(Of T).GetAll
         Dim retList As New List(Of T)
 
         Try

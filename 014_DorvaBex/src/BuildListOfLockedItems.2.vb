@@ -19,7 +19,7 @@ Partial Public Class BuildListOfLockedItems
         For Each checkedOutItem In checkedOutItems
             Dim listItem = GetDefaultListItem(checkedOutItem)
 
-            For Each configuration In Me.configurations
+            For Each configuration As ConfigurationFunction In Me.configurations
                 ' Rules run in insertion order and edit listItem in place. The first rule that
                 ' returns True stops the rest, so later rules never see that item.
                 If configuration.Invoke(checkedOutItem, listItem) Then

@@ -163,7 +163,7 @@ Public Class ClassificationItemRepository
     ''' Items come from the base query, then each is marked as belonging to this specification
     ''' and persisted.
     ''' </summary>
-    Public Overrides Function GetAll(ByVal predicate As System.Func(Of ClassificationItem, Boolean)) As System.Collections.Generic.List(Of ClassificationItem)
+    Public Overrides Function GetAll(Optional ByVal predicate As System.Func(Of ClassificationItem, Boolean) = Nothing) As System.Collections.Generic.List(Of ClassificationItem)
 
         Dim result As List(Of ClassificationItem) = MyBase.GetAll(predicate)
         For Each clsClassificationItem As ClassificationItem In result

@@ -12,7 +12,7 @@ Public Class DrawingAndDocumentLinkInfoRepository
     ''' <summary>
     ''' Loads every row and filters in memory. If predicate is Nothing, all rows are returned.
     ''' </summary>
-    Public Function GetAll(predicate As Func(Of DrawingAndDocumentLinkInfo, Boolean)) As List(Of DrawingAndDocumentLinkInfo)
+    Public Function GetAll(Optional predicate As Func(Of DrawingAndDocumentLinkInfo, Boolean) = Nothing) As List(Of DrawingAndDocumentLinkInfo)
         Dim listTemp As New List(Of DrawingAndDocumentLinkInfo)
         Try
             Dim objQry As QueryObject = m_objQueryFactory.GetSqlFor_SelectAll()

@@ -14,7 +14,7 @@ Public Class DrawingAndDocumentRepository
     ''' Reads the whole table and then applies the predicate in memory. A Nothing predicate means no
     ''' filtering.
     ''' </summary>
-    Public Function GetAll(predicate As Func(Of DrawingAndDocument, Boolean)) As List(Of DrawingAndDocument)
+    Public Function GetAll(Optional predicate As Func(Of DrawingAndDocument, Boolean) = Nothing) As List(Of DrawingAndDocument)
         Dim listTemp As New List(Of DrawingAndDocument)
         Try
             Dim objQry As QueryObject = m_objQueryFactory.GetSqlFor_SelectAll()

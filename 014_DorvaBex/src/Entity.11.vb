@@ -6,6 +6,19 @@ Public Enum enumSystemType
     SuperSystem = 1
 End Enum
 
+''' <summary>
+''' The office master clause a clause is based on.
+''' </summary>
+Public Class OfficeMasterLinkInfo
+
+    Public Sub New(ByVal objOfficeMasterID As Guid)
+        Me.OfficeMasterID = objOfficeMasterID
+    End Sub
+
+    Public ReadOnly Property OfficeMasterID As Guid
+
+End Class
+
 Partial Public MustInherit Class Entity
 
     ''' <summary>
@@ -135,11 +148,11 @@ Partial Public MustInherit Class Entity
     End Property
 
     ''' <summary>
-    ''' This clause when it is based on an office master clause (OfficeMasterID set), else Nothing.
+    ''' The office master clause this clause is based on (OfficeMasterID set), else Nothing.
     ''' </summary>
-    Public ReadOnly Property OfficeMasterLink As Entity
+    Public ReadOnly Property OfficeMasterLink As OfficeMasterLinkInfo
         Get
-            Return If(Me.OfficeMasterID.HasValue, Me, Nothing)
+            Return If(Me.OfficeMasterID.HasValue, New OfficeMasterLinkInfo(Me.OfficeMasterID.Value), Nothing)
         End Get
     End Property
 

@@ -342,7 +342,7 @@ Partial Public MustInherit Class Entity
                                     Function(k, kl) New With {.Keyword = k, .KeywordLink = kl}).Join(ParentSpec.CacheAccessor.Read(Of Entity),
                                     Function(kLink) kLink.KeywordLink.Entity.ParentEntityID,
                                     Function(en) en.EntityID,
-                                    Function(kl, en) New With {.KeywordLink = kl, .Entity = en}).Where(Function(e) CType(e.KeywordLink.Keyword.EntityMatchesParent(parentEntityId), Boolean)).Select(Function(e) (e.Entity)).ToList()
+                                    Function(kl, en) New With {.KeywordLink = kl, .Entity = en}).Where(Function(e) CType(e.KeywordLink.Keyword.Keyword.EntityMatchesParent(parentEntityId), Boolean)).Select(Function(e) (e.Entity)).ToList()
 
         Return childEntities.Select(Function(e) e.EntityID).ToList()
 

@@ -209,7 +209,7 @@ Partial Public MustInherit Class Entity
     ''' </summary>
     ''' <param name="objEditorIDs">The list of editors that are doing the action.</param>
     ''' <param name="isStructural">Specify if this action is a structural save.</param>
-    Public Sub Remove(ByVal objEditorIDs As List(Of Guid), ByVal isStructural As Boolean)
+    Public Overloads Sub Remove(ByVal objEditorIDs As List(Of Guid), ByVal isStructural As Boolean)
         '1. Remove all the links of type entity to source, keyword, schedule, space, source document and classification item.
         '2. Remove entity.
 

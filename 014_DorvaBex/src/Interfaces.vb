@@ -3,7 +3,7 @@
 ''' </summary>
 Public Interface IRepository(Of T)
     Function [Get](ByVal item As T) As T
-    Function GetAll(ByVal predicate As Func(Of T, Boolean)) As List(Of T)
+    Function GetAll(Optional ByVal predicate As Func(Of T, Boolean) = Nothing) As List(Of T)
     Sub Add(ByVal item As T, ByVal trans As IDbTransaction, Optional ByVal existingCmd As IDbCommand = Nothing)
     Sub Update(ByVal item As T, ByVal trans As IDbTransaction, Optional ByVal cmd As IDbCommand = Nothing)
     Sub Delete(ByVal item As T, ByVal trans As IDbTransaction, Optional ByVal cmd As IDbCommand = Nothing)

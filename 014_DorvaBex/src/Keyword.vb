@@ -2140,7 +2140,7 @@ Partial Public Class Keyword
             ' Counts only unconfirmed, unparked actions for this keyword that do not belong to
             ' the polling run still in progress.
             Return (From va As ValidateAction In Me.ParentSpec.CacheAccessor.Read(Of ValidateAction)
-                    Where va.ActionStatus = ValidateActionStatus.Unconfirmed AndAlso _
+                    Where va.ActionStatus = ValidateAction.ValidateActionStatus.Unconfirmed AndAlso _
                          va.IsParked = False AndAlso va.ItemID = Me.KeywordID AndAlso
                          (va.ValidateGuidanceLink.ValidatePollingID <> incompleteValidatePollingID)).Any
         Catch ex As Exception

@@ -244,7 +244,7 @@ Partial Public Class Specification
                     Keyword.Parent.Omit = False AndAlso
                     (InStr(LCase(Keyword.Parent.Tag), LCase(searchTerm)) > 0 OrElse
                     (Keyword.KeywordValue IsNot Nothing AndAlso InStr(LCase(Keyword.KeywordValue), LCase(searchTerm)) > 0) OrElse
-                    InStr(LCase(Keyword.KeywordID), LCase(searchTerm)) > 0))) Select Keyword).ToArray()
+                    InStr(LCase(Keyword.KeywordID.ToString()), LCase(searchTerm)) > 0))) Select Keyword).ToArray()
     End Function
 
     ''' <summary>
@@ -497,7 +497,7 @@ Partial Public Class Specification
         Dim strLoggedInUser As String
         ' Clearing before priming forces guidance to be read again on every call. The result
         ' is then limited to the logged-in user.
-        Me.CacheAccessor.ClearCache(Of UserGuidance)(Nothing)
+        Me.CacheAccessor.ClearCache(Of UserGuidance)()
         Me.CacheAccessor.PrimeCacheForUserGuidance()
         strLoggedInUser = UserUtility.LoggedInUserID
 

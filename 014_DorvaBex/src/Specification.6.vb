@@ -64,6 +64,9 @@ Partial Public Class Specification
         Full = 2
         Compliance = 3
         FM = 4
+        Generation = Performance
+        Rationalization = Full
+        Developing = Performance
     End Enum
 
 #End Region

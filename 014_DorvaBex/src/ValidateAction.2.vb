@@ -205,14 +205,15 @@ End Class
 Partial Public Class ValidateGuidance
 
     ''' <summary>
-    ''' Flags set by the clause code; they follow the ValidateUtil.ActionType values in the same column.
+    ''' Flags set by the clause code (6 and 26 are the renumbering flags the technical-change report
+    ''' looks for); the ValidateUtil.ActionType values share the column from 100 up.
     ''' </summary>
     Public Enum enumValidateFlagType
-        TitleChanged = 100
-        NumberChanged = 101
-        ClassificationChanged = 102
-        ClauseRestructured = 103
-        ClauseAdded = 104
+        TitleChanged = 1
+        ClassificationChanged = 2
+        ClauseAdded = 3
+        NumberChanged = 6
+        ClauseRestructured = 26
     End Enum
 
     Public Enum enumValidateTechnicalChangeType

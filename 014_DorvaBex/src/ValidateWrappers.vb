@@ -8,6 +8,18 @@ Public Class ValidateResultWrapper
         OfficeMaster = 1
     End Enum
 
+    ' The guidance about one source item (a vendor or office master clause, keyword or
+    ' classification item), as polling brings it.
+    Public Property SourceItemID As Guid
+    Public Property Source As SourceType
+    Public Property ValidateFlagType As Integer
+    Public Property TechnicalChangeType As Integer
+    Public Property Title As String
+    Public Property GuidanceXML As String
+    Public Property AuthorID As String
+    Public Property EditorID As String
+    Public Property LastModifiedDate As DateTime?
+
 End Class
 
 ''' <summary>
@@ -32,12 +44,12 @@ Public Class ValidateItemWrapper
     Public Property OfficeMasterItemID As Guid
     Public Property ParentSystemOrPrelimID As Guid
     Public Property ParentSystemOrPrelimNotation As String
-    Public Property ParentEntityID As Guid
+    Public Property ParentEntityID As Guid?
     Public Property ItemType As ItemWrapperType
     Public Property ItemSourceType As SourceType
     Public Property LastValidatedDate As DateTime
-    Public Property IsParked As Boolean
-    Public Property IsExcluded As Boolean
+    Public Property IsParked As Boolean?
+    Public Property IsExcluded As Boolean?
 
 End Class
 
@@ -74,7 +86,7 @@ End Class
 Public Class ValidateUtil
 
     Public Enum ActionType
-        BY_ENTITIES_ENTITY_UPDATE
+        BY_ENTITIES_ENTITY_UPDATE = 100
         BY_ENTITIES_KEYWORD_UPDATE
         BY_NONE_ENTITY_MOVE_ADD
         BY_NONE_ENTITY_MOVE_REMOVE

@@ -430,4 +430,4 @@ CREATE TABLE "ValidateAction" (
     "IsParked" BIT
 );
 
-INSERT INTO "Document" ("ID", "DatabaseVersion", "Stage") VALUES (1, '1.5', 0);
+INSERT INTO "Document" ("ID", "DatabaseVersion", "Stage") VALUES (1, '1.5', 1);
