@@ -410,6 +410,8 @@ Module modGlobals
         Dim strKey As String
         strKey = "HKEY_CURRENT_USER\" & Registry_Root & "\"
         strKey = strKey & sKeyName
+        ' A string value is stored as its text (Mono's registry refuses a number as REG_SZ).
+        If lValueType = REG_SZ Then vValueSetting = CStr(vValueSetting)
         If lValueType = REG_SZ Or lValueType = REG_DWORD Then _
             My.Computer.Registry.SetValue(strKey, sValueName, vValueSetting, CType(lValueType, Microsoft.Win32.RegistryValueKind))
     End Sub

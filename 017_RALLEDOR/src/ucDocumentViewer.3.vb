@@ -56,6 +56,9 @@ Partial Public Class ucDocumentViewer
         ' Init starts loading the start page; DocumentComplete later fills in the recent files.
         m_startUpManager = New StartUpManager(wbStartupPage)
         m_startUpManager.Init()
+
+        AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf UnhandledExceptionHandler
+        AddHandler Application.ThreadException, AddressOf ThreadExceptionHandler
     End Sub
 
     ''' <summary>

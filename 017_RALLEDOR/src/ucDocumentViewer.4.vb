@@ -183,10 +183,10 @@ Partial Public Class ucDocumentViewer
 
     End Sub
     ''' <summary>
-    ''' Creates a new document
+    ''' Starts afresh with no document: the open document is closed and the start page shown
     ''' </summary>
     Public Sub NewDocument()
-        MessageBox.Show("NewDocument(): Not implemented")
+        mnuFileClose_Click(Me, EventArgs.Empty)
     End Sub
     ''' <summary>
     ''' Displays online help
