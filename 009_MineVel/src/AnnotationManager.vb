@@ -28,7 +28,7 @@ Public Class AnnotationManager
         ' Annotation is read only after the dialog ends.
         Dim objFrm As New frmAnnotationPicker
         objFrm.SpecificationPath = filePath
-        objFrm.acNbsMain.InitForShowOnceApp(ucAnnotationControl.ViewTab.Annotations, Nothing)
+        objFrm.acQuavovexMain.InitForShowOnceApp(ucAnnotationControl.ViewTab.Annotations, Nothing)
         objFrm.ShowDialog()
         Return objFrm.Annotation()
 
@@ -45,7 +45,7 @@ Public Class AnnotationManager
         objFrm.SpecificationPath = filePath
         ' The supplied annotation is passed to the control to pre-fill the dialog. The other
         ' overload passes Nothing.
-        objFrm.acNbsMain.InitForShowOnceApp(ucAnnotationControl.ViewTab.Annotations, objAnn)
+        objFrm.acQuavovexMain.InitForShowOnceApp(ucAnnotationControl.ViewTab.Annotations, objAnn)
         objFrm.ShowDialog()
         Return objFrm.Annotation()
 
@@ -129,7 +129,7 @@ Public Class AnnotationManager
 
         ' The ViewTab value is the only difference between the Guidance, Manufacturers' Info
         ' and annotation dialogs.
-        objFrm.acNbsMain.InitForShowOnceApp(ucAnnotationControl.ViewTab.Guidance, Nothing)
+        objFrm.acQuavovexMain.InitForShowOnceApp(ucAnnotationControl.ViewTab.Guidance, Nothing)
         objFrm.ShowDialog()
 
     End Sub
@@ -141,7 +141,7 @@ Public Class AnnotationManager
         Dim objFrm As New frmAnnotationPicker
         objFrm.SpecificationPath = filepath
 
-        objFrm.acNbsMain.InitForShowOnceApp(ucAnnotationControl.ViewTab.Guidance, objAnn)
+        objFrm.acQuavovexMain.InitForShowOnceApp(ucAnnotationControl.ViewTab.Guidance, objAnn)
         objFrm.ShowDialog()
     End Sub
 
@@ -152,7 +152,7 @@ Public Class AnnotationManager
         Dim objFrm As New frmAnnotationPicker
         objFrm.SpecificationPath = filepath
 
-        objFrm.acNbsMain.InitForShowOnceApp(ucAnnotationControl.ViewTab.ManufacturersInfo, Nothing)
+        objFrm.acQuavovexMain.InitForShowOnceApp(ucAnnotationControl.ViewTab.ManufacturersInfo, Nothing)
         objFrm.ShowDialog()
 
     End Sub
@@ -163,7 +163,7 @@ Public Class AnnotationManager
     Public Sub ShowManufacturersInfo(ByVal filepath As String, ByVal objAnn As MineVel.Annotation)
         Dim objFrm As New frmAnnotationPicker
         objFrm.SpecificationPath = filepath
-        objFrm.acNbsMain.InitForShowOnceApp(ucAnnotationControl.ViewTab.ManufacturersInfo, objAnn)
+        objFrm.acQuavovexMain.InitForShowOnceApp(ucAnnotationControl.ViewTab.ManufacturersInfo, objAnn)
         objFrm.ShowDialog()
 
     End Sub
@@ -197,7 +197,7 @@ Public Class AnnotationManager
         ' The document type is decided from the file name alone, and it selects both the
         ' reader class and the attribute used for matching.
         Dim eType As modAnnot.FileTypes = modAnnot.GetDocType(strFileName)
-        Dim objDoc As iNBSDoc
+        Dim objDoc As iQUAVOVEXDoc
         Dim blnIsCreateFile As Boolean = False
         Dim blnIsSchedFile As Boolean = False
         Select Case eType
@@ -212,7 +212,7 @@ Public Class AnnotationManager
                 If Not objDoc.OpenDoc() Then
                     Return
                 End If
-            Case modAnnot.FileTypes.NBSCreate
+            Case modAnnot.FileTypes.QUAVOVEXCreate
                 objDoc = New clsCreateDoc(strFileName)
                 Dim blnOpened As Boolean = objDoc.OpenDoc()
                 blnIsCreateFile = True

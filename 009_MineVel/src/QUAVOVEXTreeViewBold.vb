@@ -140,7 +140,7 @@ Partial Friend Class QUAVOVEXTreeViewBold
     ''' Only folder icons change. SelectedImageIndex follows so that a selected node shows the same
     ''' icon.
     ''' </summary>
-    Private Sub QUAVOVEXTreeView_AfterCollapse(sender As Object, e As TreeViewEventArgs)
+    Private Sub QUAVOVEXTreeView_AfterCollapse(sender As Object, e As TreeViewEventArgs) Handles Me.AfterCollapse
         If e.Node.ImageIndex = ImageTypeTreeView.OpenFolder Then
             e.Node.ImageIndex = ImageTypeTreeView.ClosedFolder
             e.Node.SelectedImageIndex = e.Node.ImageIndex
@@ -150,7 +150,7 @@ Partial Friend Class QUAVOVEXTreeViewBold
         End If
     End Sub
 
-    Private Sub QUAVOVEXTreeView_AfterExpand(sender As Object, e As TreeViewEventArgs)
+    Private Sub QUAVOVEXTreeView_AfterExpand(sender As Object, e As TreeViewEventArgs) Handles Me.AfterExpand
         If e.Node.ImageIndex = ImageTypeTreeView.ClosedFolder Then
             e.Node.ImageIndex = ImageTypeTreeView.OpenFolder
             e.Node.SelectedImageIndex = e.Node.ImageIndex

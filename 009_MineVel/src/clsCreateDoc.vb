@@ -33,6 +33,12 @@ Friend Class clsCreateDoc : Implements iQUAVOVEXDoc
     End Get
   End Property
 
+  Public ReadOnly Property QuavovexPerspectiveWorkspace() As Object Implements iQUAVOVEXDoc.QuavovexPerspectiveWorkspace
+    Get
+      Return Nothing
+    End Get
+  End Property
+
   Public Function GetGuidancePath(ByVal objNode As TreeNode) As String Implements iQUAVOVEXDoc.GetGuidancePath
     Dim strPath As String
 

@@ -14,15 +14,21 @@ Friend Class clsSchedDoc
 
 #Region "Events"
 
-    Friend Event progressBarUpdate(ByVal sStep As String) Implements iQUAVOVEXDoc.progressBarUpdate
+    Friend Event progressBarUpdate(ByVal intValue As Integer, ByVal intMax As Integer) Implements iQUAVOVEXDoc.progressBarUpdate
 
 #End Region
 
 #Region "Class Properties"
 
-    Public ReadOnly Property FileName() As String
+    Public ReadOnly Property FileName() As String Implements iQUAVOVEXDoc.FileName
         Get
             Return m_strFileName
+        End Get
+    End Property
+
+    Public ReadOnly Property QuavovexPerspectiveWorkspace() As Object Implements iQUAVOVEXDoc.QuavovexPerspectiveWorkspace
+        Get
+            Return Nothing
         End Get
     End Property
 

@@ -24,8 +24,8 @@ Friend Class clsSpecDoc
     Friend Sub New(ByVal strFileName As String)
         m_strFileName = strFileName
 
-        m_strDinFileName = String.Format("{0}\docinfo\{1}.tan", System.IO.Path.GetDirectoryName(m_strFileName), _
-                                         System.IO.Path.GetFileName(m_strFileName.Replace(".", "-")))
+        m_strDinFileName = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(m_strFileName), "docinfo", _
+                                         System.IO.Path.GetFileName(m_strFileName.Replace(".", "-")) & ".tan")
       
 
         m_objPerspective = Nothing
@@ -285,7 +285,7 @@ Friend Class clsSpecDoc
                         d = Convert.ToDouble(objNode.GetAttribute("fractcomplete"))
                         'turn into int
                         If objNode.GetAttribute("signedoff") = "1" Then
-                            Return CType(Convert.ToInt32(ImageIndexes.SmExclude), ImageIndexes) 'needs signed-off pie chart
+                            Return CType(Convert.ToInt32(ImageIndexes.SignedOffSmall), ImageIndexes) 'needs signed-off pie chart
                         Else
                             'gives us a range from 0 to 8, a not quite complete value stays below the full pie
                             f = CInt(d * 8)
@@ -345,7 +345,7 @@ Friend Class clsSpecDoc
         Me.disposedValue = True
     End Sub
 
-    Public Sub Dispose()
+    Public Sub Dispose() Implements IDisposable.Dispose
         Dispose(True)
         GC.SuppressFinalize(Me)
     End Sub
@@ -846,7 +846,7 @@ Friend Class clsSpecDoc
         End Try
     End Function
 
-    Public ReadOnly Property FileName() As String
+    Public ReadOnly Property FileName() As String Implements iQUAVOVEXDoc.FileName
         Get
             Return m_strFileName
         End Get

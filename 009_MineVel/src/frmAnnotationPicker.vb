@@ -1,7 +1,7 @@
 Partial Friend Class frmAnnotationPicker
 
     Private m_strSpecificationPath As String
-    Private m_objSelectedAnnotation As Specification.Annotation
+    Private m_objSelectedAnnotation As Annotation
 
     Private m_bSupressCloseResultFile As Boolean = False
     Private m_strClosingError As String = ""
@@ -42,14 +42,14 @@ Partial Friend Class frmAnnotationPicker
     ''' only after being shown through the .show method
     ''' contains the Annotation object selected
     ''' </summary>
-    Friend ReadOnly Property Annotation() As Specification.Annotation
+    Friend ReadOnly Property Annotation() As Annotation
         Get
             ' Stays Nothing unless an annotation is picked before the form closes.
             Return m_objSelectedAnnotation
         End Get
     End Property
 
-    Private Sub acQuavovexMain_AnnotationSelected(objAnn As Specification.Annotation) Handles acQuavovexMain.AnnotationSelected
+    Private Sub acQuavovexMain_AnnotationSelected(objAnn As Annotation) Handles acQuavovexMain.AnnotationSelected
         ' A Nothing selection is ignored and the form stays open.
         If objAnn IsNot Nothing Then
             ' Stored before Close so that Annotation can still be read after the form has closed.

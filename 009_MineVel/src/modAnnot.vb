@@ -707,6 +707,8 @@ Module modAnnot
         ' without error.
         If lValueType = REG_SZ Or lValueType = REG_DWORD Then
 
+            ' A number stored as REG_SZ is written as its text, as the Windows registry does.
+            If lValueType = REG_SZ Then vValueSetting = CStr(vValueSetting)
             My.Computer.Registry.SetValue(sCompositeKeyName, sValueName, vValueSetting, CType(lValueType, RegistryValueKind))
 
         End If

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Xml
 Imports System.Xml.Xsl
-Imports SpecData2 = DorvaBex
+
 Imports SchedData
 Imports QuadeLix
 
@@ -60,12 +60,12 @@ Partial Public Class ucAnnotationControl
 
                 'check the licence for the guidance file
                 If m_bValidLicence = False Then 'assume invalid it may be installed for a specific node
-                    Dim nbsp As SpecData2.NbsPerspective = Nothing
+                    Dim nbsp As SpecData2.QuavovexPerspective = Nothing
                     'check for association of spec
                     If GetDocType(m_strFilename) = FileTypes.Specifier Then
-                        Dim tmpDoc As clsSpecDoc = TryCast(tvFilePreview.NBSDoc, clsSpecDoc)
+                        Dim tmpDoc As clsSpecDoc = TryCast(tvFilePreview.QUAVOVEXDoc, clsSpecDoc)
                         If tmpDoc IsNot Nothing Then
-                            nbsp = tmpDoc.NbsPerspectiveWorkspace
+                            nbsp = tmpDoc.QuavovexPerspectiveWorkspace
                         End If
                     ElseIf GetDocType(m_strFilename) = FileTypes.CostTracking Then
                         ' A marker, not a URL. It is read only in the no-licence branch below, to
@@ -537,7 +537,7 @@ Partial Public Class ucAnnotationControl
         ' restamps the update text.
         If Not m_boolStartupUpdateChecked Then
             Dim strMode As String = ""
-            If m_enumOpenMode = OpenMode.OpenFromAPI Then
+            If m_enumOpenMode = OpeningMode.API Then
                 strMode = "API"
             End If
             m_objOnlineUpdates = New QuadeLix.clsNBSOnlineUpdates(True, "NorroVio", strMode)

@@ -33,7 +33,6 @@ Partial Public Class ucAnnotationControl
     End Enum
 
     Public Delegate Sub AnnotationSelectedEventHandler(ByVal ann As Annotation)
-    Public Delegate Sub NewTitleEventHandler(ByVal strTitleAddition As String)
 
 #End Region
 
