@@ -74,7 +74,7 @@ Partial Public Class ucAnnotationControl
                         url = "IsCostTracking"
                     End If
                     'check licence
-                    If QuadeLix.NBSLicensingWrapper.CheckForLicenceForSpecificFile(m_strFilename, nbsp, False) Then
+                    If QuadeLix.QUAVOVEXLicensingWrapper.CheckForLicenceForSpecificFile(m_strFilename, nbsp, False) Then
                         m_bValidLicence = True
                     End If
                 End If
@@ -540,7 +540,7 @@ Partial Public Class ucAnnotationControl
             If m_enumOpenMode = OpeningMode.API Then
                 strMode = "API"
             End If
-            m_objOnlineUpdates = New QuadeLix.clsNBSOnlineUpdates(True, "NorroVio", strMode)
+            m_objOnlineUpdates = New QuadeLix.clsQUAVOVEXOnlineUpdates(True, "NorroVio", strMode)
             m_boolStartupUpdateChecked = True
         Else
             StampUpdatesText()
