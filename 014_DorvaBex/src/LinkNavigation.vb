@@ -333,12 +333,15 @@ End Class
 
 Partial Public Class Classification
 
+    ''' <summary>
+    ''' The kind of a classification, from its name: the work-section classification (CAWS, Uniclass)
+    ''' or NRM.
+    ''' </summary>
     Public ReadOnly Property Type As ClassificationType
         Get
             Dim strName As String = If(ClassificationName, String.Empty).ToUpperInvariant()
-            If strName.Contains("UNICLASS") Then Return ClassificationType.Uniclass
+            If strName.Contains("UNICLASS") OrElse strName.Contains("CAWS") Then Return ClassificationType.Uniclass
             If strName.Contains("NRM") Then Return ClassificationType.NRM2
-            If strName.Contains("CAWS") Then Return ClassificationType.CAWS
             Return ClassificationType.Other
         End Get
     End Property
@@ -346,11 +349,10 @@ Partial Public Class Classification
 End Class
 
 ''' <summary>
-''' The kind of a classification, from its name.
+''' The kind of a classification.
 ''' </summary>
 Public Enum ClassificationType
     Other = 0
     Uniclass = 1
-    CAWS = 2
-    NRM2 = 3
+    NRM2 = 2
 End Enum

@@ -7,7 +7,7 @@
 CREATE TABLE "Manufacturer" (
     "ManufacturerID" GUID,
     "QUAVOVEXPlusID" TEXT,
-    "RPSID" INTEGER,
+    "RPSID" INT,
     "ManufacturerName" TEXT,
     "AddressLine01" TEXT,
     "AddressLine02" TEXT,
@@ -20,7 +20,7 @@ CREATE TABLE "Manufacturer" (
     "Fax" TEXT,
     "Url" TEXT,
     "Email" TEXT,
-    "ManufacturerType" INTEGER
+    "ManufacturerType" INT
 );
 
 CREATE TABLE "Classification" (
@@ -41,8 +41,8 @@ CREATE TABLE "ClassificationItem" (
     "ClassificationID" GUID,
     "ParentID" GUID,
     "Description" TEXT,
-    "DescriptionStatus" INTEGER,
-    "Type" INTEGER,
+    "DescriptionStatus" INT,
+    "Type" INT,
     "Excluded" BIT,
     "CreatedDate" DATETIME,
     "LastQUAVOVEXValidatedDate" DATETIME,
@@ -67,16 +67,16 @@ CREATE TABLE "Contract" (
 CREATE TABLE "LinkEntityToContract" (
     "EntityID" GUID,
     "ContractID" GUID,
-    "AlternativeNum" INTEGER
+    "AlternativeNum" INT
 );
 
 CREATE TABLE "DrawingAndDocument" (
     "DocumentID" GUID,
     "Reference" TEXT,
     "Title" TEXT,
-    "Type" INTEGER,
+    "Type" INT,
     "Location" TEXT,
-    "Purpose" INTEGER
+    "Purpose" INT
 );
 
 CREATE TABLE "Entity" (
@@ -86,7 +86,7 @@ CREATE TABLE "Entity" (
     "IsClassificationVisible" BIT,
     "QUAVOVEXPlusID" TEXT,
     "Title" TEXT,
-    "Type" INTEGER,
+    "Type" INT,
     "BodyXml" TEXT,
     "IdentifierTextValue" TEXT,
     "IfcEntityID" TEXT,
@@ -106,12 +106,12 @@ CREATE TABLE "Entity" (
     "PreviousClauseID" GUID,
     "LinkedClauseID" GUID,
     "AnnotationText" TEXT,
-    "SortOrder" INTEGER,
-    "Status01" INTEGER,
-    "Status02" INTEGER,
-    "Status03" INTEGER,
-    "Status04" INTEGER,
-    "Status05" INTEGER,
+    "SortOrder" INT,
+    "Status01" INT,
+    "Status02" INT,
+    "Status03" INT,
+    "Status04" INT,
+    "Status05" INT,
     "Excluded" BIT,
     "PrimarySourceDocumentID" GUID,
     "SourceEntityID" GUID,
@@ -126,7 +126,7 @@ CREATE TABLE "Entity" (
     "CheckedOutUserId" TEXT,
     "CheckedOutTime" DATETIME,
     "CheckedOutMachine" TEXT,
-    "CheckedOutLockCount" INTEGER
+    "CheckedOutLockCount" INT
 );
 
 CREATE TABLE "LinkEntityToParentSystem" (
@@ -138,16 +138,16 @@ CREATE TABLE "LinkEntityToParentSystem" (
 CREATE TABLE "ExternalDocument" (
     "ExternalDocumentId" GUID,
     "ReferenceID" TEXT,
-    "LinkId" GUID,
+    "LinkId" TEXT,
     "VisibleText" TEXT,
-    "SourceDB" TEXT,
+    "SourceDB" SMALLINT,
     "Tpe" TEXT,
     "Tpe2" TEXT,
     "GroupKey" TEXT,
     "SubGroupKey" TEXT,
     "WorkSectionKey" TEXT,
     "ClauseKey" TEXT,
-    "Location" TEXT
+    "Location" INT
 );
 
 CREATE TABLE "UserGuidance" (
@@ -155,10 +155,10 @@ CREATE TABLE "UserGuidance" (
     "EntityID" GUID,
     "KeywordID" GUID,
     "ClassificationItemID" GUID,
-    "Type" INTEGER,
+    "Type" INT,
     "ExternalURL" TEXT,
     "BodyXml" TEXT,
-    "Priority" INTEGER,
+    "Priority" INT,
     "AddedBy" TEXT,
     "DateAdded" DATETIME,
     "Title" TEXT,
@@ -176,28 +176,28 @@ CREATE TABLE "Keyword" (
     "QUAVOVEXKeywordID" TEXT,
     "KeywordName" TEXT,
     "KeywordValue" TEXT,
-    "SortOrder" INTEGER,
-    "SelectionMode" INTEGER,
+    "SortOrder" INT,
+    "SelectionMode" INT,
     "IsEditableByDefault" BIT,
     "GuidanceID" TEXT,
-    "Constraint" INTEGER,
+    "Constraint" INT,
     "ParentEntityID" GUID,
     "ParentKeywordID" GUID,
     "HasSVals" BIT,
     "IsComponent" BIT,
-    "KeywordType" INTEGER,
+    "KeywordType" SMALLINT,
     "LastModifiedQUAVOVEXAuthorID" TEXT,
     "LastModifiedQUAVOVEXEditorID" TEXT,
     "LastModifiedUserID" TEXT,
     "LastModifiedDate" DATETIME,
-    "NumericValue" REAL,
+    "NumericValue" NUMERIC,
     "DateValue" DATETIME,
     "IsIdentifier" BIT,
-    "Status01" INTEGER,
-    "Status02" INTEGER,
-    "Status03" INTEGER,
-    "Status04" INTEGER,
-    "Status05" INTEGER,
+    "Status01" INT,
+    "Status02" INT,
+    "Status03" INT,
+    "Status04" INT,
+    "Status05" INT,
     "Excluded" BIT,
     "SourceKeywordID" GUID,
     "PrimarySourceDocumentID" GUID,
@@ -212,7 +212,7 @@ CREATE TABLE "Keyword" (
     "CheckedOutUserId" TEXT,
     "CheckedOutTime" DATETIME,
     "CheckedOutMachine" TEXT,
-    "CheckedOutLockCount" INTEGER
+    "CheckedOutLockCount" INT
 );
 
 CREATE TABLE "LinkKeywordToEntity" (
@@ -220,7 +220,7 @@ CREATE TABLE "LinkKeywordToEntity" (
     "ChildEntityID" GUID,
     "Excluded" BIT,
     "LinkTitle" TEXT,
-    "SortOrder" INTEGER
+    "SortOrder" INT
 );
 
 CREATE TABLE "Label" (
@@ -234,13 +234,13 @@ CREATE TABLE "Label" (
     "Label" TEXT,
     "CreatedUserID" TEXT,
     "DateCreated" DATETIME,
-    "Size" INTEGER
+    "Size" INT
 );
 
 CREATE TABLE "LinkLabelToEntity" (
     "EntityId" GUID,
     "LabelID" GUID,
-    "Status" INTEGER,
+    "Status" INT,
     "lastModifiedDate" DATETIME,
     "BodyLastModifiedDate" DATETIME,
     "IsDeleted" BIT,
@@ -256,7 +256,7 @@ CREATE TABLE "LinkLabelToEntity" (
 CREATE TABLE "Report" (
     "ReportID" GUID,
     "ReportName" TEXT,
-    "ReportEnum" INTEGER,
+    "ReportEnum" INT,
     "CreatedUserID" TEXT,
     "LastModifiedUserID" TEXT,
     "CreatedDate" DATETIME,
@@ -273,7 +273,7 @@ CREATE TABLE "ObjectStore" (
     "Reference" TEXT,
     "Title" TEXT,
     "OriginalFilename" TEXT,
-    "Content" INTEGER
+    "Content" TINYINT
 );
 
 CREATE TABLE "Options" (
@@ -295,7 +295,7 @@ CREATE TABLE "Schedule" (
     "ScheduleID" GUID,
     "Title" TEXT,
     "IsVertical" BIT,
-    "ScheduleType" INTEGER,
+    "ScheduleType" INT,
     "ReferenceID" TEXT,
     "CreatedUserID" TEXT,
     "CreatedDate" DATETIME,
@@ -321,7 +321,7 @@ CREATE TABLE "LinkEntityToSourceDocument" (
     "EntityID" GUID,
     "SourceID" GUID,
     "ParentEntityID" GUID,
-    "Level" INTEGER
+    "Level" INT
 );
 
 CREATE TABLE "SourceDocument" (
@@ -330,12 +330,12 @@ CREATE TABLE "SourceDocument" (
     "Title" TEXT,
     "Path" TEXT,
     "LastModifiedDate" DATETIME,
-    "ServiceLevel" INTEGER
+    "ServiceLevel" INT
 );
 
 CREATE TABLE "Space" (
     "SpaceID" GUID,
-    "SortOrder" INTEGER,
+    "SortOrder" INT,
     "Title" TEXT,
     "IfcGUID" TEXT,
     "BodyXML" TEXT
@@ -347,7 +347,7 @@ CREATE TABLE "LinkSpaceToEntity" (
 );
 
 CREATE TABLE "Document" (
-    "ID" INTEGER,
+    "ID" INT,
     "Suffix" TEXT,
     "DatabaseVersion" TEXT,
     "SoftwareVersionCreated" TEXT,
@@ -359,22 +359,31 @@ CREATE TABLE "Document" (
     "FooterMiddle" TEXT,
     "FooterRight" TEXT,
     "PrintSettings" TEXT,
-    "BuildingFunction" INTEGER,
+    "BuildingFunction" INT,
     "RIBAPlanOfWorkStage" TEXT,
     "IsDocumentProtected" BIT,
-    "Currency" INTEGER,
+    "Currency" INT,
     "ProjectStartDate" DATETIME,
     "ProjectCompletionDate" DATETIME,
-    "Stage" INTEGER,
+    "Stage" INT,
     "ContractNumber" TEXT,
     "ContractInfo" TEXT,
     "DateCreated" DATETIME,
     "CreatedUserID" TEXT,
     "IsNewBuild" BIT,
-    "BuildingType" INTEGER,
-    "ProjectType" INTEGER,
+    "BuildingType" INT,
+    "ProjectType" INT,
+    "ProjectNumber" TEXT,
+    "Title" TEXT,
+    "SubTitle" TEXT,
+    "BuildingLocation" TEXT,
+    "Description" TEXT,
     "BuildingTypeString" TEXT,
-    "ProjectTypeString" TEXT
+    "ProjectTypeString" TEXT,
+    "CheckedOutUserID" TEXT,
+    "CheckedOutMachine" TEXT,
+    "CheckedOutTime" DATETIME,
+    "CheckedOutLockCount" INT
 );
 
 CREATE TABLE "ValidatePolling" (
@@ -389,8 +398,8 @@ CREATE TABLE "ValidateGuidance" (
     "ValidateGuidanceID" GUID,
     "SourceItemID" GUID,
     "DocumentItemID" GUID,
-    "ValidateFlagType" INTEGER,
-    "TechnicalChangeType" INTEGER,
+    "ValidateFlagType" INT,
+    "TechnicalChangeType" INT,
     "Title" TEXT,
     "GuidanceXML" TEXT,
     "AuthorID" TEXT,
@@ -398,7 +407,7 @@ CREATE TABLE "ValidateGuidance" (
     "LastModifiedDate" DATETIME,
     "ValidatePollingID" GUID,
     "UpdateID" GUID,
-    "SourceType" INTEGER
+    "SourceType" INT
 );
 
 CREATE TABLE "LinkKeywordToManufacturer" (
@@ -411,7 +420,7 @@ CREATE TABLE "LinkKeywordToManufacturer" (
 
 CREATE TABLE "LocalSuggestedValue" (
     "KeywordID" GUID,
-    "Type" INTEGER,
+    "Type" INT,
     "SuggestedValue" TEXT
 );
 
@@ -425,7 +434,7 @@ CREATE TABLE "ValidateAction" (
     "ValidateGuidanceID" GUID,
     "DateCreated" DATETIME,
     "DateLastModified" DATETIME,
-    "ActionStatus" INTEGER,
+    "ActionStatus" INT,
     "AdditionalInfo" TEXT,
     "IsParked" BIT
 );

@@ -1,0 +1,39 @@
+Imports DorvaBex
+Imports Xunit
+
+Public Class OpenAndBrowseTests
+
+    <Fact>
+    Public Sub OpenSpecification_OpensJobMadeFromShippedSchema_AndRefusesAnotherVersion()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open(prime:=False)
+            Assert.Equal(job.FileName, spec.URL)
+            spec.Close()
+        End Using
+
+        Using oldJob As New TestJob("1.2")
+            Dim listener As New UpgradeListener()
+            Dim ex = Assert.Throws(Of DorvaBexException)(Function() New QUAVOVEXSpecMan().OpenSpecification(oldJob.FileName, listener, Nothing))
+            Assert.Contains("Database is the wrong version for this software", ex.InnerException.Message)
+            Assert.Contains("Require: 1.5; Actual: 1.2", ex.InnerException.Message)
+            Assert.Equal(1, listener.UpgradeRequiredCalls)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrimeCache_ThenBrowseGroupsSubGroupsWorkSectionsAndSystems()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim groups = spec.GetGroups()
+            Assert.Equal({"24"}, groups.Select(Function(g) g.Notation).ToArray())
+            Dim subGroups = groups(0).GetSubGroups(True)
+            Assert.Equal({"24_67"}, subGroups.Select(Function(g) g.Notation).ToArray())
+            Dim workSections = subGroups(0).GetWorkSections(True)
+            Assert.Equal({"24_67_09"}, workSections.Select(Function(w) w.Notation).ToArray())
+            Assert.True(workSections(0).HasSystems())
+            Assert.Contains(spec.CacheAccessor.Read(Of Entity)(), Function(e) e.EntityID = TestJob.ClauseID AndAlso e.Title = "Facing brickwork")
+            spec.Close()
+        End Using
+    End Sub
+
+End Class
