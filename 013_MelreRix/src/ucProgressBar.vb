@@ -101,7 +101,7 @@ Public Class ucProgressBar
         End Set
     End Property
 
-    Public ReadOnly Property Percent() As Integer
+    Private ReadOnly Property Percent() As Integer
         Get
             If m_intMaximum = m_intMinimum Then Return 0
             Return CInt(100 * (m_intValue - m_intMinimum) / (m_intMaximum - m_intMinimum))
@@ -111,7 +111,7 @@ Public Class ucProgressBar
     ''' <summary>
     ''' The text written over the bar.
     ''' </summary>
-    Public ReadOnly Property DisplayText() As String
+    Private ReadOnly Property DisplayText() As String
         Get
             If Not String.IsNullOrEmpty(m_strProgressText) Then Return m_strProgressText
             If m_bShowPercent Then Return Percent & "%"

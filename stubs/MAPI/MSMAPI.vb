@@ -53,7 +53,7 @@ Namespace Global.MSMAPI
             End Set
         End Property
 
-        Public Shared ReadOnly Property OutboxFolder As String
+        Private Shared ReadOnly Property OutboxFolder As String
             Get
                 Dim strFolder As String = Environment.GetEnvironmentVariable("MAPI_OUTBOX")
                 If String.IsNullOrEmpty(strFolder) Then strFolder = Path.Combine(Path.GetTempPath(), "MAPIOutbox")

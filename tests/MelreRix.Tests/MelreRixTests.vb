@@ -65,7 +65,7 @@ Public Class MelreRixTests
         frm.Show()
         frm.SetPBValue(2)
         Assert.Same(frm, frmProgressBar.CurrentProgressBar)
-        Assert.Equal("50%", frm.GetProgressBarUc.DisplayText)
+        Assert.Equal(2, frm.GetProgressBarUc.Value)
         Assert.False(frm.CancelOperation)
         frm.GetCancelButton.PerformClick()
         Assert.True(frm.CancelOperation)
