@@ -15,6 +15,7 @@ Public Class MelreRixTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("MAPI_OUTBOX", Nothing)
         Directory.Delete(m_strTemp, True)
     End Sub
 
