@@ -45,7 +45,7 @@ Public Class BaseRepository(Of T As Class)
                 For Each parameter In query.FieldParameters
                     objCmd.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, parameter.Key, parameter.Value))
                 Next
-                Dim objReader As IDataReader = objCmd.ExecuteReader()
+                Using objReader As IDataReader = objCmd.ExecuteReader()
 
                 ' Only the first row is mapped. Any further rows are ignored.
                 If objReader.Read() Then
@@ -54,6 +54,7 @@ Public Class BaseRepository(Of T As Class)
                     retObj = TryCast(m_bizObjMapperFactory.MapBusinessObject(objReader), T)
                 End If
 
+                End Using
             End Using
 
         Catch ex As SQLiteException
@@ -81,7 +82,7 @@ Public Class BaseRepository(Of T As Class)
             Dim query = m_objQueryFactory.GetSqlFor_SelectAll()
             Using objCmd As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, query.SqlStatement, m_objConnection)
 
-                Dim objReader = objCmd.ExecuteReader()
+                Using objReader = objCmd.ExecuteReader()
 
                 While objReader.Read()
                     ' A mapped object that is not a T is added as Nothing.
@@ -99,6 +100,7 @@ Public Class BaseRepository(Of T As Class)
                     Return retList
                 End If
 
+                End Using
             End Using
         Catch ex As SQLiteException
             If ex.ResultCode = SQLiteErrorCode.Locked Then

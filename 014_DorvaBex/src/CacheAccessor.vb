@@ -159,8 +159,7 @@ Partial Public Class CacheAccessor
         ' task walks the loaded entities in notation and title order, 80 points in all, while
         ' the remaining types load on this thread. The entity list is built inside the task
         ' from the entities already loaded.
-        Dim simulatedProgress As New Task(Sub() SimulateProgressForPrimingEntities((From ent In Read(Of Entity)() Order By ent.Notation, ent.Title).ToList, token, value, 80),
-                                           token)
+        Dim simulatedProgress As New Task(Sub() SimulateProgressForPrimingEntities((From ent In Read(Of Entity)() Order By ent.Notation, ent.Title).ToList, token, value, 80))
         simulatedProgress.Start()
 
         PrimeCacheUsingRepository(Of Schedule)(conn)

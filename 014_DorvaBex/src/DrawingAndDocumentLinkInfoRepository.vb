@@ -17,7 +17,7 @@ Public Class DrawingAndDocumentLinkInfoRepository
         Try
             Dim objQry As QueryObject = m_objQueryFactory.GetSqlFor_SelectAll()
             Using objCmd As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, objQry.SqlStatement, m_objConnection)
-                Dim objReader As IDataReader = objCmd.ExecuteReader()
+                Using objReader As IDataReader = objCmd.ExecuteReader()
                 While objReader.Read()
                     Dim t As DrawingAndDocumentLinkInfo = TryCast(m_bizObjMapperFactory.MapBusinessObject(objReader), DrawingAndDocumentLinkInfo)
                     t.ParentSpec = m_objSpec
@@ -32,6 +32,7 @@ Public Class DrawingAndDocumentLinkInfoRepository
                         Return listTemp.Where(predicate).ToList
                     End If
                 End If
+                End Using
             End Using
         Catch oEx As SQLite.SQLiteException
             If oEx.ResultCode = 6 Then 'database is locked

@@ -19,7 +19,7 @@ Public Class DrawingAndDocumentRepository
         Try
             Dim objQry As QueryObject = m_objQueryFactory.GetSqlFor_SelectAll()
             Using objCmd As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, objQry.SqlStatement, m_objConnection)
-                Dim objReader As IDataReader = objCmd.ExecuteReader()
+                Using objReader As IDataReader = objCmd.ExecuteReader()
                 While objReader.Read()
                     Dim t As DrawingAndDocument = TryCast(m_bizObjMapperFactory.MapBusinessObject(objReader), DrawingAndDocument)
                     t.ParentSpec = m_objSpec
@@ -34,6 +34,7 @@ Public Class DrawingAndDocumentRepository
                         Return listTemp.Where(predicate).ToList
                     End If
                 End If
+                End Using
             End Using
         Catch oEx As SQLite.SQLiteException
             If oEx.ResultCode = 6 Then 'database is locked

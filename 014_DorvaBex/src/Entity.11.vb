@@ -59,17 +59,17 @@ Partial Public MustInherit Class Entity
         End Get
     End Property
 
-    Public ReadOnly Property ParentEntityID As Guid?
+    Public ReadOnly Property ParentEntityID As Guid
         Get
             Dim objLink As EntityParentSystemLinkInfo = ParentSpec.CacheAccessor.Read(Of EntityParentSystemLinkInfo)().
                 FirstOrDefault(Function(l) l.EntityID = Me.EntityID AndAlso l.SystemID <> Me.EntityID)
-            Return If(objLink Is Nothing, CType(Nothing, Guid?), objLink.SystemID)
+            Return If(objLink Is Nothing, Guid.Empty, objLink.SystemID)
         End Get
     End Property
 
     Public ReadOnly Property ParentID As Guid
         Get
-            Return ParentEntityID.GetValueOrDefault()
+            Return ParentEntityID
         End Get
     End Property
 

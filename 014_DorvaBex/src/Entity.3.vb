@@ -230,7 +230,7 @@ Partial Public MustInherit Class Entity
     End Function
 
     Public Function GetParentEntities() As Entity()
-        Dim entities = ParentSpec.CacheAccessor.Read(Of KeywordLinkInfo)().Where(Function(link) link.Entity Is Me AndAlso link.Keyword.IsParentSystem).Select(Function(l) l.Entity).ToList()
+        Dim entities = ParentSpec.CacheAccessor.Read(Of KeywordLinkInfo)().Where(Function(link) link.Entity Is Me AndAlso link.Keyword.IsParentSystem).Select(Function(l) l.Keyword.ParentEntity).ToList()
         Return entities.ToArray
     End Function
 

@@ -51,13 +51,14 @@ Public Class EntityParentSystemLinkInfoRepository
         'Run the query
         Try
             Using objCommand As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
-                Dim objDR As IDataReader = objCommand.ExecuteReader()
+                Using objDR As IDataReader = objCommand.ExecuteReader()
                 While objDR.Read
                     Dim linkEntityToParentSystem As EntityParentSystemLinkInfo = m_bizObjMapperFactory.MapEntityParentSystemLinkInfo(objDR)
                     linkEntityToParentSystem.ParentSpec = m_objSpec
                     linkEntityToParentSystem.IsPersisted = True
                     lstItems.Add(linkEntityToParentSystem)
                 End While
+                End Using
             End Using
         Catch objExcept As SQLiteException
             ' Lock and busy are both logged as warnings. In every case the rows read so far are
@@ -127,13 +128,14 @@ Public Class EntityParentSystemLinkInfoRepository
 
         Try
             Using objCommand As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
-                Dim objDR As IDataReader = objCommand.ExecuteReader()
+                Using objDR As IDataReader = objCommand.ExecuteReader()
                 While objDR.Read
                     Dim lnkToParentSys As EntityParentSystemLinkInfo = TryCast(m_bizObjMapperFactory.MapBusinessObject(objDR), EntityParentSystemLinkInfo)
                     lnkToParentSys.ParentSpec = m_objSpec
                     lnkToParentSys.IsPersisted = True
                     lstItems.Add(lnkToParentSys)
                 End While
+                End Using
             End Using
         Catch objExcept As SQLiteException
             If objExcept.ResultCode = SQLiteErrorCode.Locked Then

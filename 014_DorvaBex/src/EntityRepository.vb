@@ -40,7 +40,7 @@ Public Class EntityRepository
 
                 cmdSql.Parameters.Add(ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", id))
 
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
 
                 ' Only the first row is read; EntityID is the lookup key.
                 If dr.Read Then
@@ -54,6 +54,7 @@ Public Class EntityRepository
                     obj = r
                 End If
 
+                End Using
             End Using
 
 
@@ -96,7 +97,7 @@ Public Class EntityRepository
         Dim lst As New List(Of Entity)
         Try
             Using cmdSql As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSql, m_objConnection)
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
 
                 While dr.Read
                     Dim r As Entity = TryCast(m_bizObjMapperFactory.MapBusinessObject(dr), Entity)
@@ -106,6 +107,7 @@ Public Class EntityRepository
                     lst.Add(r)
                 End While
 
+                End Using
             End Using
 
 
@@ -144,7 +146,7 @@ Public Class EntityRepository
                 ' is empty, never rows where Suffix is NULL, because = never matches NULL.
                 cmdSql.Parameters.Add(ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@suffix", If(suffix, String.Empty)))
 
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
 
                 While dr.Read
 
@@ -156,6 +158,7 @@ Public Class EntityRepository
 
                 End While
 
+                End Using
             End Using
 
 
@@ -191,7 +194,7 @@ Public Class EntityRepository
 
                 cmdSql.Parameters.Add(ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", childEntityID))
 
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
 
                 While dr.Read
                     Dim r As Entity = TryCast(m_bizObjMapperFactory.MapBusinessObject(dr), Entity)
@@ -201,6 +204,7 @@ Public Class EntityRepository
                     lst.Add(r)
                 End While
 
+                End Using
             End Using
 
         Catch ex As SQLiteException
@@ -231,7 +235,7 @@ Public Class EntityRepository
 
             Using cmdSql As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSql, m_objConnection)
 
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
 
                 While dr.Read
                     Dim r As Entity = TryCast(m_bizObjMapperFactory.MapBusinessObject(dr), Entity)
@@ -241,6 +245,7 @@ Public Class EntityRepository
                     lst.Add(r)
                 End While
 
+                End Using
             End Using
 
         Catch ex As SQLiteException
@@ -274,7 +279,7 @@ Public Class EntityRepository
                 ' has a non-null notation.
                 cmdSql.Parameters.Add(ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@notation", notation & "%"))
 
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
 
                 While dr.Read
                     Dim r As Entity = TryCast(m_bizObjMapperFactory.MapBusinessObject(dr), Entity)
@@ -284,6 +289,7 @@ Public Class EntityRepository
                     lst.Add(r)
                 End While
 
+                End Using
             End Using
 
         Catch ex As SQLiteException
@@ -314,7 +320,7 @@ Public Class EntityRepository
 
                 cmdSql.Parameters.Add(ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@notation", If(notation, String.Empty)))
 
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
 
                 While dr.Read
                     ' Nothing converted to Guid is Guid.Empty, so a NULL EntityID would be
@@ -323,6 +329,7 @@ Public Class EntityRepository
                     ids.Add(id)
                 End While
 
+                End Using
             End Using
 
         Catch ex As SQLiteException
@@ -396,12 +403,13 @@ Public Class EntityRepository
             Using cmdSql As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, sql, m_objConnection)
                 cmdSql.Parameters.Add(ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", entityId))
 
-                Dim dr As IDataReader = cmdSql.ExecuteReader()
+                Using dr As IDataReader = cmdSql.ExecuteReader()
                 While dr.Read()
                     Dim objId As Object = If(IsDBNull(dr("ChildEntityID")), Nothing, dr("ChildEntityID"))
                     ' A NULL ChildEntityID is added as Guid.Empty.
                     childIds.Add(objId)
                 End While
+                End Using
             End Using
         Catch ex As SQLiteException
             If ex.ResultCode = SQLiteErrorCode.Locked Then
@@ -427,7 +435,7 @@ Public Class EntityRepository
         Try
             Dim query As QueryObject = m_objQueryFactory.GetSqlFor_SelectAll
             Using cmdSql As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, query.SqlStatement, m_objConnection)
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
 
                 While dr.Read
                     Dim e As Entity = TryCast(m_bizObjMapperFactory.MapBusinessObject(dr), Entity)
@@ -447,6 +455,7 @@ Public Class EntityRepository
                     End If
                 End If
 
+                End Using
             End Using
         Catch ex As SQLite.SQLiteException
 
@@ -489,7 +498,7 @@ Public Class EntityRepository
 
             Using cmdSql As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSql, m_objConnection)
 
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
 
                 While dr.Read
                     Dim id As Object = If(IsDBNull(dr.Item("EntityID")), Nothing, dr.Item("EntityID"))
@@ -501,6 +510,7 @@ Public Class EntityRepository
                     dictTitles.Add(id, New Tuple(Of String, String)(title, suffix))
                 End While
 
+                End Using
             End Using
 
 
@@ -534,7 +544,7 @@ Public Class EntityRepository
             Using cmdSql As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSql, m_objConnection)
                 cmdSql.Parameters.Add(ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", entityId))
 
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
                 ' If more than one row matched, the last one read wins.
                 While dr.Read
                     Dim tTitle As Object = If(IsDBNull(dr.Item("Title")), Nothing, dr.Item("Title"))
@@ -542,6 +552,7 @@ Public Class EntityRepository
 
                     title = New Tuple(Of String, String)(tTitle, tSuffix)
                 End While
+                End Using
             End Using
         Catch ex As SQLiteException
             If ex.ResultCode = SQLiteErrorCode.Locked Then
@@ -579,7 +590,7 @@ Public Class EntityRepository
 
         Try
             Using cmdSql As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSql, m_objConnection)
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
                 While dr.Read
                     Dim id As Object = If(IsDBNull(dr("EntityID")), Nothing, dr("EntityID"))
                     Dim excluded As Object = If(IsDBNull(dr.Item("Excluded")), Nothing, dr.Item("Excluded"))
@@ -588,6 +599,7 @@ Public Class EntityRepository
 
                     dictExcludedFlags.Add(id, New Object() {excluded, lastModifiedDate, lastModifiedUserID})
                 End While
+                End Using
             End Using
         Catch ex As SQLiteException
             If ex.ResultCode = SQLiteErrorCode.Locked Then
@@ -614,7 +626,7 @@ Public Class EntityRepository
             Using cmdSql As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSql, m_objConnection)
                 cmdSql.Parameters.Add(ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@notation", notation & "%"))
 
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
                 While dr.Read
                     Dim id As Object = If(IsDBNull(dr("EntityID")), Nothing, dr("EntityID"))
                     Dim excluded As Object = If(IsDBNull(dr.Item("Excluded")), Nothing, dr.Item("Excluded"))
@@ -623,6 +635,7 @@ Public Class EntityRepository
                     ' excluded; any non-zero value is True.
                     dictExcludedFlags.Add(id, CBool(excluded))
                 End While
+                End Using
             End Using
         Catch ex As SQLiteException
             If ex.ResultCode = SQLiteErrorCode.Locked Then
@@ -652,13 +665,14 @@ Public Class EntityRepository
 
         Try
             Using cmdSql As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, sql, m_objConnection)
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
                 While dr.Read
                     Dim objId As Object = If(IsDBNull(dr.Item("EntityID")), Nothing, dr.Item("EntityID"))
                     ' A NULL EntityID is added as Guid.Empty.
                     lst.Add(objId)
                 End While
 
+                End Using
             End Using
         Catch ex As SQLiteException
             If ex.ResultCode = SQLiteErrorCode.Locked Then
@@ -690,7 +704,7 @@ Public Class EntityRepository
 
                 cmdSql.Parameters.Add(ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", ChildEntityID))
 
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
 
                 While dr.Read
                     Dim r As Entity = TryCast(m_bizObjMapperFactory.MapBusinessObject(dr), Entity)
@@ -700,6 +714,7 @@ Public Class EntityRepository
                     lst.Add(r)
                 End While
 
+                End Using
             End Using
 
         Catch ex As SQLiteException
@@ -735,7 +750,7 @@ Public Class EntityRepository
 
             Using cmdSql As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSql, m_objConnection)
 
-                Dim dr As IDataReader = cmdSql.ExecuteReader
+                Using dr As IDataReader = cmdSql.ExecuteReader
 
                 While dr.Read
                     Dim r As Entity = TryCast(m_bizObjMapperFactory.MapBusinessObject(dr), Entity)
@@ -745,6 +760,7 @@ Public Class EntityRepository
                     lst.Add(r)
                 End While
 
+                End Using
             End Using
 
         Catch ex As SQLiteException

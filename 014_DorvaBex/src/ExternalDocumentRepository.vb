@@ -34,7 +34,7 @@ Public Class ExternalDocumentRepository
       Using objCmd As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
         objCmd.Parameters.Add(ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", id))
 
-        Dim objRdr As IDataReader = objCmd.ExecuteReader
+        Using objRdr As IDataReader = objCmd.ExecuteReader
         While objRdr.Read
           Dim objExternalDocument As ExternalDocument = m_bizObjMapperFactory.MapExternalDocument(objRdr)
           ' Each mapped object is tied to this repository's specification and flagged as persisted
@@ -44,6 +44,7 @@ Public Class ExternalDocumentRepository
 
           lstExternalDocument.Add(objExternalDocument)
         End While
+        End Using
       End Using
 
     Catch objException As SQLiteException
@@ -72,7 +73,7 @@ Public Class ExternalDocumentRepository
     Try
       Dim strSQL As String = "SELECT ""externalDocumentId"", ""referenceID"", ""linkId"", ""visibleText"", ""sourceDB"", ""tpe"", ""tpe2"", ""groupKey"", ""subGroupKey"", ""workSectionKey"", ""clauseKey"", ""location"" FROM ""ExternalDocument"""
       Using dbcommand As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
-        Dim reader As IDataReader = dbcommand.ExecuteReader
+        Using reader As IDataReader = dbcommand.ExecuteReader
         While reader.Read
           Dim objExternalDocument As ExternalDocument = m_bizObjMapperFactory.MapExternalDocument(reader)
           objExternalDocument.ParentSpec = m_objSpec
@@ -80,6 +81,7 @@ Public Class ExternalDocumentRepository
 
           lstExternalDocument.Add(objExternalDocument)
         End While
+        End Using
       End Using
 
     Catch objException As SQLiteException

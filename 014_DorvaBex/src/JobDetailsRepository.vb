@@ -26,7 +26,7 @@ Public Class JobDetailsRepository
 
         Using objCmd As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strCmd, m_objConnection)
 
-            Dim objReader As IDataReader = objCmd.ExecuteReader()
+            Using objReader As IDataReader = objCmd.ExecuteReader()
             ' If there is no row, both values stay Nothing and nothing is updated.
             While objReader.Read()
 
@@ -35,6 +35,7 @@ Public Class JobDetailsRepository
 
             End While
 
+            End Using
         End Using
 
         ' When both codes are NULL, no UPDATE is issued and the string columns are left as they

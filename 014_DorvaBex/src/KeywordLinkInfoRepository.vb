@@ -34,7 +34,7 @@ Public Class KeywordLinkInfoRepository
       Using objCmd As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
         objCmd.Parameters.Add(ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id1", ParentKeywordID))
 
-        Dim objRdr As IDataReader = objCmd.ExecuteReader
+        Using objRdr As IDataReader = objCmd.ExecuteReader
         While objRdr.Read
           Dim objKeywordLinkInfo As KeywordLinkInfo = m_bizObjMapperFactory.MapKeywordLinkInfo(objRdr)
           objKeywordLinkInfo.ParentSpec = m_objSpec
@@ -42,6 +42,7 @@ Public Class KeywordLinkInfoRepository
 
           lstKeywordLinkInfo.Add(objKeywordLinkInfo)
         End While
+        End Using
       End Using
 
     Catch objException As SQLiteException
@@ -81,7 +82,7 @@ Public Class KeywordLinkInfoRepository
     Try
       Using objCmd As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
 
-        Dim objRdr As IDataReader = objCmd.ExecuteReader
+        Using objRdr As IDataReader = objCmd.ExecuteReader
         While objRdr.Read
           Dim objKeywordLinkInfo As KeywordLinkInfo = m_bizObjMapperFactory.MapKeywordLinkInfo(objRdr)
           ' Every mapped link gets this specification and is marked persisted, as in the single-id
@@ -91,6 +92,7 @@ Public Class KeywordLinkInfoRepository
 
           lstKeywordLinkInfo.Add(objKeywordLinkInfo)
         End While
+        End Using
       End Using
 
     Catch objException As SQLiteException
@@ -118,7 +120,7 @@ Public Class KeywordLinkInfoRepository
       Using objCmd As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
         objCmd.Parameters.Add(ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id1", entityID))
 
-        Dim objRdr As IDataReader = objCmd.ExecuteReader
+        Using objRdr As IDataReader = objCmd.ExecuteReader
         While objRdr.Read
           Dim objKeywordLinkInfo As KeywordLinkInfo = m_bizObjMapperFactory.MapKeywordLinkInfo(objRdr)
           objKeywordLinkInfo.ParentSpec = m_objSpec
@@ -126,6 +128,7 @@ Public Class KeywordLinkInfoRepository
 
           lstKeywordLinkInfo.Add(objKeywordLinkInfo)
         End While
+        End Using
       End Using
 
     Catch objException As SQLiteException

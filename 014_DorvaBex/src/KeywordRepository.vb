@@ -56,7 +56,7 @@ Public Class KeywordRepository
             Using command As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
                 command.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", id))
 
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 ' Should several rows match, each overwrites objKeyword and the last one read
                 ' is returned.
                 While dataReader.Read()
@@ -66,6 +66,7 @@ Public Class KeywordRepository
                     ' rather than new.
                     objKeyword.IsPersisted = True
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             ' A SQLiteException with any result code other than Locked or Busy is caught here,
@@ -117,7 +118,7 @@ Public Class KeywordRepository
             Using command As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
                 command.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", id))
 
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 ' If an exception is thrown part way through the read, the rows already added
                 ' are still returned.
                 While dataReader.Read()
@@ -126,6 +127,7 @@ Public Class KeywordRepository
                     objKeyword.IsPersisted = True
                     lstOfBusObjs.Add(objKeyword)
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             If objSQLException.ResultCode = SQLiteErrorCode.Locked Then
@@ -188,13 +190,14 @@ Public Class KeywordRepository
                 ' than written into the SQL.
                 command.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@guidanceID", "U_Tpe"))
 
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 While dataReader.Read()
                     Dim newKeyword As Keyword = m_bizObjMapperFactory.MapKeyword(dataReader)
                     newKeyword.ParentSpec = m_objSpec
                     newKeyword.IsPersisted = True
                     lstOfKeywords.Add(newKeyword)
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             If objSQLException.ResultCode = SQLiteErrorCode.Locked Then
@@ -236,7 +239,7 @@ Public Class KeywordRepository
                 command.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id",
                     entityId))
 
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 ' When several identifier keywords share the parent, each overwrites the
                 ' result and the last one read is returned.
                 While dataReader.Read()
@@ -244,6 +247,7 @@ Public Class KeywordRepository
                     GetIdentifierKeywordByParentEntityId.ParentSpec = m_objSpec
                     GetIdentifierKeywordByParentEntityId.IsPersisted = True
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             If objSQLException.ResultCode = SQLiteErrorCode.Locked Then
@@ -338,13 +342,14 @@ Public Class KeywordRepository
                 command.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@notation",
                     notation))
 
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 While dataReader.Read()
                     Dim newKeyword As Keyword = m_bizObjMapperFactory.MapKeyword(dataReader)
                     newKeyword.ParentSpec = m_objSpec
                     newKeyword.IsPersisted = True
                     lstOfKeywords.Add(newKeyword)
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             If objSQLException.ResultCode = SQLiteErrorCode.Locked Then
@@ -392,13 +397,14 @@ Public Class KeywordRepository
             Using command As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL,
                 m_objConnection)
 
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 While dataReader.Read()
                     Dim newKeyword As Keyword = m_bizObjMapperFactory.MapKeyword(dataReader)
                     newKeyword.ParentSpec = m_objSpec
                     newKeyword.IsPersisted = True
                     lstOfKeywords.Add(newKeyword)
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             If objSQLException.ResultCode = SQLiteErrorCode.Locked Then
@@ -443,13 +449,14 @@ Public Class KeywordRepository
             Using command As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL,
                 m_objConnection)
 
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 While dataReader.Read()
                     Dim newKey As Keyword = m_bizObjMapperFactory.MapKeyword(dataReader)
                     newKey.ParentSpec = m_objSpec
                     newKey.IsPersisted = True
                     lstOfSVkeywords.Add(newKey)
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             If objSQLException.ResultCode = SQLiteErrorCode.Locked Then
@@ -498,13 +505,14 @@ Public Class KeywordRepository
                 " ""CheckedOutMachine"", ""CheckedOutLockCount"", ""Status01"", ""Status02"", ""Status03"", ""Status04"", ""Status05"", ""Excluded"", ""SourceKeywordID"", ""PrimarySourceDocumentID"", ""AuthEnvID"", ""IsTemporaryValidate"", ""ValidatePollingID"", ""OfficeMasterID"", ""CreatedDate"", ""CompilerID"", ""LastQUAVOVEXValidatedDate"", ""LastOMValidatedDate"" FROM ""Keyword"" WHERE ""Status02"" = 0 AND ""Excluded"" = 0 AND ""SelectionMode"" IN ({0})", sbSelectionModeValue.ToString)
 
             Using command As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 While dataReader.Read()
                     Dim newKey As Keyword = m_bizObjMapperFactory.MapKeyword(dataReader)
                     newKey.ParentSpec = m_objSpec
                     newKey.IsPersisted = True
                     lstOfSVkeywords.Add(newKey)
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             If objSQLException.ResultCode = SQLiteErrorCode.Locked Then
@@ -544,7 +552,7 @@ Public Class KeywordRepository
         Dim lstOfBusObjs = New List(Of Keyword)
 
         Using objCommand As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, objQuery.SqlStatement, m_objConnection)
-            Dim objDataReader As IDataReader = objCommand.ExecuteReader()
+            Using objDataReader As IDataReader = objCommand.ExecuteReader()
             While objDataReader.Read()
                 ' MapBusinessObject must return a Keyword for every row. Anything else makes
                 ' TryCast give Nothing, and the next line then throws NullReferenceException,
@@ -565,6 +573,7 @@ Public Class KeywordRepository
 
             ' Returning inside Using still disposes the command.
             Return lstOfBusObjs
+            End Using
         End Using
     End Function
 
@@ -602,13 +611,14 @@ Public Class KeywordRepository
                     command.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@keywordId" & i.ToString(), If(arrID(i), String.Empty)))
                 Next
 
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 While dataReader.Read()
                     Dim newKeyword As Keyword = m_bizObjMapperFactory.MapKeyword(dataReader)
                     newKeyword.ParentSpec = m_objSpec
                     newKeyword.IsPersisted = True
                     lstOfKeywords.Add(newKeyword)
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             If objSQLException.ResultCode = SQLiteErrorCode.Locked Then
@@ -668,13 +678,14 @@ Public Class KeywordRepository
                                        " ""CheckedOutMachine"", ""CheckedOutLockCount"", ""Status01"", ""Status02"", ""Status03"", ""Status04"", ""Status05"", ""Excluded"", ""SourceKeywordID"", ""PrimarySourceDocumentID"", ""AuthEnvID"", ""IsTemporaryValidate"", ""ValidatePollingID"", ""OfficeMasterID"", ""CreatedDate"", ""CompilerID"", ""LastQUAVOVEXValidatedDate"", ""LastOMValidatedDate"" FROM ""Keyword"" WHERE ""KeywordID"" IN ({0})", sb.ToString)
 
             Using command As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 While dataReader.Read()
                     Dim newKeyword As Keyword = m_bizObjMapperFactory.MapKeyword(dataReader)
                     newKeyword.ParentSpec = m_objSpec
                     newKeyword.IsPersisted = True
                     lstOfKeywords.Add(newKeyword)
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             If objSQLException.ResultCode = SQLiteErrorCode.Locked Then
@@ -714,13 +725,14 @@ Public Class KeywordRepository
             " ""CheckedOutMachine"", ""CheckedOutLockCount"", ""Status01"", ""Status02"", ""Status03"", ""Status04"", ""Status05"", ""Excluded"", ""SourceKeywordID"", ""PrimarySourceDocumentID"", ""AuthEnvID"", ""IsTemporaryValidate"", ""ValidatePollingID"", ""OfficeMasterID"", ""CreatedDate"", ""CompilerID"", ""LastQUAVOVEXValidatedDate"", ""LastOMValidatedDate"" FROM ""Keyword"" WHERE ""Status02"" = 0 AND ""Excluded"" = 0"
 
         Using command As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
-            Dim dataReader As IDataReader = command.ExecuteReader()
+            Using dataReader As IDataReader = command.ExecuteReader()
             While dataReader.Read()
                 Dim newKeyword As Keyword = m_bizObjMapperFactory.MapKeyword(dataReader)
                 newKeyword.ParentSpec = m_objSpec
                 newKeyword.IsPersisted = True
                 lstOfKeywords.Add(newKeyword)
             End While
+            End Using
         End Using
 
         Return lstOfKeywords
@@ -740,13 +752,14 @@ Public Class KeywordRepository
         " FROM ""Keyword"" WHERE ""KeywordValue"" <> """" AND KeywordValue LIKE ""%RlEnt%"""
 
         Using command As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
-            Dim dataReader As IDataReader = command.ExecuteReader()
+            Using dataReader As IDataReader = command.ExecuteReader()
             While dataReader.Read()
                 Dim newKeyword As Keyword = m_bizObjMapperFactory.MapKeyword(dataReader)
                 newKeyword.ParentSpec = m_objSpec
                 newKeyword.IsPersisted = True
                 lstOfKeywords.Add(newKeyword)
             End While
+            End Using
         End Using
 
         Return lstOfKeywords
@@ -769,13 +782,14 @@ Public Class KeywordRepository
 
         Try
             Using command As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 While dataReader.Read()
                     Dim newKeyword As Keyword = m_bizObjMapperFactory.MapKeyword(dataReader)
                     newKeyword.ParentSpec = m_objSpec
                     newKeyword.IsPersisted = True
                     lstOfKeywords.Add(newKeyword)
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             If objSQLException.ResultCode = SQLiteErrorCode.Locked Then
@@ -831,13 +845,14 @@ Public Class KeywordRepository
         Try
             Using command As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSql,
                 m_objConnection)
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 While dataReader.Read()
                     Dim newKeyword As Keyword = m_bizObjMapperFactory.MapKeyword(dataReader)
                     newKeyword.ParentSpec = m_objSpec
                     newKeyword.IsPersisted = True
                     lstOfKeywords.Add(newKeyword)
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             If objSQLException.ResultCode = SQLiteErrorCode.Locked Then
@@ -897,13 +912,14 @@ Public Class KeywordRepository
                 ' follow ToByteArray order, with the first three Guid groups little-endian.
                 command.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@documentID",
                     hexValue))
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 While dataReader.Read()
                     Dim objKeyword As Keyword = m_bizObjMapperFactory.MapKeyword(dataReader)
                     objKeyword.ParentSpec = m_objSpec
                     objKeyword.IsPersisted = True
                     lstOfKeywords.Add(objKeyword)
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             If objSQLException.ResultCode = SQLiteErrorCode.Locked Then
@@ -966,7 +982,7 @@ Public Class KeywordRepository
                 command.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@keywordId",
                     If(quavovexKeywordID, String.Empty)))
 
-                Dim dataReader As IDataReader = command.ExecuteReader()
+                Using dataReader As IDataReader = command.ExecuteReader()
                 ' If several rows match, each overwrites objKeyword and the last one read is
                 ' returned.
                 While dataReader.Read()
@@ -974,6 +990,7 @@ Public Class KeywordRepository
                     objKeyword.ParentSpec = m_objSpec
                     objKeyword.IsPersisted = True
                 End While
+                End Using
             End Using
         Catch objSQLException As SQLiteException
             If objSQLException.ResultCode = SQLiteErrorCode.Locked Then

@@ -34,7 +34,7 @@ Public Class LabelLinkInfoRepository
                 objCommand.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@LabelId", labelId))
 
                 ' Run the SQL statement against the database
-                Dim objReader As System.Data.IDataReader = objCommand.ExecuteReader()
+                Using objReader As System.Data.IDataReader = objCommand.ExecuteReader()
                 ' Loop for each row in the database
                 While objReader.Read()
 
@@ -44,6 +44,7 @@ Public Class LabelLinkInfoRepository
                     ' Add the LabelLinkInfo object to the return list
                     listOfLinks.Add(linkInfo)
                 End While
+                End Using
             End Using
         Catch ex As System.Data.SQLite.SQLiteException
             ' Only locked and busy get a log entry; any other SQLite error is caught without one.

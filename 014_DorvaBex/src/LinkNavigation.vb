@@ -92,9 +92,12 @@ Partial Public Class KeywordLinkInfo
         End Get
     End Property
 
+    ''' <summary>
+    ''' The ID of the clause that holds the linking keyword.
+    ''' </summary>
     Public ReadOnly Property ToKeywordID As Guid
         Get
-            Return ChildEntityID
+            Return If(ParentKeyword Is Nothing, Guid.Empty, ParentKeyword.ParentEntityID.GetValueOrDefault())
         End Get
     End Property
 
@@ -120,10 +123,10 @@ Partial Public Class ContractLinkInfo
         End Get
     End Property
 
-    Public ReadOnly Property ParentEntityID As Guid?
+    Public ReadOnly Property ParentEntityID As Guid
         Get
             Dim objEntity As Entity = GetEntityLink
-            Return If(objEntity Is Nothing, CType(Nothing, Guid?), objEntity.ParentEntityID)
+            Return If(objEntity Is Nothing, Guid.Empty, objEntity.ParentEntityID)
         End Get
     End Property
 

@@ -22,13 +22,14 @@ Public Class ObjectStoreRepository
             Using objCommand As System.Data.IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, sqlForSelect, m_objConnection)
                 objCommand.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", objectID))
 
-                Dim reader As System.Data.IDataReader = objCommand.ExecuteReader()
+                Using reader As System.Data.IDataReader = objCommand.ExecuteReader()
                 ' Only the first matching row is mapped; any further rows are ignored.
                 If reader.Read() Then
                     objReturnObject = m_bizObjMapperFactory.MapObjectStore(reader)
                     objReturnObject.ParentSpec = m_objSpec
                     objReturnObject.IsPersisted = True
                 End If
+                End Using
             End Using
 
         Catch ex As System.Data.SQLite.SQLiteException

@@ -214,14 +214,22 @@ Public MustInherit Class QUAVOVEXSpecObject
     End Sub
 
     ''' <summary>
-    ''' Queues the object to be deleted (a structural save when isStructural), and takes it out of
-    ''' the cache when removeFromCache is set.
+    ''' Queues the removal of the object (a structural save when isStructural), and takes it out of
+    ''' the cache when removeFromCache is set. A hard removal deletes the row. Otherwise the object
+    ''' is excluded and the exclusion is saved (a soft delete), where the record keeps one (its
+    ''' IsExcluded is a column); a record without one is deleted.
     ''' </summary>
     Public Overridable Sub Remove(ByVal objEditorIDs As List(Of Guid), ByVal isStructural As Boolean,
                                   Optional ByVal hardRemove As Boolean = False,
                                   Optional ByVal removeFromCache As Boolean = False)
         Dim saveType As SaveListItemType = If(isStructural, SaveListItemType.Structural, SaveListItemType.Editor)
-        ParentSpec.SaveListManager.AddToSaveList(Me, SaveListManager.ActionTypes.HardDelete, objEditorIDs, saveType)
+        Dim action As SaveListManager.ActionTypes = SaveListManager.ActionTypes.HardDelete
+        If Not hardRemove AndAlso IsPersisted Then
+            Dim intChangesBefore As Integer = Changes.Count
+            IsExcluded = True
+            If Changes.Count > intChangesBefore OrElse Changes.ContainsKey("Excluded") OrElse Changes.ContainsKey("IsExcluded") Then action = SaveListManager.ActionTypes.SoftDelete
+        End If
+        ParentSpec.SaveListManager.AddToSaveList(Me, action, objEditorIDs, saveType)
         If removeFromCache Then ParentSpec.CacheAccessor.Remove(EntityType, EntityKey)
         RaiseDeleteNotification()
     End Sub

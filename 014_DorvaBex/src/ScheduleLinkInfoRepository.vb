@@ -29,7 +29,7 @@ Public Class ScheduleLinkInfoRepository
             Using objCommand As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, sqlForSelect, m_objConnection)
                 objCommand.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", id))
 
-                Dim reader As IDataReader = objCommand.ExecuteReader()
+                Using reader As IDataReader = objCommand.ExecuteReader()
                 While reader.Read()
                     Dim objItem As ScheduleLinkInfo = m_bizObjMapperFactory.MapScheduleLinkInfo(reader)
                     objItem.ParentSpec = m_objSpec
@@ -37,6 +37,7 @@ Public Class ScheduleLinkInfoRepository
                     objReturn.Add(objItem)
                 End While
 
+                End Using
             End Using
 
         Catch ex As System.Data.SQLite.SQLiteException

@@ -26,7 +26,7 @@ Public Class ScheduleRepository
             Using objCommand As IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, sqlForSelect, m_objConnection)
                 objCommand.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", id))
 
-                Dim reader As IDataReader = objCommand.ExecuteReader()
+                Using reader As IDataReader = objCommand.ExecuteReader()
                 ' Loops over every row but keeps only the last, so if two rows share a ScheduleID
                 ' the final one read wins.
                 While reader.Read()
@@ -36,6 +36,7 @@ Public Class ScheduleRepository
                     objReturnScedule = objItem
                 End While
 
+                End Using
             End Using
 
         Catch ex As System.Data.SQLite.SQLiteException

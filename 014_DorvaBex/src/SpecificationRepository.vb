@@ -27,13 +27,14 @@ Public Class SpecificationRepository
 
                 objCommand.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", id))
 
-                Dim objReader As System.Data.IDataReader = objCommand.ExecuteReader()
+                Using objReader As System.Data.IDataReader = objCommand.ExecuteReader()
                 ' Only the first row with this ID is read.
                 If objReader.Read() Then
                     ' If(...) yields Object here and the assignment converts it to String, so a
                     ' non-text column value arrives as its string form.
                     versionStr = If(IsDBNull(objReader("DatabaseVersion")), String.Empty, objReader("DatabaseVersion"))
                 End If
+                End Using
             End Using
 
         Catch sqliteEx As System.Data.SQLite.SQLiteException
@@ -63,11 +64,12 @@ Public Class SpecificationRepository
 
                 objCommand.Parameters.Add(Factories.ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", id))
 
-                Dim objReader As System.Data.IDataReader = objCommand.ExecuteReader()
+                Using objReader As System.Data.IDataReader = objCommand.ExecuteReader()
                 ' Only the first row with this ID is read.
                 If objReader.Read() Then
                     contractStr = If(IsDBNull(objReader("ContractInfo")), String.Empty, objReader("ContractInfo"))
                 End If
+                End Using
             End Using
 
         Catch sqliteEx As System.Data.SQLite.SQLiteException

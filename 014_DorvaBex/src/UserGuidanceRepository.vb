@@ -24,7 +24,7 @@ Public Class UserGuidanceRepository
 
             Using objCommand As System.Data.IDbCommand = Factories.ConnectionFactory.GetIDBCommand(m_objSpec.URL, sqlForSelect, m_objConnection)
 
-                Dim objReader As System.Data.IDataReader = objCommand.ExecuteReader()
+                Using objReader As System.Data.IDataReader = objCommand.ExecuteReader()
                 While objReader.Read()
                     Dim item As UserGuidance = m_bizObjMapperFactory.MapUserGuidance(objReader)
                     ' Each item is tied to this spec and marked persisted before it is added.
@@ -32,6 +32,7 @@ Public Class UserGuidanceRepository
                     item.IsPersisted = True
                     objReturn.Add(item)
                 End While
+                End Using
             End Using
 
         Catch ex As System.Data.SQLite.SQLiteException

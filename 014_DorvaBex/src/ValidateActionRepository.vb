@@ -27,7 +27,7 @@ Public Class ValidateActionRepository
             Dim strCmd As String = "SELECT ""ValidateActionID"" , ""ItemID"" , ""ParentEntityID"" , ""ParentSystemOrPrelimID"" , ""ParentSystemOrPrelimNotation"" , ""ParentKeywordID"" , ""ValidateGuidanceID"" , ""DateCreated"" , ""DateLastModified"" , ""ActionStatus"" , ""AdditionalInfo"" , ""IsParked"" FROM ValidateAction WHERE ""ParentSystemOrPrelimID"" = @id"
             Using objCmd As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strCmd, m_objConnection)
                 objCmd.Parameters.Add(ConnectionFactory.GetIDBParameter(m_objSpec.URL, "@id", ParentID))
-                Dim objReader As IDataReader = objCmd.ExecuteReader()
+                Using objReader As IDataReader = objCmd.ExecuteReader()
                 While objReader.Read()
                     ' If the mapper yields another type, TryCast gives Nothing and the next line
                     ' throws. The general handler logs it, and the rows read so far are returned.
@@ -36,6 +36,7 @@ Public Class ValidateActionRepository
                     t.IsPersisted = True
                     listTemp.Add(t)
                 End While
+                End Using
             End Using
         Catch oEx As SQLite.SQLiteException
             ' SQLite result code 6 is SQLITE_LOCKED and 5 is SQLITE_BUSY. Any other SQLite result
@@ -66,13 +67,14 @@ Public Class ValidateActionRepository
 
         Try
             Using objCmd As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strCmd, m_objConnection)
-                Dim objReader As IDataReader = objCmd.ExecuteReader()
+                Using objReader As IDataReader = objCmd.ExecuteReader()
                 While objReader.Read()
                     Dim t As ValidateAction = TryCast(m_bizObjMapperFactory.MapBusinessObject(objReader), DorvaBex.ValidateAction)
                     t.ParentSpec = m_objSpec
                     t.IsPersisted = True
                     listtemp.Add(t)
                 End While
+                End Using
             End Using
         Catch oEx As SQLite.SQLiteException
             If oEx.ResultCode = 6 Then 'database is locked
@@ -101,13 +103,14 @@ Public Class ValidateActionRepository
 
         Try
             Using objCmd As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strCmd, m_objConnection)
-                Dim objReader As IDataReader = objCmd.ExecuteReader()
+                Using objReader As IDataReader = objCmd.ExecuteReader()
                 While objReader.Read()
                     Dim t As ValidateAction = TryCast(m_bizObjMapperFactory.MapBusinessObject(objReader), DorvaBex.ValidateAction)
                     t.ParentSpec = m_objSpec
                     t.IsPersisted = True
                     listtemp.Add(t)
                 End While
+                End Using
             End Using
         Catch oEx As SQLite.SQLiteException
             If oEx.ResultCode = 6 Then 'database is locked

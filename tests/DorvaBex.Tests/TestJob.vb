@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Diagnostics
 Imports System.Data.SQLite
 Imports System.IO
 Imports DorvaBex
@@ -6,8 +7,8 @@ Imports DorvaBex
 ''' <summary>
 ''' A job file made from the shipped schema (Schema/Specification.sql, embedded in DorvaBex.dll),
 ''' holding one small Uniclass classification: group 24, subgroup 24_67, work section 24_67_09 and
-''' clause 24_67_09_13, a system outline on the work section and a clause linked under it, each
-''' with a keyword.
+''' clause 24_67_09_13, a system outline on the work section and a clause linked under it (by a
+''' keyword link from the system's keyword), each with a keyword.
 ''' </summary>
 Public NotInheritable Class TestJob
     Implements IDisposable
@@ -23,6 +24,17 @@ Public NotInheritable Class TestJob
 
     Public ReadOnly Folder As String
     Public ReadOnly FileName As String
+    Private ReadOnly m_log As New LogCapture()
+
+    ''' <summary>
+    ''' The error and warning entries the library logged while this job was open (it logs many
+    ''' faults instead of throwing them).
+    ''' </summary>
+    Public ReadOnly Property LoggedProblems As List(Of String)
+        Get
+            Return m_log.Problems
+        End Get
+    End Property
 
     Public Sub New(Optional ByVal databaseVersion As String = Nothing)
         Folder = Path.Combine(Path.GetTempPath(), "DorvaBexTests", Guid.NewGuid().ToString("N"))
@@ -36,6 +48,7 @@ Public NotInheritable Class TestJob
             Seed(conn)
         End Using
         QUAVOVEXSpecMan.LoggedInUser = New User("tester@example.org", "tester", Nothing, 7)
+        Trace.Listeners.Add(m_log)
     End Sub
 
     Public Shared Function ReadSchema() As String
@@ -82,6 +95,7 @@ Public NotInheritable Class TestJob
 
         AddKeyword(conn, SystemKeywordID, SystemID, "Description", "<Txt>Loadbearing brick wall</Txt>")
         AddKeyword(conn, ClauseKeywordID, ClauseID, "Mortar", "")
+        Execute(conn, "INSERT INTO LinkKeywordToEntity (ParentKeywordID, ChildEntityID, Excluded, SortOrder) VALUES (@k, @e, 0, 1)", "@k", SystemKeywordID, "@e", ClauseID)
     End Sub
 
     Private Shared Sub AddItem(conn As SQLiteConnection, id As Guid, parentID As Guid?, notation As String, title As String, type As Integer, classificationID As Guid)
@@ -108,7 +122,12 @@ Public NotInheritable Class TestJob
         Return spec
     End Function
 
+    Public Sub AssertNoProblems()
+        Xunit.Assert.True(LoggedProblems.Count = 0, String.Join(Environment.NewLine, LoggedProblems))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
+        Trace.Listeners.Remove(m_log)
         Try
             Directory.Delete(Folder, True)
         Catch ex As IOException
@@ -192,4 +211,25 @@ Public Class UpgradeListener
     Public Function SoftwareUpgradeRequired(strFileName As String, objRequiredVersion As Version) As Boolean Implements IUpgradeSpecProgress.SoftwareUpgradeRequired
         Return False
     End Function
+End Class
+
+''' <summary>
+''' Keeps the error and warning entries written to the trace log.
+''' </summary>
+Public Class LogCapture
+    Inherits TraceListener
+
+    Public ReadOnly Problems As New List(Of String)
+
+    Public Overrides Sub Write(message As String)
+    End Sub
+
+    Public Overrides Sub WriteLine(message As String)
+        If message Is Nothing Then Exit Sub
+        If message.Contains("[ERROR]") OrElse message.Contains("[WARNING]") OrElse message.Contains("[Exception]") Then
+            SyncLock Problems
+                Problems.Add(message)
+            End SyncLock
+        End If
+    End Sub
 End Class

@@ -1,0 +1,90 @@
+Imports DorvaBex
+Imports Xunit
+
+Public Class EditAndSaveTests
+
+    <Fact>
+    Public Sub EditEntityTitle_SaveAll_WritesNewTitle()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim clause As Entity = spec.GetEntityByID(TestJob.ClauseID)
+            clause.Title = "Fair-faced brickwork"
+            clause.Update()
+            Assert.True(spec.SaveListManager.HasSaveItems())
+
+            spec.SaveListManager.SaveAll(New CacheListener())
+
+            Assert.False(spec.SaveListManager.HasSaveItems())
+            Assert.Equal("Fair-faced brickwork", job.Scalar("SELECT Title FROM Entity WHERE EntityID = @id", "@id", TestJob.ClauseID))
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CreateEntityAndKeyword_SaveAll_InsertsRows()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim clause As GenericEntity = GenericEntity.CreateNewEntity(spec)
+            clause.Title = "Copings"
+            clause.PrimaryClassificationItemID = TestJob.ClauseItemID
+            clause.Add()
+            Dim keyword As Keyword = Keyword.CreateKeyword(spec)
+            keyword.ParentEntityID = clause.EntityID
+            keyword.KeywordName = "Material"
+            keyword.KeywordValue = "<Txt>Precast concrete</Txt>"
+            keyword.Add()
+
+            spec.SaveListManager.SaveAll(New CacheListener())
+
+            Assert.Equal("Copings", job.Scalar("SELECT Title FROM Entity WHERE EntityID = @id", "@id", clause.EntityID))
+            Assert.Equal("Material", job.Scalar("SELECT KeywordName FROM Keyword WHERE ParentEntityID = @id", "@id", clause.EntityID))
+            Assert.True(clause.IsPersisted)
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RemoveSystem_SaveStructure_ExcludesSystemItsKeywordAndLink_SoReopenedJobLeavesItOut()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim objSystem As SystemEntity = CType(spec.GetEntityByID(TestJob.SystemID), SystemEntity)
+            spec.CacheAccessor.LoadEntityIntoCache(CType(objSystem, Entity))
+
+            objSystem.Remove(New ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}, isStructural:=True)
+            spec.SaveListManager.SaveStructure()
+            spec.Close()
+
+            Assert.Equal(True, job.Scalar("SELECT Excluded FROM Entity WHERE EntityID = @id", "@id", TestJob.SystemID))
+            Assert.Equal(True, job.Scalar("SELECT Excluded FROM Keyword WHERE KeywordID = @id", "@id", TestJob.SystemKeywordID))
+            Assert.Equal(True, job.Scalar("SELECT Excluded FROM LinkKeywordToEntity"))
+            Dim reopened As Specification = job.Open()
+            Assert.Null(reopened.GetEntityByID(TestJob.SystemID))
+            Assert.NotNull(reopened.GetEntityByID(TestJob.ClauseID))
+            job.AssertNoProblems()
+            reopened.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DiscardAll_DropsQueuedCreation()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim clause As GenericEntity = GenericEntity.CreateNewEntity(spec)
+            clause.Title = "Discarded"
+            clause.PrimaryClassificationItemID = TestJob.ClauseItemID
+            clause.Add()
+            Assert.NotNull(spec.GetEntityByID(clause.EntityID))
+
+            spec.SaveListManager.DiscardAll()
+            spec.SaveListManager.SaveAll(New CacheListener())
+
+            Assert.False(spec.SaveListManager.HasSaveItems())
+            Assert.Null(spec.GetEntityByID(clause.EntityID))
+            Assert.Equal(0L, job.Scalar("SELECT COUNT(*) FROM Entity WHERE EntityID = @id", "@id", clause.EntityID))
+            spec.Close()
+        End Using
+    End Sub
+
+End Class
