@@ -96,6 +96,11 @@ Public NotInheritable Class TestJob
         AddKeyword(conn, SystemKeywordID, SystemID, "Description", "<Txt>Loadbearing brick wall</Txt>")
         AddKeyword(conn, ClauseKeywordID, ClauseID, "Mortar", "")
         Execute(conn, "INSERT INTO LinkKeywordToEntity (ParentKeywordID, ChildEntityID, Excluded, SortOrder) VALUES (@k, @e, 0, 1)", "@k", SystemKeywordID, "@e", ClauseID)
+
+        Dim sourceID As Guid = Guid.NewGuid()
+        Execute(conn, "INSERT INTO SourceDocument (SourceID, Title, ServiceLevel) VALUES (@id, 'Library', 7)", "@id", sourceID)
+        Execute(conn, "INSERT INTO LinkEntityToSourceDocument (EntityID, SourceID, Level) VALUES (@e, @s, 1)", "@e", SystemID, "@s", sourceID)
+        Execute(conn, "INSERT INTO LinkEntityToSourceDocument (EntityID, SourceID, Level) VALUES (@e, @s, 1)", "@e", ClauseID, "@s", sourceID)
     End Sub
 
     Private Shared Sub AddItem(conn As SQLiteConnection, id As Guid, parentID As Guid?, notation As String, title As String, type As Integer, classificationID As Guid)

@@ -1,0 +1,55 @@
+Imports System.IO
+Imports DorvaBex
+Imports Xunit
+
+Public Class SpecificationJobTests
+
+    <Fact>
+    Public Sub Search_FindsKeywordByValueAndByClauseTitle()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            spec.CacheAccessor.LoadEntityIntoCache(spec.GetEntityByID(TestJob.SystemID))
+
+            Assert.Equal({TestJob.SystemKeywordID}, spec.GetSpecObjectsBasedOnStringSearch("LOADBEARING").Select(Function(k) k.KeywordID).ToArray())
+            Assert.Contains(spec.GetSpecObjectsBasedOnStringSearch("brickwork"), Function(k) k.KeywordID = TestJob.ClauseKeywordID)
+            Assert.Empty(spec.GetSpecObjectsBasedOnStringSearch("timber"))
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CreateBackup_CopiesTheJobFile_AndRefusesToOverwrite()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim backup As String = Path.Combine(job.Folder, "backup.spex")
+            spec.CreateBackup(backup)
+
+            Dim copy As Specification = New QUAVOVEXSpecMan().OpenSpecification(backup, New UpgradeListener(), Nothing)
+            copy.CacheAccessor.PrimeCache(Me, New ComponentModel.DoWorkEventArgs(New CacheListener()))
+            Assert.Equal({"24"}, copy.GetGroups().Select(Function(g) g.Notation).ToArray())
+            Assert.Throws(Of IOException)(Sub() spec.CreateBackup(backup))
+            copy.Close()
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub JobTitleChange_SaveAll_WritesTitleAndRaisesChangeTitle()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim raised As String = Nothing
+            AddHandler spec.ChangeTitle, Sub(title) raised = title
+
+            Dim details As JobDetails = spec.JobDetails
+            details.Title = "Library extension"
+            details.Update()
+            spec.SaveListManager.SaveAll(New CacheListener())
+
+            Assert.Equal("Library extension", raised)
+            Assert.Equal("Library extension", job.Scalar("SELECT Title FROM Document WHERE ID = 1"))
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
+End Class
