@@ -162,12 +162,12 @@ Namespace Repositories
                         For Each onedoclink As XElement In objAllDocLinks
                             newDocLink = onedoclink.Value
                             newDocLink = newDocLink.TrimEnd()
-                            sNewDocumentKeywords = objParsedKeyword.ToString(SaveOptions.DisableFormatting)
+                            sNewDocumentKeywords = objParsedKeyword.ToString(System.Xml.Linq.SaveOptions.DisableFormatting)
                             ' Replace swaps every occurrence of the first matching link's
                             ' unformatted markup for the trimmed link text, turning the link into
                             ' plain text. For example, <Doc type="id">Plan A </Doc> becomes Plan
                             ' A.
-                            sNewDocumentKeywords = sNewDocumentKeywords.Replace(objAllDocLinks.First().ToString(SaveOptions.DisableFormatting), newDocLink)
+                            sNewDocumentKeywords = sNewDocumentKeywords.Replace(objAllDocLinks.First().ToString(System.Xml.Linq.SaveOptions.DisableFormatting), newDocLink)
                         Next
                         oneKeyword.KeywordValue = sNewDocumentKeywords
                         objKeywordsUpdated.Add(oneKeyword.KeywordID)

@@ -4,7 +4,6 @@ Option Infer Off
 Imports System.Data.SqlClient
 Imports System.Data.Entity
 Imports System.Data.Objects
-Imports System.ServiceModel.DomainServices.Client
 Imports LorviVan.Domain
 Imports QUAVOVEXLogging
 

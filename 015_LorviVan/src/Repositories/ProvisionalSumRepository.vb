@@ -1,6 +1,5 @@
 Imports System.Data.Entity
 Imports System.Data.Objects
-Imports System.ServiceModel.DomainServices.Client
 Imports QUAVOVEXLogging
 Imports LorviVan.Domain
 

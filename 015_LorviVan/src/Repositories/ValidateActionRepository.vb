@@ -475,7 +475,7 @@ Namespace Repositories
         ''' <summary>
         ''' Gets all ValidateActions that have an outstanding action type
         ''' </summary>
-        Public Shared Function GetOutstandingValidateActions(ByVal strConnectionUrl As String, ByVal objCurrentIncompleteGUID As Guid) As List(Of ValidateAction)
+        Public Shared Overloads Function GetOutstandingValidateActions(ByVal strConnectionUrl As String, ByVal objCurrentIncompleteGUID As Guid) As List(Of ValidateAction)
             Try
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' Returns every pending, non-parked action except those from the polling run
