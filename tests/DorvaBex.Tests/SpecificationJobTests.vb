@@ -53,3 +53,23 @@ Public Class SpecificationJobTests
     End Sub
 
 End Class
+
+Public Class BrokenLinkTests
+
+    <Fact>
+    Public Sub GetKeywordsWithBrokenLinks_ReportsOnlyTheLinkToAMissingClause()
+        Using job As New TestJob()
+            Dim brokenID As Guid = Guid.NewGuid()
+            job.Scalar("UPDATE Keyword SET KeywordValue = @v WHERE KeywordID = @id", "@v", "<Txt>See <RlEnt id=""" & TestJob.ClauseID.ToString() & """/></Txt>", "@id", TestJob.SystemKeywordID)
+            job.Scalar("INSERT INTO Keyword (KeywordID, ParentEntityID, KeywordName, KeywordValue, KeywordType, SortOrder, Excluded) VALUES (@id, @e, 'Related', @v, 3, 2, 0)",
+                       "@id", brokenID, "@e", TestJob.SystemID, "@v", "<Txt>See <RlEnt id=""" & Guid.NewGuid().ToString() & """/></Txt>")
+            Dim spec As Specification = job.Open()
+
+            Dim broken As List(Of Keyword) = spec.GetKeywordsWithBrokenLinks(New CacheListener())
+
+            Assert.Equal({brokenID}, broken.Select(Function(k) k.KeywordID).ToArray())
+            spec.Close()
+        End Using
+    End Sub
+
+End Class
