@@ -1,0 +1,47 @@
+Imports DorvaBex
+Imports Xunit
+
+Public Class KeywordAndClassificationTests
+
+    <Fact>
+    Public Sub InsertNewKeywordAfter_ThenMoveItUp_SaveAll_WritesTheNewOrder()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim system As Entity = spec.GetEntityByID(TestJob.SystemID)
+            spec.CacheAccessor.LoadEntityIntoCache(system)
+            Dim description As Keyword = spec.GetKeywordByID(TestJob.SystemKeywordID)
+
+            Dim added As Keyword = description.InsertNewKeywordAfter(New List(Of Guid) From {TestJob.SystemID}, False)
+            Assert.Equal(description.SortOrder.Value + 1, added.SortOrder.Value)
+            added.MoveKeywordUp()
+            spec.SaveListManager.SaveAll(New CacheListener())
+
+            Assert.True(CInt(job.Scalar("SELECT SortOrder FROM Keyword WHERE KeywordID = @id", "@id", added.KeywordID)) <
+                        CInt(job.Scalar("SELECT SortOrder FROM Keyword WHERE KeywordID = @id", "@id", TestJob.SystemKeywordID)))
+            Assert.Equal("New clause item 1", job.Scalar("SELECT KeywordName FROM Keyword WHERE KeywordID = @id", "@id", added.KeywordID))
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CreateCAWSWorkSection_UnderSubGroup_SaveAll_IsListedUnderIt()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim workSection As ClassificationItem = ClassificationItem.CreateCAWSWorkSection(spec, "24", "67", "12", "Blockwork walls")
+            workSection.ParentClassificationItemID = TestJob.SubGroupID
+            workSection.ClassificationID = spec.GetGroups()(0).ClassificationID
+            workSection.Add()
+            spec.SaveListManager.SaveAll(New CacheListener())
+
+            Assert.Equal("24_67_12", job.Scalar("SELECT Notation FROM ClassificationItem WHERE ClassificationItemID = @id", "@id", workSection.ClassificationItemID))
+            Dim reopened As Specification = job.Open()
+            Dim subGroup As ClassificationItem = reopened.GetGroups()(0).GetSubGroups(True)(0)
+            Assert.Equal({"24_67_09", "24_67_12"}, subGroup.GetWorkSections(True).Select(Function(w) w.Notation).ToArray())
+            job.AssertNoProblems()
+            spec.Close()
+            reopened.Close()
+        End Using
+    End Sub
+
+End Class
