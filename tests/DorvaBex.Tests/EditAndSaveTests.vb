@@ -88,3 +88,44 @@ Public Class EditAndSaveTests
     End Sub
 
 End Class
+
+Public Class SaveEditorTests
+
+    <Fact>
+    Public Sub SaveEditor_WritesOnlyThatEditorsChanges()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim clause As Entity = spec.GetEntityByID(TestJob.ClauseID)
+            clause.Title = "Facing brickwork to plinth"
+            clause.Update(New List(Of Guid) From {TestJob.SystemID})
+            Dim system As Entity = spec.GetEntityByID(TestJob.SystemID)
+            system.Title = "Cavity wall system"
+            system.Update(New List(Of Guid) From {Guid.NewGuid()})
+
+            spec.SaveListManager.SaveEditor(New CacheListener(), TestJob.SystemID, "Masonry wall system")
+
+            Assert.Equal("Facing brickwork to plinth", job.Scalar("SELECT Title FROM Entity WHERE EntityID = @id", "@id", TestJob.ClauseID))
+            Assert.Equal("Masonry wall system", job.Scalar("SELECT Title FROM Entity WHERE EntityID = @id", "@id", TestJob.SystemID))
+            Assert.True(spec.SaveListManager.HasSaveItems())
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RemoveKeywordWithChildren_SaveAll_ExcludesIt()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            spec.CacheAccessor.LoadEntityIntoCache(spec.GetEntityByID(TestJob.ClauseID))
+            Dim mortar As Keyword = spec.GetKeywordByID(TestJob.ClauseKeywordID)
+
+            mortar.RemoveWithChildren(New List(Of Guid) From {TestJob.SystemID}, False)
+            spec.SaveListManager.SaveAll(New CacheListener())
+
+            Assert.Equal(True, job.Scalar("SELECT Excluded FROM Keyword WHERE KeywordID = @id", "@id", TestJob.ClauseKeywordID))
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
+End Class
