@@ -129,3 +129,24 @@ Public Class SaveEditorTests
     End Sub
 
 End Class
+
+Public Class SaveListRuleTests
+
+    <Fact>
+    Public Sub CreatedThenRemovedBeforeSaving_WritesNothing()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim clause As GenericEntity = GenericEntity.CreateNewEntity(spec)
+            clause.Title = "Temporary"
+            clause.PrimaryClassificationItemID = TestJob.ClauseItemID
+            clause.Add()
+            clause.Remove(New List(Of Guid), False, True, True)
+
+            Assert.False(spec.SaveListManager.HasSaveItems())
+            spec.SaveListManager.SaveAll(New CacheListener())
+            Assert.Equal(0L, job.Scalar("SELECT COUNT(*) FROM Entity WHERE EntityID = @id", "@id", clause.EntityID))
+            spec.Close()
+        End Using
+    End Sub
+
+End Class
