@@ -388,7 +388,7 @@ Public Class ToolsAndHelpTests
 
             Run(p.Main, "mnuCheckForUpdates_Click", Nothing, EventArgs.Empty)
             Assert.True(WaitFor(Function() Not CBool(Member(p.Main, "m_boolCheckUpdates"))))
-            Assert.Equal("http://updates.example/c.htm", CType(Member(p.Main, "m_objOnlineUpdates"), QuadeLix.clsQUAVOVEXOnlineUpdates).InfoURL)
+            Assert.Equal("http://127.0.0.1:1/c.htm", CType(Member(p.Main, "m_objOnlineUpdates"), QuadeLix.clsQUAVOVEXOnlineUpdates).InfoURL)
         End Using
     End Sub
 

@@ -214,7 +214,7 @@ Friend Class UpdateServerFixture
 
     Public Sub New()
         File.WriteAllText(m_strFile, "<Versions><Product><ID>CostTracking</ID><Version>99.0.0.0</Version><RequiredVersion>1.0</RequiredVersion>" &
-            "<URLDownload>http://updates.example/c.msi</URLDownload><URLInfo>http://updates.example/c.htm</URLInfo></Product></Versions>")
+            "<URLDownload>http://127.0.0.1:1/c.msi</URLDownload><URLInfo>http://127.0.0.1:1/c.htm</URLInfo></Product></Versions>")
         Dim objPort As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         objPort.Start()
         Dim intPort As Integer = CType(objPort.LocalEndpoint, Net.IPEndPoint).Port
