@@ -95,4 +95,18 @@ Public Class ValidateTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ValidateOptions_SetTwice_AreReadBackFromTheOptionsTable()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open(prime:=False)
+            spec.SetValidateOptionsInDb("<Options poll=""daily"" />")
+            spec.SetValidateOptionsInDb("<Options poll=""weekly"" />")
+
+            Assert.Equal("<Options poll=""weekly"" />", spec.GetValidateOptionsFromDb())
+            Assert.Equal(1L, job.Scalar("SELECT COUNT(*) FROM Options"))
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
 End Class
