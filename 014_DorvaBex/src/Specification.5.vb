@@ -533,7 +533,7 @@ Partial Public Class Specification
             If _multiplayerManager Is Nothing Then
                 ' Created on first use. Checkout and checkin share this one instance, so the
                 ' checkin can find the checkouts made earlier.
-                _multiplayerManager = MultiplayerFactory.CreateBinaryManager(Me.URL, UserUtility.LoggedInUserID)
+                _multiplayerManager = MultiplayerFactory.CreateBinaryManager(Me.URL, Function() UserUtility.LoggedInUserID)
             End If
             Return _multiplayerManager
         End Get

@@ -148,14 +148,14 @@ namespace QUAVOVEXMultiplayerManager
     {
         private readonly string _checkoutFile;
         private readonly string _flagFile;
-        private string _currentUser;
+        private readonly Func<string> _currentUser;
         private bool _closed;
         private FileSystemWatcher _watcher;
         private DateTime _knownWriteTime;
         private FileOutOfDateEventHandler _fileOutOfDate;
         private FileCheckOutChangedEventHandler _checkOutChanged;
 
-        public BinaryMultiplayerManager(string specificationFile, string currentUser)
+        public BinaryMultiplayerManager(string specificationFile, Func<string> currentUser)
         {
             if (string.IsNullOrEmpty(specificationFile)) throw new ArgumentNullException(nameof(specificationFile));
             SpecificationFile = specificationFile;
@@ -168,8 +168,11 @@ namespace QUAVOVEXMultiplayerManager
 
         public string CurrentUser
         {
-            get => string.IsNullOrEmpty(_currentUser) ? Environment.UserName : _currentUser;
-            set => _currentUser = value;
+            get
+            {
+                string user = _currentUser?.Invoke();
+                return string.IsNullOrEmpty(user) ? Environment.UserName : user;
+            }
         }
 
         public bool IsClosed => _closed || !File.Exists(SpecificationFile);

@@ -85,7 +85,7 @@ namespace QUAVOVEXMultiplayerManager
     public interface IMultiplayerManager
     {
         string SpecificationFile { get; }
-        string CurrentUser { get; set; }
+        string CurrentUser { get; }
         bool IsClosed { get; }
 
         event FileOutOfDateEventHandler FileOutOfDate;
@@ -121,8 +121,11 @@ namespace QUAVOVEXMultiplayerManager
 
     public static class MultiplayerFactory
     {
-        /// <summary>A manager that keeps the check-outs of specificationFile in binary files beside it.</summary>
-        public static IMultiplayerManager CreateBinaryManager(string specificationFile, string currentUser = null)
+        /// <summary>
+        /// A manager that keeps the check-outs of specificationFile in binary files beside it, for the
+        /// user that currentUser names at each call (the machine's user when it names none).
+        /// </summary>
+        public static IMultiplayerManager CreateBinaryManager(string specificationFile, Func<string> currentUser = null)
         {
             return new BinaryMultiplayerManager(specificationFile, currentUser);
         }
