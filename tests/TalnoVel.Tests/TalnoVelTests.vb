@@ -393,3 +393,31 @@ Public Class ToolsAndHelpTests
     End Sub
 
 End Class
+
+Public Class ErrorPathTests
+
+    <Fact>
+    Public Sub OpeningAMissingFile_AsksToBrowseAndOpensNothing()
+        Using p As New Program, d As New Dialogs
+            d.MessageAnswer = DialogResult.No
+            p.Main.OpenSpreadSheet(Path.Combine(p.Folder, "gone.sdlx"))
+            Assert.Contains(d.Shown, Function(s) s.Contains("Unable to locate spreadsheet."))
+            Assert.Empty(p.Titles)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewSpreadsheet_FromAReadOnlySource_IsRefused()
+        Using p As New Program, d As New Dialogs
+            Dim strSpec As String = Path.Combine(p.Folder, "job.spec")
+            File.WriteAllText(strSpec, "<Specification Title='Job'><StyleSheet/></Specification>")
+            File.SetAttributes(strSpec, FileAttributes.ReadOnly)
+            Dim strFile As String = Path.Combine(p.Folder, "Spec.sdlx")
+            Assert.False(CBool(Run(p.Main, "CreateSpreadSheet", "Spec", strFile, NBSCTShared.QUAVOVEXFileType.QUAVOVEXBuildingSpecification, strSpec, Nothing, "GPB")))
+            Assert.Contains(d.Shown, Function(s) s.Contains("from the selected specification. The file is read-only."))
+            Assert.False(File.Exists(strFile))
+            File.SetAttributes(strSpec, FileAttributes.Normal)
+        End Using
+    End Sub
+
+End Class
