@@ -92,6 +92,8 @@ Public Class frmCrashReport
         strComputerInfo.Append("==============" & vbCrLf)
 
         Dim query As New ManagementObjectSearcher("SELECT * FROM Win32_OperatingSystem")
+        ' Where WMI cannot be queried the section is left empty, as a bad property is.
+        Try
         For Each queryObj As ManagementObject In query.Get()
             For Each objProp As PropertyData In queryObj.Properties
                 ' Each property is tried on its own so one bad value only drops that line, not the
@@ -103,12 +105,16 @@ Public Class frmCrashReport
                 End Try
             Next
         Next
+        Catch ex As Exception
+            'Eat the error
+        End Try
 
         strComputerInfo.Append(vbCrLf)
         strComputerInfo.Append("Computer Information" & vbCrLf)
         strComputerInfo.Append("====================" & vbCrLf)
 
         query = New ManagementObjectSearcher("SELECT * FROM Win32_ComputerSystem")
+        Try
         For Each queryObj As ManagementObject In query.Get()
             For Each objProp As PropertyData In queryObj.Properties
                 Try
@@ -135,6 +141,9 @@ Public Class frmCrashReport
                 End Try
             Next
         Next
+        Catch ex As Exception
+            'Eat the error
+        End Try
         Return strComputerInfo.ToString
     End Function
 
