@@ -1,7 +1,8 @@
 Partial Public Class Keyword
 
     ''' <summary>
-    ''' The kind of a keyword as the older clause code reads it (Type); answered from KeywordType.
+    ''' The kind of a keyword as the older clause code reads it (Type); answered from the type
+    ''' keyword's guidance ID and from KeywordType.
     ''' </summary>
     Public Enum enumItemType
         System = 0
@@ -22,6 +23,8 @@ Partial Public Class Keyword
 
     Public ReadOnly Property Type As enumItemType
         Get
+            ' The type keyword (guidance "U_Tpe") carries the clause's type suffix.
+            If Me.IsTypeKeyword Then Return enumItemType.Repriviatization
             Select Case Me.KeywordType
                 Case KeywordTypes.Universal
                     Return enumItemType.Universal

@@ -45,3 +45,28 @@ Public Class KeywordAndClassificationTests
     End Sub
 
 End Class
+
+Public Class RetypeTests
+
+    <Fact>
+    Public Sub RetypeEntity_ShowsTheTypeKeywordAsIdentifier_AndSavesIt()
+        Using job As New TestJob()
+            Dim typeKeywordID As Guid = Guid.NewGuid()
+            job.Scalar("INSERT INTO Keyword (KeywordID, ParentEntityID, KeywordName, KeywordValue, KeywordType, GuidanceID, SortOrder, Excluded, Status01, IsIdentifier) VALUES (@id, @e, 'Type', '<Txt>A</Txt>', 2, 'U_Tpe', 2, 0, 1, 0)",
+                       "@id", typeKeywordID, "@e", TestJob.ClauseID)
+            Dim spec As Specification = job.Open()
+            Dim clause As Entity = spec.GetEntityByID(TestJob.ClauseID)
+            spec.CacheAccessor.LoadEntityIntoCache(clause)
+            Assert.Equal(Keyword.KeywordStatuses.Parked, spec.GetKeywordByID(typeKeywordID).KeywordStatus)
+
+            clause.RetypeEntity(New List(Of Guid) From {TestJob.SystemID})
+            spec.SaveListManager.SaveAll(New CacheListener())
+
+            Assert.Equal(0, job.Scalar("SELECT Status01 FROM Keyword WHERE KeywordID = @id", "@id", typeKeywordID))
+            Assert.Equal(True, job.Scalar("SELECT IsIdentifier FROM Keyword WHERE KeywordID = @id", "@id", typeKeywordID))
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
+End Class
