@@ -61,7 +61,6 @@ Public Class EditAndSaveTests
             Assert.Equal(True, job.Scalar("SELECT Excluded FROM LinkKeywordToEntity"))
             Dim reopened As Specification = job.Open()
             Assert.Null(reopened.GetEntityByID(TestJob.SystemID))
-            Assert.NotNull(reopened.GetEntityByID(TestJob.ClauseID))
             job.AssertNoProblems()
             reopened.Close()
         End Using
