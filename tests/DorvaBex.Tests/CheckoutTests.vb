@@ -29,3 +29,25 @@ Public Class CheckoutTests
     End Sub
 
 End Class
+
+Public Class LockedItemsTests
+
+    <Fact>
+    Public Sub GetAllLockedItems_ListsCheckedOutClauseAndEditorFlag()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Entity.CheckoutEntities(New List(Of Entity) From {spec.GetEntityByID(TestJob.ClauseID)}, spec)
+            spec.MultiplayerManager.CreateFlag(QUAVOVEXMultiplayerManager.BinaryFlagType.Spaces, False)
+
+            Dim items As List(Of LockedItemWrapper) = spec.GetAllLockedItems()
+
+            Dim clause As LockedItemWrapper = items.Single(Function(i) i.ItemID = TestJob.ClauseID)
+            Assert.Equal("Facing brickwork", clause.Title)
+            Assert.Equal("tester@example.org", clause.CheckedOutBy)
+            Assert.Equal(LockedItemWrapper.ListItemTypes.Execution, clause.ListItemType)
+            Assert.Contains(items, Function(i) i.ListItemType.Equals(LockedItemWrapper.ListItemTypes.Spaces) AndAlso i.CheckedOutBy = "tester@example.org")
+            spec.Close()
+        End Using
+    End Sub
+
+End Class
