@@ -6,8 +6,7 @@ Imports LorviVan.Repositories
 ''' <summary>
 ''' A job file made from the shipped schema: 014's Specification.sql (embedded in DorvaBex.dll)
 ''' and then 015's LorviVan.sql, with one work section (classification item F10) holding one
-''' system (Type 0) whose keyword links a clause below it. GUIDs are stored as text, the form in
-''' which the Entity Framework provider of System.Data.SQLite binds them in queries and writes.
+''' system (Type 0) whose keyword links a clause below it.
 ''' </summary>
 Public NotInheritable Class JobFile
     Implements IDisposable
@@ -25,7 +24,7 @@ Public NotInheritable Class JobFile
         Directory.CreateDirectory(Folder)
         Url = Path.Combine(Folder, "job.spex")
         SQLiteConnection.CreateFile(Url)
-        Using conn As New SQLiteConnection("Data Source=" & Url & ";BinaryGUID=False")
+        Using conn As New SQLiteConnection("Data Source=" & Url)
             conn.Open()
             Execute(conn, ReadResource(GetType(DorvaBex.ValidateActionHelper), "DorvaBex.Specification.sql"))
             Execute(conn, ReadResource(GetType(ConnectionFactory), "LorviVan.LorviVan.sql"))
@@ -53,7 +52,7 @@ Public NotInheritable Class JobFile
     End Sub
 
     Public Function Scalar(ByVal sql As String, ParamArray values() As Object) As Object
-        Using conn As New SQLiteConnection("Data Source=" & Url & ";BinaryGUID=False")
+        Using conn As New SQLiteConnection("Data Source=" & Url)
             conn.Open()
             Using cmd As New SQLiteCommand(sql, conn)
                 For i As Integer = 0 To values.Length - 1
