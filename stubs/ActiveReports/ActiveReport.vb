@@ -148,31 +148,31 @@ Public Class ActiveReport
         Return result
     End Function
 
-    Public ReadOnly Property PageHeader As PageHeader
+    Friend ReadOnly Property PageHeader As PageHeader
         Get
             Return CType(FirstOf(SectionType.PageHeader), PageHeader)
         End Get
     End Property
 
-    Public ReadOnly Property PageFooter As PageFooter
+    Friend ReadOnly Property PageFooter As PageFooter
         Get
             Return CType(FirstOf(SectionType.PageFooter), PageFooter)
         End Get
     End Property
 
-    Public ReadOnly Property Detail As Detail
+    Friend ReadOnly Property Detail As Detail
         Get
             Return CType(FirstOf(SectionType.Detail), Detail)
         End Get
     End Property
 
-    Public ReadOnly Property ReportHeader As ReportHeader
+    Friend ReadOnly Property ReportHeader As ReportHeader
         Get
             Return CType(FirstOf(SectionType.ReportHeader), ReportHeader)
         End Get
     End Property
 
-    Public ReadOnly Property ReportFooter As ReportFooter
+    Friend ReadOnly Property ReportFooter As ReportFooter
         Get
             Return CType(FirstOf(SectionType.ReportFooter), ReportFooter)
         End Get

@@ -232,6 +232,21 @@ Namespace Document
         ''' <summary>Pages painted by the last Print.</summary>
         Public Property PagesPrinted As Integer
 
+        ''' <summary>Runs the print events with each page painted on a bitmap (no printer needed).</summary>
+        Friend Sub PrintOffscreen()
+            Dim args As New PrintEventArgs()
+            OnBeginPrint(args)
+            Dim bMore As Boolean = True
+            While bMore AndAlso Not args.Cancel
+                Using bmp As New Bitmap(850, 1100), g As Graphics = Graphics.FromImage(bmp)
+                    Dim e As New PrintPageEventArgs(g, New Rectangle(100, 100, 650, 900), New Rectangle(0, 0, 850, 1100), Nothing)
+                    OnPrintPage(e)
+                    bMore = e.HasMorePages
+                End Using
+            End While
+            OnEndPrint(args)
+        End Sub
+
         Protected Overrides Sub OnBeginPrint(ByVal e As PrintEventArgs)
             m_next = 0
             PagesPrinted = 0
@@ -309,8 +324,11 @@ Namespace Document
                     If dlg.ShowDialog() <> DialogResult.OK Then Return False
                 End Using
             End If
-            If PrinterSettings.InstalledPrinters.Count = 0 Then m_printer.PrintController = New PreviewPrintController()
-            m_printer.Print()
+            If PrinterSettings.InstalledPrinters.Count = 0 Then
+                m_printer.PrintOffscreen()
+            Else
+                m_printer.Print()
+            End If
             Return True
         End Function
 

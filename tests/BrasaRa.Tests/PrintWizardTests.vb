@@ -1,33 +1,191 @@
+Imports System.IO
 Imports SchedData
 Imports BrasaRa
 Imports Xunit
 
 Public Class PrintWizardTests
 
+    ''' <summary>Opens the wizard on the document, hands it to onWizard, answers other windows with No/OK.</summary>
+    Private Shared Sub InWizard(ByVal pm As PublishManager, ByVal docType As PrintDocumentType, ByVal onWizard As Action(Of frmPrintOptions), Optional ByVal onOther As Action(Of Form) = Nothing)
+        WithForms(Sub() pm.ShowPrintWizard(docType),
+            Sub(f)
+                If TypeOf f Is frmPrintOptions Then
+                    onWizard(DirectCast(f, frmPrintOptions))
+                    f.Close()
+                ElseIf onOther IsNot Nothing Then
+                    onOther(f)
+                Else
+                    ClickButton(f, "No", "OK")
+                End If
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Wizard_ForASchedule_ListsHeadingsAndTrades()
+        Dim sections As String() = Nothing, tags As String() = Nothing, trades As String() = Nothing
+        Dim bTradesOffered As Boolean
+        Using pm As New PublishManager(MakeSchedule(), Nothing)
+            InWizard(pm, PrintDocumentType.ScheduleOfWork,
+                Sub(w)
+                    sections = w.tvSections.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
+                    tags = w.tvSections.Nodes.Cast(Of TreeNode)().Select(Function(n) CStr(n.Tag)).ToArray()
+                    trades = w.tvTrades.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
+                    bTradesOffered = w.radTrades.Visible AndAlso w.radTrades.Enabled
+                End Sub)
+        End Using
+        Assert.Equal({"10 Groundworks", "20 Plumbing"}, sections)
+        Assert.Equal({"H10", "H20"}, tags)
+        Assert.Equal({"Bricklayer", "Plumber"}, trades)
+        Assert.True(bTradesOffered)
+    End Sub
+
+    <Fact>
+    Public Sub Wizard_ForPrelims_ChecksTheChosenSectionsAndOffersNoTrades()
+        Dim checkedKeys As String() = Nothing
+        Dim bTradesOffered As Boolean = True
+        Using pm As New PublishManager(MakePrelims(), Nothing)
+            InWizard(pm, PrintDocumentType.Prelims,
+                Sub(w)
+                    w.radContentSections.Checked = True
+                    checkedKeys = w.GetSelectedSections().ToArray()
+                    bTradesOffered = w.radTrades.Visible
+                End Sub)
+        End Using
+        Assert.Equal({"A10"}, checkedKeys)
+        Assert.False(bTradesOffered)
+    End Sub
+
     <Fact>
     Public Sub Preview_RunsTheScheduleReportIntoTheViewer()
         Dim strText As String = Nothing
-        Dim intPages As Integer
         Using pm As New PublishManager(MakeSchedule(), Nothing)
-            WithForms(Sub() pm.ShowPrintWizard(PrintDocumentType.ScheduleOfWork),
+            InWizard(pm, PrintDocumentType.ScheduleOfWork, Sub(w) w.btnPrintPreview.PerformClick(),
                 Sub(f)
-                    If TypeOf f Is frmPrintOptions Then
-                        DirectCast(f, frmPrintOptions).btnPrintPreview.PerformClick()
+                    If TypeOf f Is frmPreview Then
+                        strText = DirectCast(f, frmPreview).Viewer1.Document.Text
                         f.Close()
-                    ElseIf TypeOf f Is frmPreview Then
-                        Dim viewer = DirectCast(f, frmPreview).Viewer1
-                        intPages = viewer.Document.Pages.Count
-                        strText = viewer.Document.Text
-                        f.Close()
-                    Else
-                        ClickButton(f, "No")
                     End If
                 End Sub)
         End Using
-        Assert.True(intPages > 0)
         Assert.Contains("10 Groundworks", strText)
         Assert.Contains("2 Pipes", strText)
         Assert.Contains("Size: 15mm", strText)
+    End Sub
+
+    <Fact>
+    Public Sub Preview_OfATrade_KeepsOnlyItsConstructions()
+        Dim strText As String = Nothing
+        Using pm As New PublishManager(MakeSchedule(), Nothing)
+            InWizard(pm, PrintDocumentType.ScheduleOfWork,
+                Sub(w)
+                    w.radTrades.Checked = True
+                    w.tvTrades.SelectedNode = w.tvTrades.Nodes(1)
+                    w.btnPrintPreview.PerformClick()
+                End Sub,
+                Sub(f)
+                    If TypeOf f Is frmPreview Then
+                        strText = DirectCast(f, frmPreview).Viewer1.Document.Text
+                        f.Close()
+                    End If
+                End Sub)
+        End Using
+        Assert.Contains("2 Pipes", strText)
+        Assert.DoesNotContain("1 Walls", strText)
+    End Sub
+
+    <Fact>
+    Public Sub Preview_OfPrelims_PrintsTheChosenClauses()
+        Dim strText As String = Nothing
+        Using pm As New PublishManager(MakePrelims(), Nothing)
+            InWizard(pm, PrintDocumentType.Prelims, Sub(w) w.btnPrintPreview.PerformClick(),
+                Sub(f)
+                    If TypeOf f Is frmPreview Then
+                        strText = DirectCast(f, frmPreview).Viewer1.Document.Text
+                        f.Close()
+                    End If
+                End Sub)
+        End Using
+        Assert.Contains("Project particulars", strText)
+    End Sub
+
+    <Fact>
+    Public Sub Print_PaintsEveryPageOfTheReport()
+        Dim report As DataDynamics.ActiveReports.Document.Document = Nothing
+        Using pm As New PublishManager(MakeSchedule(), Nothing)
+            InWizard(pm, PrintDocumentType.ScheduleOfWork,
+                Sub(w)
+                    w.btnPrint.PerformClick()
+                    report = DirectCast(PrivateField(pm, "m_report"), DataDynamics.ActiveReports.Document.Document)
+                End Sub)
+        End Using
+        Assert.True(report.Pages.Count > 0)
+        Assert.Equal(report.Pages.Count, report.Printer.PagesPrinted)
+    End Sub
+
+    <Fact>
+    Public Sub IncompleteInserts_AreWarnedOfAndNoStopsThePreview()
+        Dim strWarning As String = ""
+        Dim bPreviewed As Boolean
+        Using pm As New PublishManager(MakeSchedule(True), Nothing)
+            InWizard(pm, PrintDocumentType.ScheduleOfWork, Sub(w) w.btnPrintPreview.PerformClick(),
+                Sub(f)
+                    If TypeOf f Is frmPreview Then bPreviewed = True
+                    If MessageText(f) <> "" Then strWarning = MessageText(f)
+                    ClickButton(f, "No", "OK")
+                End Sub)
+        End Using
+        Assert.Contains("""Insert name"" is used once", strWarning)
+        Assert.False(bPreviewed)
+    End Sub
+
+    <Fact>
+    Public Sub Apply_PutsTheEditedStyleSheetIntoTheDocument()
+        Dim doc As clsScheduleDocument = MakeSchedule()
+        Dim intOffset As Integer
+        Using pm As New PublishManager(doc, Nothing)
+            InWizard(pm, PrintDocumentType.ScheduleOfWork,
+                Sub(w)
+                    w.txtLayoutPageNumberStart.Text = "5"
+                    w.btnApply.PerformClick()
+                    intOffset = doc.GetNamedPrintStyleSheet("ScheduleOfWork").PageNumberOffset
+                End Sub)
+        End Using
+        Assert.Equal(5, intOffset)
+    End Sub
+
+    <Fact>
+    Public Sub StyleSheetFile_SavedThenLoadedIntoAnotherDocument()
+        Dim strFile As String = Path.Combine(Path.GetTempPath(), "br" & Guid.NewGuid().ToString("N") & ".nbspxml")
+        Using pm As New PublishManager(MakeSchedule(), Nothing)
+            InWizard(pm, PrintDocumentType.ScheduleOfWork,
+                Sub(w)
+                    w.txtLayoutPageNumberStart.Text = "7"
+                    w.TabControl1.SelectedTab = w.tpStyles
+                    w.btnStyleSaveStyleSheet.PerformClick()
+                End Sub,
+                Sub(f)
+                    If IsFileDialog(f) Then ChooseFile(f, strFile) Else ClickButton(f, "OK")
+                End Sub)
+        End Using
+        Dim saved As New Xml.XmlDocument
+        saved.Load(strFile)
+        Assert.NotNull(saved.SelectSingleNode("/PrintSettings/StyleSheet[@id='ScheduleOfWork']"))
+
+        Dim strShown As String = Nothing
+        Dim other As clsScheduleDocument = MakeSchedule()
+        Using pm As New PublishManager(other, Nothing)
+            InWizard(pm, PrintDocumentType.ScheduleOfWork,
+                Sub(w)
+                    w.TabControl1.SelectedTab = w.tpStyles
+                    w.btnStyleLoadStyleSheet.PerformClick()
+                    strShown = w.txtLayoutPageNumberStart.Text
+                End Sub,
+                Sub(f)
+                    If IsFileDialog(f) Then ChooseFile(f, strFile) Else ClickButton(f, "OK")
+                End Sub)
+            Assert.Equal(7, other.GetNamedPrintStyleSheet("ScheduleOfWork").PageNumberOffset)
+        End Using
+        Assert.Equal("7", strShown)
     End Sub
 
 End Class

@@ -27,7 +27,7 @@ Friend Module Samples
     Friend Function MakePrelims() As clsPrelimDocument
         Dim raw As New XmlDocument
         raw.LoadXml("<Prelims><SectionHeading key='A10' title='Project particulars' chk='1'>" &
-            "<Clause id='c1' title='Site address' chk='1' disabled='0'/></SectionHeading>" &
+            "<Clause id='c1' key='A10/110' title='Site address' chk='1' disabled='0'/></SectionHeading>" &
             "<SectionHeading key='A20' title='Contract' chk='0'/></Prelims>")
         Return New clsPrelimDocument(NewFile(".plm", "Prelims"), raw)
     End Function
@@ -46,21 +46,31 @@ Friend Module Samples
 
     ''' <summary>
     ''' Runs body while a timer hands each newly shown form to onForm (posted, so that a modal
-    ''' window it opens runs its own loop). After 60 seconds every open form is closed, so no
-    ''' test can hang on a dialog.
+    ''' window it opens runs its own loop). After 30 seconds every open form is closed, so no
+    ''' test can hang on a dialog. The progress window is left to the code that shows it.
     ''' </summary>
     Friend Sub WithForms(ByVal body As Action, ByVal onForm As Action(Of Form))
         Dim seen As New HashSet(Of Form)
         Dim started As DateTime = DateTime.Now
+        Dim failure As Exception = Nothing
         Dim t As New Timer With {.Interval = 150}
         AddHandler t.Tick,
             Sub()
                 For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                    If (DateTime.Now - started).TotalSeconds > 60 Then
+                    If (DateTime.Now - started).TotalSeconds > 30 Then
                         f.Close()
-                    ElseIf f.Visible AndAlso seen.Add(f) Then
+                    ElseIf f.Visible AndAlso Not TypeOf f Is MelreRix.frmProgressBar AndAlso seen.Add(f) Then
                         Dim frm As Form = f
-                        frm.BeginInvoke(Sub() onForm(frm))
+                        frm.BeginInvoke(Sub()
+                                            Try
+                                                onForm(frm)
+                                            Catch ex As Exception
+                                                failure = If(failure, ex)
+                                                For Each open As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                    open.Close()
+                                                Next
+                                            End Try
+                                        End Sub)
                     End If
                 Next
             End Sub
@@ -71,6 +81,7 @@ Friend Module Samples
             t.Stop()
             t.Dispose()
         End Try
+        If failure IsNot Nothing Then Throw New InvalidOperationException("A window's handling failed", failure)
     End Sub
 
     ''' <summary>The message text of a Mono message box form ("" for other forms).</summary>
@@ -103,4 +114,22 @@ Friend Module Samples
         Return obj.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(obj)
     End Function
 
+End Module
+
+''' <summary>Answers the standard dialogs: file dialogs take a path, message boxes a button.</summary>
+Friend Module Dialogs
+
+    Friend Function IsFileDialog(ByVal f As Form) As Boolean
+        Return f.GetType().FullName.Contains("CommonDialog+DialogForm")
+    End Function
+
+    ''' <summary>Types the path (unless Nothing, keeping the one offered) and presses Save/Open.</summary>
+    Friend Sub ChooseFile(ByVal f As Form, ByVal strPath As String)
+        If strPath IsNot Nothing Then
+            For Each c As Control In AllControls(f)
+                If TypeOf c Is ComboBox AndAlso c.Visible Then c.Text = strPath
+            Next
+        End If
+        DirectCast(f.AcceptButton, Button).PerformClick()
+    End Sub
 End Module

@@ -46,7 +46,7 @@
       <xsl:call-template name="escape">
         <xsl:with-param name="s" select="$line"/>
       </xsl:call-template>
-      <xsl:if test="following::*[not(ancestor::StyleSheet)]">\par </xsl:if>
+      <xsl:if test="* or following::*[not(ancestor::StyleSheet)]">\par </xsl:if>
     </xsl:if>
     <xsl:apply-templates select="*[not(@Hidden = 'True' or @Hidden = 'true')]" mode="text"/>
   </xsl:template>
