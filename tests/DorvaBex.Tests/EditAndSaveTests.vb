@@ -149,3 +149,32 @@ Public Class SaveListRuleTests
     End Sub
 
 End Class
+
+Public Class BackgroundSaveTests
+
+    <Fact>
+    Public Sub SaveAllAsync_OnTheHostsBackgroundWorker_SavesAndReportsSuccess()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim clause As Entity = spec.GetEntityByID(TestJob.ClauseID)
+            clause.Title = "Engineering brickwork"
+            clause.Update()
+
+            Dim listener As New CacheListener()
+            Dim done As New Threading.ManualResetEventSlim()
+            Dim result As Object = Nothing
+            AddHandler listener.Worker.DoWork, AddressOf spec.SaveListManager.SaveAllAsync
+            AddHandler listener.Worker.RunWorkerCompleted, Sub(s, e)
+                                                               result = e.Result
+                                                               done.Set()
+                                                           End Sub
+            listener.Worker.RunWorkerAsync(listener)
+            Assert.True(done.Wait(TimeSpan.FromSeconds(60)))
+
+            Assert.Equal(SaveListManager.TransactionState.Success, result)
+            Assert.Equal("Engineering brickwork", job.Scalar("SELECT Title FROM Entity WHERE EntityID = @id", "@id", TestJob.ClauseID))
+            spec.Close()
+        End Using
+    End Sub
+
+End Class
