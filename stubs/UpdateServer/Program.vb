@@ -7,7 +7,10 @@ Module Program
         Dim strFile As String = If(args.Length > 1, args(1), IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "versions.xml"))
         Dim objServer As New VersionServer("http://127.0.0.1:" & strPort & "/", strFile)
         objServer.Start()
-        Console.WriteLine("Update server on http://127.0.0.1:" & strPort & "/VersionInfo.asmx serving " & strFile & ". Press Enter to stop.")
+        Console.WriteLine("Update server on http://127.0.0.1:" & strPort & "/VersionInfo.asmx serving " & strFile & ".")
+        ' Run from a terminal it stops on Enter; started in the background it runs until it is ended.
+        If Console.IsInputRedirected Then Threading.Thread.Sleep(Threading.Timeout.Infinite)
+        Console.WriteLine("Press Enter to stop.")
         Console.ReadLine()
         objServer.Stop()
     End Sub
