@@ -85,4 +85,18 @@ Public Class EntityTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ExclusiveCheckoutLocksTheWholeJobUntilReleased()
+        Using job As New JobFile
+            DocumentRepository.CheckoutAllExclusively(job.Url, "ann", "desk1")
+            Assert.Equal(2, EntityRepository.GetAllLockedEntities(job.Url).Count)
+            Assert.Equal("ann", job.Scalar("SELECT CheckedOutUserId FROM Keyword WHERE KeywordID = @p0", JobFile.SystemKeywordID))
+            Assert.Single(ClassificationItemRepository.GetAllLockedClassificationItems(job.Url))
+
+            DocumentRepository.UncheckoutAllExclusively(job.Url)
+            Assert.Empty(EntityRepository.GetAllLockedEntities(job.Url))
+            Assert.Empty(ClassificationItemRepository.GetAllLockedClassificationItems(job.Url))
+        End Using
+    End Sub
+
 End Class
