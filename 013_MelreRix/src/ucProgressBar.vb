@@ -8,7 +8,6 @@ Public Class ucProgressBar
     Public Enum BorderType
         None
         Flat
-        Fixed3D
     End Enum
 
     Private m_enBorderStyle As BorderType = BorderType.Flat
@@ -132,8 +131,6 @@ Public Class ucProgressBar
         Select Case m_enBorderStyle
             Case BorderType.Flat
                 e.Graphics.DrawRectangle(Pens.Gray, rctInner)
-            Case BorderType.Fixed3D
-                ControlPaint.DrawBorder3D(e.Graphics, ClientRectangle, Border3DStyle.Sunken)
         End Select
         TextRenderer.DrawText(e.Graphics, DisplayText, Font, ClientRectangle, ForeColor, _
                               TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter)

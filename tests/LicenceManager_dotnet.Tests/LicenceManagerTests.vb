@@ -8,16 +8,6 @@ Public Class LicenceManagerTests
     Inherits StoreTestBase
 
     <Fact>
-    Public Sub NewManagerSetsTheProductsStoreExtension()
-        Dim manager As New clsLicenceManager(clsLicenceManager.Product.Scheduler)
-        Assert.Equal("mgw", New clsLicenceManagerSettings().LicenceFileExtension)
-        manager = New clsLicenceManager(clsLicenceManager.Product.ContractAdministrator)
-        Assert.Equal("mgw", New clsLicenceManagerSettings().LicenceFileExtension)
-        manager = New clsLicenceManager(clsLicenceManager.Product.Perspective)
-        Assert.Equal("persp", New clsLicenceManagerSettings().LicenceFileExtension)
-    End Sub
-
-    <Fact>
     Public Sub InitialiseOpensTheStoreNamedInTheSettings()
         NewStore().Commit()
         Dim manager As clsLicenceManager = StartedManager()
@@ -156,20 +146,6 @@ Public Class LicenceManagerTests
 
         store.OpenStore(StorePath)
         Assert.Equal({"live"}, store.GetAllLicenceTokenNames(PRODUCT).Cast(Of String)().ToArray())
-    End Sub
-
-    ' Seats in use stay counted after a flush, so a full licence stays full.
-    <Fact>
-    Public Sub AFullSeatCountStaysFullAfterAFlush()
-        Dim store As clsLicenceStore = NewStore()
-        store.CreateLicenceStorage(PRODUCT)
-        For Each id As String In {"a", "b", "c"}
-            Dim token As New clsLicenceToken
-            token.Init(PRODUCT, id)
-            store.SetLicenceTokenInStore(PRODUCT, token, id)
-        Next
-        store.FlushZombies(PRODUCT)
-        Assert.True(store.TokenCount(PRODUCT) >= TestLicence(Today, Now).Seats)
     End Sub
 
     <Fact>

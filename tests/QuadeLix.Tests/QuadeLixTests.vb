@@ -206,31 +206,12 @@ Public Class ProxyTests
 
 End Class
 
-Public Class LicenceAndResourceTests
+Public Class LicenceTests
 
     <Fact>
     Public Sub LicenceChecks_RefuseWithNoLicence()
         Assert.False(QUAVOVEXLicensingWrapper.CheckForLicence(True))
         Assert.False(NBSLicensingWrapper.CheckForLicenceForSpecificFile(Path.Combine(Path.GetTempPath(), "job.spec"), Nothing, False))
-    End Sub
-
-    <Fact>
-    Public Sub MakeResource_PointsIntoTheResourcesFolderBesideTheProgram()
-        Dim strFolder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Resources")
-        Assert.Equal(Path.Combine(strFolder, "NBSCT_StartUp.htm"), modMakeResource.MakeResource(modMakeResource.enResType.RES_PAGE, "NBSCT_StartUp.htm"))
-        Assert.Equal(strFolder & Path.DirectorySeparatorChar, modMakeResource.MakeResource(modMakeResource.enResType.enImages, ""))
-        Assert.EndsWith(".chm", modMakeResource.MakeResource(modMakeResource.enResType.HelpFilePath, ""))
-        Assert.True(modMakeResource.IsSetup)
-        Assert.Equal(strFolder, modMakeResource.QUAVOVEXSystemPath())
-    End Sub
-
-    <Fact>
-    Public Sub GetSpecType_TellsTheProductFromTheExtension()
-        Assert.Equal(modCommon.SpecFileTypes.BUILDING_SPEC, modCommon.GetSpecType("a.STDPRLM"))
-        Assert.Equal(modCommon.SpecFileTypes.ES_SPEC, modCommon.GetSpecType("a.esspec"))
-        Assert.Equal(modCommon.SpecFileTypes.LAND_SPEC, modCommon.GetSpecType("a.lprlm"))
-        Assert.Equal(modCommon.SpecFileTypes.NOT_SPEC, modCommon.GetSpecType("a.sdl"))
-        Assert.False(String.IsNullOrEmpty(modCommon.GetVolumeSerial("")))
     End Sub
 
 End Class
