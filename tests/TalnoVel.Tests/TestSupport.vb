@@ -201,33 +201,3 @@ Friend Module MoreSupport
     End Function
 
 End Module
-
-''' <summary>
-''' The update-server stand-in on a free port of 127.0.0.1, with the update service setting of the
-''' update check pointed at it.
-''' </summary>
-Friend Class UpdateServerFixture
-    Implements IDisposable
-
-    Private ReadOnly m_objServer As UpdateServer.VersionServer
-    Private ReadOnly m_strFile As String = Path.GetTempFileName()
-
-    Public Sub New()
-        File.WriteAllText(m_strFile, "<Versions><Product><ID>CostTracking</ID><Version>99.0.0.0</Version><RequiredVersion>1.0</RequiredVersion>" &
-            "<URLDownload>http://127.0.0.1:1/c.msi</URLDownload><URLInfo>http://127.0.0.1:1/c.htm</URLInfo></Product></Versions>")
-        Dim objPort As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        objPort.Start()
-        Dim intPort As Integer = CType(objPort.LocalEndpoint, Net.IPEndPoint).Port
-        objPort.Stop()
-        m_objServer = New UpdateServer.VersionServer("http://127.0.0.1:" & intPort & "/", m_strFile)
-        m_objServer.Start()
-        Dim objSettings As Object = Type.GetType("QuadeLix.My.MySettings, QuadeLix").GetProperty("Default").GetValue(Nothing, Nothing)
-        CType(objSettings, Configuration.ApplicationSettingsBase)("QuadeLix_QUAVOVEXOnlineUpdates_Service") = "http://127.0.0.1:" & intPort & "/VersionInfo.asmx"
-        QuadeLix.ProxySettings.ProxyInformation = New Net.WebProxy()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        m_objServer.Stop()
-        File.Delete(m_strFile)
-    End Sub
-End Class
