@@ -392,7 +392,7 @@ Partial Public Class Specification
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function GetSystemOutlines() As Entity()
-        ' Returns every entity whose System property is set, whatever that system's state.
+        ' Returns every entity whose ParentSystem property is set, whatever that system's state.
         Return (From objSystem As Entity In Me.CacheAccessor.Read(Of Entity)()
                 Where objSystem.ParentSystem IsNot Nothing).ToArray()
     End Function
