@@ -98,12 +98,9 @@ Public Class Workspace
         Return True
     End Function
 
-    ''' <summary>Compact: the file is written to strTarget, then copied back over the source.</summary>
+    ''' <summary>Compact: the specification is written afresh to strTarget.</summary>
     Public Function CompactDatabase(ByVal strSource As String, ByVal strTarget As String) As Boolean
-        Dim objSpec As Specification = Specification.Load(strSource)
-        objSpec.SaveAs(strTarget)
-        File.Copy(strTarget, strSource, True)
-        File.Delete(strTarget)
+        Specification.Load(strSource).SaveAs(strTarget)
         Return True
     End Function
 

@@ -6,6 +6,7 @@
 Friend Class Modal
     Friend ReadOnly Seen As New List(Of String)
     Private ReadOnly m_colAnswered As New HashSet(Of Form)
+    Private ReadOnly m_colSettling As New HashSet(Of Form)
 
     Friend Sub Run(ByVal job As Action, ByVal answer As Action(Of Form), Optional ByVal nSeconds As Integer = 20)
         Dim datLimit As Date = Date.Now.AddSeconds(nSeconds)
@@ -14,7 +15,9 @@ Friend Class Modal
         AddHandler objTimer.Tick, Sub()
                                       For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                           If colOpenAtStart.Contains(f) OrElse Not f.Visible Then Continue For
-                                          If Date.Now > datLimit Then f.Close() : Continue For
+                                          If Date.Now > datLimit Then Seen.Add("closed at time limit: " & f.Text) : f.Close() : Continue For
+                                          ' A form is answered on the tick after it is first seen, once it has settled.
+                                          If m_colSettling.Add(f) Then Continue For
                                           If m_colAnswered.Add(f) Then
                                               Seen.Add(f.Text & ": " & AllText(f))
                                               If answer IsNot Nothing Then answer(f)
@@ -53,8 +56,8 @@ Friend Class Modal
 
     ''' <summary>Answers a file dialog (Mono's own form) with a full path.</summary>
     Friend Shared Sub ChooseFile(ByVal f As Form, ByVal strPath As String)
-        Dim cboName As ComboBox = f.Controls.OfType(Of ComboBox)().Last()
+        Dim cboName As ComboBox = f.Controls.OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox)).Last()
         cboName.Text = strPath
-        Click(f, If(f.Text.StartsWith("Save"), "Save", "Open"))
+        Click(f, If(AllText(f).Contains("Save |"), "Save", "Open"))
     End Sub
 End Class

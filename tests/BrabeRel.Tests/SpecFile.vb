@@ -39,3 +39,12 @@ Friend Module SpecFile
         Return objItem
     End Function
 End Module
+
+Friend Module Options
+    ''' <summary>The print options arMainReport uses when given none (contents on, entire document).</summary>
+    Friend Function Defaults() As BrabeRel.clsPrintOptions
+        Return New BrabeRel.clsPrintOptions(True, True, False, False, False, SpecData2.smReportType.smRTUnknown, False,
+            "", True, False, False, False, False, False, False, "", False, False, False, True, "", False, 0, 0, False,
+            0, 0, 0, 0, 0, False, False, BrabeRel.modPublicMethods.ExportType.PDF, False, 0, False, False, Nothing)
+    End Function
+End Module
