@@ -10,18 +10,9 @@ using System.Xml.Linq;
 
 namespace Microsoft.XmlDiffPatch
 {
-    [Flags]
     public enum XmlDiffOptions
     {
-        None = 0,
-        IgnoreChildOrder = 1,
-        IgnoreComments = 2,
-        IgnorePI = 4,
-        IgnoreWhitespace = 8,
-        IgnoreNamespaces = 16,
-        IgnorePrefixes = 32,
-        IgnoreXmlDecl = 64,
-        IgnoreDtd = 128
+        None = 0
     }
 
     public class XmlDiff
@@ -29,11 +20,8 @@ namespace Microsoft.XmlDiffPatch
         public const string NamespaceUri = "http://schemas.microsoft.com/xmltools/2002/xmldiff";
         private static readonly XNamespace Xd = NamespaceUri;
 
-        public XmlDiff() : this(XmlDiffOptions.None) { }
-
-        public XmlDiff(XmlDiffOptions options) { Options = options; }
-
-        public XmlDiffOptions Options { get; set; }
+        /// <summary>With XmlDiffOptions.None every node counts: comments, whitespace and order.</summary>
+        public XmlDiff(XmlDiffOptions options) { }
 
         /// <summary>True when both documents are equal; otherwise the diffgram goes to diffgramWriter.</summary>
         public bool Compare(XmlReader sourceReader, XmlReader changedReader, XmlWriter diffgramWriter)
@@ -76,8 +64,8 @@ namespace Microsoft.XmlDiffPatch
                 equal = false;
             }
 
-            var first = a.Nodes().Where(Counts).ToList();
-            var second = b.Nodes().Where(Counts).ToList();
+            var first = a.Nodes().ToList();
+            var second = b.Nodes().ToList();
             int common = Math.Min(first.Count, second.Count);
             for (int i = 0; i < common; i++)
             {
@@ -114,14 +102,6 @@ namespace Microsoft.XmlDiffPatch
                 equal = false;
             }
             return equal;
-        }
-
-        private bool Counts(XNode node)
-        {
-            if (node is XComment) return (Options & XmlDiffOptions.IgnoreComments) == 0;
-            if (node is XProcessingInstruction) return (Options & XmlDiffOptions.IgnorePI) == 0;
-            if (node is XText t && string.IsNullOrWhiteSpace(t.Value)) return (Options & XmlDiffOptions.IgnoreWhitespace) == 0;
-            return true;
         }
 
         private static string TextOf(XNode node)
