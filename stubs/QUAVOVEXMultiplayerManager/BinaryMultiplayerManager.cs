@@ -164,7 +164,7 @@ namespace QUAVOVEXMultiplayerManager
             _currentUser = currentUser;
         }
 
-        public string SpecificationFile { get; }
+        private string SpecificationFile { get; }
 
         public string CurrentUser
         {

@@ -84,7 +84,6 @@ namespace QUAVOVEXMultiplayerManager
 
     public interface IMultiplayerManager
     {
-        string SpecificationFile { get; }
         string CurrentUser { get; }
         bool IsClosed { get; }
 
