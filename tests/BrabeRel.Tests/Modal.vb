@@ -19,7 +19,7 @@ Friend Class Modal
                                           ' A form is answered on the tick after it is first seen, once it has settled.
                                           If m_colSettling.Add(f) Then Continue For
                                           If m_colAnswered.Add(f) Then
-                                              Seen.Add(f.Text & ": " & AllText(f))
+                                              Seen.Add(f.Text & ": " & AllText(f) & DrawnText(f))
                                               If answer IsNot Nothing Then answer(f)
                                           End If
                                       Next
@@ -40,6 +40,13 @@ Friend Class Modal
             sb.Append(AllText(ch))
         Next
         Return sb.ToString()
+    End Function
+
+    ''' <summary>Mono's message box draws its text: it is read from the form's own string fields.</summary>
+    Private Shared Function DrawnText(ByVal f As Form) As String
+        If f.GetType().Name <> "MessageBoxForm" Then Return ""
+        Return String.Join(" | ", f.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
+            Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(f))))
     End Function
 
     Friend Shared Function Find(Of T As Control)(ByVal c As Control, ByVal strName As String) As T

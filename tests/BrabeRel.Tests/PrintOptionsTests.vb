@@ -17,4 +17,47 @@ Public Class PrintOptionsTests
             frm.Close()
         End Using
     End Sub
+
+    ''' <summary>Answers the dialogs of a print run: the A4 warning goes on, every other
+    ''' question is refused, and a preview window is closed.</summary>
+    Friend Shared Sub Refuse(ByVal f As Form)
+        If f.GetType().Name = "frmQUAVOVEXMsgBox" Then
+            Modal.Find(Of Button)(f, If(Modal.AllText(f).Contains("A4"), "btnYesOK", "btnNoCancel")).PerformClick()
+        ElseIf f.GetType().Name = "MessageBoxForm" Then
+            Modal.Click(f, "No")
+            If f.Visible Then Modal.Click(f, "OK")
+        ElseIf TypeOf f Is frmPreview Then
+            f.Close()
+        End If
+    End Sub
+
+    <Theory>
+    <InlineData("no sections", "You must select some sections")>
+    <InlineData("missing cover", "could not be found")>
+    <InlineData("footer size", "footers are too large")>
+    <InlineData("incomplete clauses", "contain incomplete clauses")>
+    Public Sub ChecksBeforePrinting_StopThePreview(ByVal strCase As String, ByVal strMessage As String)
+        Using frm As frmPrintOptions = NewForm(SpecFile.Open())
+            frm.Show()
+            Select Case strCase
+                Case "no sections"
+                    Modal.Find(Of RadioButton)(frm, "radPartial").Checked = True
+                    For Each item As ListViewItem In Modal.Find(Of ListView)(frm, "lvSections").Items
+                        item.Checked = False
+                    Next
+                Case "missing cover"
+                    Modal.Find(Of RadioButton)(frm, "radCustomTitle").Checked = True
+                    Modal.Find(Of TextBox)(frm, "txtCustomCoverPath").Text = "/nowhere/cover.rtf"
+                Case "footer size"
+                    Modal.Find(Of RichTextBox)(frm, "rtbFootLeft").Text = String.Join(vbLf, Enumerable.Repeat("Footer line", 8))
+                Case "incomplete clauses"
+                    Modal.Find(Of CheckBox)(frm, "chkShowWarning").Checked = True
+            End Select
+            Dim objModal As New Modal()
+            objModal.Run(Sub() Modal.Find(Of Button)(frm, "cmdOpPreview").PerformClick(), AddressOf Refuse)
+            Assert.Contains(objModal.Seen, Function(s) s.Contains(strMessage))
+            Assert.DoesNotContain(objModal.Seen, Function(s) s.StartsWith("Preview"))
+            frm.Close()
+        End Using
+    End Sub
 End Class
