@@ -60,4 +60,65 @@ Public Class PrintOptionsTests
             frm.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub HeaderFooterField_IsAppliedToThePageLayout()
+        Dim objSpec As SpecData2.Specification = SpecFile.Open()
+        Using frm As frmPrintOptions = NewForm(objSpec)
+            frm.Show()
+            Modal.Find(Of Button)(frm, "cmdPageNo").PerformClick()
+            Modal.Find(Of Button)(frm, "cmdApply").PerformClick()
+            frm.Close()
+        End Using
+        Assert.Contains("[!PageNo]", objSpec.PageLayout.HeaderLeft)
+    End Sub
+
+    <Fact>
+    Public Sub StyleSheet_SavedAsThenLoaded_RestoresTheSettings()
+        Dim objSpec As SpecData2.Specification = SpecFile.Open()
+        Dim strSheet As String = IO.Path.Combine(IO.Path.GetDirectoryName(objSpec.FileName), "office" & MelreRix.modPublicValues.GetFileExtCSSSpec)
+        Dim objModal As New Modal()
+        Dim enuPermission As MelreRix.modPublicValues.UserPermissions = MelreRix.modPublicValues.UserPermission
+        ' Only editors of the common (office) settings may load and save style sheets.
+        MelreRix.modPublicValues.UserPermission = MelreRix.modPublicValues.UserPermissions.CommonEditor
+        Using frm As frmPrintOptions = NewForm(objSpec)
+            frm.Show()
+            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
+                Invoke(Modal.Find(Of Label)(frm, "lblStyles"), New Object() {EventArgs.Empty})
+            Dim chkContents As CheckBox = Modal.Find(Of CheckBox)(frm, "chkContents")
+            chkContents.Checked = False
+            objModal.Run(Sub() Modal.Find(Of Button)(frm, "cmdSaveAs").PerformClick(), Sub(f) Modal.ChooseFile(f, strSheet))
+            Assert.Contains("ShowTableOfContent=""0""", IO.File.ReadAllText(strSheet))
+            chkContents.Checked = True
+            objModal.Run(Sub() Modal.Find(Of Button)(frm, "cmdLoad").PerformClick(),
+                         Sub(f) If f.GetType().Name = "MessageBoxForm" Then Modal.Click(f, "Yes") Else Modal.ChooseFile(f, strSheet))
+            Assert.False(chkContents.Checked)
+            frm.Close()
+        End Using
+        MelreRix.modPublicValues.UserPermission = enuPermission
+    End Sub
+
+    <Fact>
+    Public Sub TenderSummary_EditedSectionItemTakesItsCost()
+        Using frm As frmPrintOptions = NewForm(SpecFile.Open())
+            frm.Show()
+            Modal.Find(Of CheckBox)(frm, "chkTSEnabled").Checked = True
+            Dim lvSections As ListView = Modal.Find(Of ListView)(Modal.Find(Of Control)(frm, "UcDocumentView2"), "lvSections")
+            lvSections.Items(0).Selected = True
+            Modal.Find(Of Button)(frm, "cmdTSAdd").PerformClick()
+            Dim lv As ListView = Modal.Find(Of ListView)(frm, "lvTSItems")
+            lv.Items(lv.Items.Count - 1).Selected = True
+            Dim objModal As New Modal()
+            objModal.Run(Sub() Modal.Find(Of Button)(frm, "cmdTSEditItem").PerformClick(),
+                         Sub(f)
+                             If Not TypeOf f Is frmEditTenderSummaryItem Then Return
+                             Modal.Find(Of TextBox)(f, "txtCost").Text = "1500"
+                             Modal.Find(Of Button)(f, "cmdOK").PerformClick()
+                         End Sub)
+            Dim objItem As clsTenderItem = CType(lv.Items(lv.Items.Count - 1).Tag, clsTenderItem)
+            Assert.Equal(1500.0, objItem.Cost)
+            Assert.Contains("1,500", lv.Items(lv.Items.Count - 1).SubItems("tsCost").Text)
+            frm.Close()
+        End Using
+    End Sub
 End Class
