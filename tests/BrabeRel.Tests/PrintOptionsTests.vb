@@ -121,4 +121,28 @@ Public Class PrintOptionsTests
             frm.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PreviewButton_ShowsThePagesInThePreviewWindow()
+        Using frm As frmPrintOptions = NewForm(SpecFile.Open())
+            frm.Show()
+            Dim objModal As New Modal()
+            objModal.Run(Sub() Modal.Find(Of Button)(frm, "cmdOpPreview").PerformClick(), AddressOf Refuse)
+            Assert.Contains(objModal.Seen, Function(s) s.Contains("The project") AndAlso s.Contains("Tendering"))
+            frm.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrintButton_PrintsWithoutError()
+        Using frm As frmPrintOptions = NewForm(SpecFile.Open())
+            frm.Show()
+            Dim objModal As New Modal()
+            objModal.Run(Sub() Modal.Find(Of Button)(frm, "cmdOp").PerformClick(), AddressOf Refuse)
+            ' A failed print reports "Error printing document" and closes the dialog.
+            Assert.DoesNotContain(objModal.Seen, Function(s) s.Contains("Error printing"))
+            Assert.True(frm.Visible)
+            frm.Close()
+        End Using
+    End Sub
 End Class
