@@ -12,7 +12,7 @@
 '     <!-- any boolean/string setting is an attribute; character formats are children -->
 '     <Style Name="ClauseTitle" Font="Arial" Size="200" Bold="1" Italic="0" Underline="0"
 '            Strikeout="0" Color="0"/>      (Size in twentieths of a point, Color = OLE BGR)
-'     <TenderSummary>...<TSItem Type="Item"><Code/><Title/><Cost/></TSItem>...</TenderSummary>
+'     <TenderSummary Enabled="True"><TSItem Type="User"><Code/><Title/><Cost/></TSItem>...</TenderSummary>
 '     <HeaderFooter>...</HeaderFooter>
 '   </StyleSheet>
 '   <PageLayout TopMargin="1440" BottomMargin="1440" LeftMargin="1440" RightMargin="1440"

@@ -465,13 +465,19 @@ Public Class StyleSheet
             SetNum(m_el, "CashColumnWidth", value)
         End Set
     End Property
-    ''' <summary>The tender summary (&lt;TenderSummary&gt;...&lt;TSItem&gt;...) or "".</summary>
+    ''' <summary>The tender summary element (&lt;TenderSummary&gt;&lt;TSItem&gt;...) as XML, or "".</summary>
     Public Property TenderSummaryXML As String
         Get
-            Return Child("TenderSummary")
+            Dim el As XmlNode = m_el.SelectSingleNode("TenderSummary")
+            Return If(el Is Nothing, "", el.OuterXml)
         End Get
         Set(ByVal value As String)
-            SetChild("TenderSummary", value)
+            Dim el As XmlNode = m_el.SelectSingleNode("TenderSummary")
+            If el IsNot Nothing Then m_el.RemoveChild(el)
+            If String.IsNullOrEmpty(value) Then Return
+            Dim xmlIn As New XmlDocument
+            xmlIn.LoadXml(value)
+            m_el.AppendChild(m_el.OwnerDocument.ImportNode(xmlIn.DocumentElement, True))
         End Set
     End Property
     Public Property HeaderFooterXML As String

@@ -100,7 +100,8 @@ Public Class PrintOptionsTests
 
     <Fact>
     Public Sub TenderSummary_EditedSectionItemTakesItsCost()
-        Using frm As frmPrintOptions = NewForm(SpecFile.Open())
+        Dim objSpec As SpecData2.Specification = SpecFile.Open()
+        Using frm As frmPrintOptions = NewForm(objSpec)
             frm.Show()
             Modal.Find(Of CheckBox)(frm, "chkTSEnabled").Checked = True
             Dim lvSections As ListView = Modal.Find(Of ListView)(Modal.Find(Of Control)(frm, "UcDocumentView2"), "lvSections")
@@ -118,6 +119,8 @@ Public Class PrintOptionsTests
             Dim objItem As clsTenderItem = CType(lv.Items(lv.Items.Count - 1).Tag, clsTenderItem)
             Assert.Equal(1500.0, objItem.Cost)
             Assert.Contains("1,500", lv.Items(lv.Items.Count - 1).SubItems("tsCost").Text)
+            Modal.Find(Of Button)(frm, "cmdApply").PerformClick()
+            Assert.Contains("<Cost>1500</Cost>", objSpec.StyleSheet.TenderSummaryXML)
             frm.Close()
         End Using
     End Sub
