@@ -12,4 +12,18 @@ Public Class ReportTests
         Assert.Contains("Project particulars", strText)
         Assert.DoesNotContain("Tender and contract documents", strText)
     End Sub
+
+    <Fact>
+    Public Sub Preview_RevisionSummaries_ListTheRevisionsAndTheClauseChanges()
+        Dim objSpec As SpecData2.Specification = SpecFile.Open()
+        objSpec.Groups.Item("A").Worksections.Item("20").CreateRevision("Contract", "B")
+        Dim objOptions As New clsPrintOptions(bShowSectionSeparator:=True, bShowClauseChanges:=True, bShowSectionRevisionHistory:=True)
+        Dim objReport As New arMainReport(objSpec, New Collection From {SpecFile.Section("A", "20")}, Nothing, objOptions)
+        objReport.Run()
+        Dim strText As String = objReport.Document.Text
+        Assert.Contains("31st Jan 2020", strText)
+        Assert.Contains("Contract", strText)
+        Assert.Contains("Clause amendments in revision B", strText)
+        Assert.Contains("Revised", strText)
+    End Sub
 End Class
