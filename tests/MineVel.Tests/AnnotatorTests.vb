@@ -51,6 +51,23 @@ Public Class AnnotatorTests
     End Sub
 
     <Fact>
+    Public Sub OpensAScheduleAsItsHeadingsAndConstructions()
+        Using h As New Host
+            h.Control.OpenFile(MakeSchedule())
+            Assert.Equal({"10 Groundworks", "10 Groundworks\1 Walls", "10 Groundworks\2 Drains"}, h.Paths())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpensAJobFileAsItsClassification()
+        Using h As New Host, d As New Dialogs
+            h.Control.OpenFile(MakeJob())
+            Assert.Empty(d.Shown)
+            Assert.Contains("24 Structures\67 Walls\09 Masonry walls\Facing brickwork (24-67-09/310)", h.Paths())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ClosingReturnsToTheStartPage()
         Using h As New Host
             h.Control.OpenFile(Write("Office.spec", SPEC))

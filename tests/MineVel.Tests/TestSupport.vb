@@ -83,6 +83,69 @@ Friend Module Samples
         "<Construction><Index>03</Index><VisibleKey>3</VisibleKey><Title>Pipes</Title><TopLevelHeadingTitle>Plumbing</TopLevelHeadingTitle></Construction>" &
         "</Constructions></CostTrackingSpreadSheet>"
 
+    Friend Const OUTLINE As String =
+        "<Root><Outline><Heading ID='H10' Title='Groundworks' Code='10'>" &
+        "<Construction ID='C1' Title='Walls' Number='1' GuID='G1'/><Construction ID='C2' Title='Drains' Number='2' GuID='G2'/></Heading>" &
+        "</Outline></Root>"
+
+    ''' <summary>A schedule (.sdl): a compound file holding Schedules/default/SchedulePropertiesXML.</summary>
+    Friend Function MakeSchedule() As String
+        Const MODE As Integer = Desaware.StorageTools.dwStg.STGM.STGM_READWRITE Or Desaware.StorageTools.dwStg.STGM.STGM_SHARE_EXCLUSIVE
+        Dim strFile As String = Path.Combine(NewFolder(), "Works.sdl")
+        OpenMcdf.RootStorage.Create(strFile, OpenMcdf.Version.V3, OpenMcdf.StorageModeFlags.None).Dispose()
+        Dim objRoot = New Desaware.StorageTools.dwStg.dwStorageClass().OpenStorageFile(strFile, MODE Or Desaware.StorageTools.dwStg.STGM.STGM_TRANSACTED)
+        Dim objDefault = objRoot.CreateStorage("Schedules", MODE).CreateStorage("default", MODE)
+        objDefault.CreateStorage("ConstructionStore", MODE)
+        Dim objStream = objDefault.CreateStream("SchedulePropertiesXML", MODE)
+        objStream.VariantPut(0, OUTLINE.Length)
+        objStream.Put(-1, OUTLINE)
+        objStream.Finalize()
+        objRoot.Commit(0)
+        objRoot.Finalize()
+        Return strFile
+    End Function
+
+    ''' <summary>
+    ''' A job file (.spex) made from DorvaBex's shipped schema: CAWS group 24, subgroup 24_67, work
+    ''' section 24_67_09 with a system, and one product at 24_67_09_310.
+    ''' </summary>
+    Friend Function MakeJob() As String
+        Dim strFile As String = Path.Combine(NewFolder(), "Job.spex")
+        Dim strSchema As String
+        Using sr As New StreamReader(GetType(DorvaBex.QUAVOVEXSpecMan).Assembly.GetManifestResourceStream("DorvaBex.Specification.sql"))
+            strSchema = sr.ReadToEnd()
+        End Using
+        Dim gClass As Guid = Guid.NewGuid(), gGroup As Guid = Guid.NewGuid(), gSub As Guid = Guid.NewGuid()
+        Dim gWS As Guid = Guid.NewGuid(), gItem As Guid = Guid.NewGuid(), gSystem As Guid = Guid.NewGuid(), gProduct As Guid = Guid.NewGuid()
+        Using conn As New System.Data.SQLite.SQLiteConnection("Data Source=" & strFile)
+            conn.Open()
+            Sql(conn, strSchema)
+            Sql(conn, "INSERT INTO Classification (ClassificationID, ClassificationName) VALUES (@0, 'CAWS')", gClass)
+            For Each item In {({gGroup, Nothing, "24", "Structures", 0}), ({gSub, gGroup, "24_67", "Walls", 0}),
+                              ({gWS, gSub, "24_67_09", "Masonry walls", 3}), ({gItem, gWS, "24_67_09_310", "Facing brickwork", 0})}
+                Sql(conn, "INSERT INTO ClassificationItem (ClassificationItemID, ParentID, Notation, Title, Type, ClassificationID, Excluded, CreatedDate) VALUES (@0, @1, @2, @3, @4, @5, 0, @6)",
+                    item(0), item(1), item(2), item(3), item(4), gClass, New Date(2020, 1, 1))
+            Next
+            For Each item In {({gSystem, gWS, "Masonry wall system", 0}), ({gProduct, gItem, "Facing brickwork", 4})}
+                Sql(conn, "INSERT INTO Entity (EntityID, PrimaryClassificationItemID, Title, Type, GuidanceID, Excluded, IsUserClause, IsHeading, CreatedDate, SortOrder) VALUES (@0, @1, @2, @3, 'G', 0, 0, 0, @4, 1)",
+                    item(0), item(1), item(2), item(3), New Date(2020, 1, 1))
+            Next
+            Sql(conn, "INSERT INTO LinkEntityToParentSystem (EntityID, SystemID, IsExcluded) VALUES (@0, @1, 0)", gProduct, gSystem)
+            Sql(conn, "INSERT INTO LinkEntityToClassificationItem (EntityID, ClassificationItemID) VALUES (@0, @1)", gProduct, gItem)
+        End Using
+        DorvaBex.QUAVOVEXSpecMan.LoggedInUser = New DorvaBex.User("tester@example.org", "tester", Nothing, 7)
+        Return strFile
+    End Function
+
+    Private Sub Sql(ByVal conn As System.Data.SQLite.SQLiteConnection, ByVal strSql As String, ParamArray values() As Object)
+        Using cmd As New System.Data.SQLite.SQLiteCommand(strSql, conn)
+            For i As Integer = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("@" & i, If(values(i), DBNull.Value))
+            Next
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
     Friend Function NewFolder() As String
         Dim strFolder As String = Path.Combine(Path.GetTempPath(), "MineVelTests", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(strFolder)
