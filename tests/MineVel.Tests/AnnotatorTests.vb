@@ -252,6 +252,36 @@ Public Class AnnotatorTests
     End Sub
 
     <Fact>
+    Public Sub CheckForUpdatesSaysWhetherTheSoftwareIsUpToDate()
+        Dim strVersions As String = Write("versions.xml",
+            "<Versions><Product><ID>NorroVio</ID><Version>0.0.0.1</Version><RequiredVersion>0.0.0.1</RequiredVersion><URLDownload/><URLInfo/></Product></Versions>")
+        Dim objPort As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        objPort.Start()
+        Dim intPort As Integer = CType(objPort.LocalEndpoint, Net.IPEndPoint).Port
+        objPort.Stop()
+        Dim objServer As New UpdateServer.VersionServer("http://127.0.0.1:" & intPort & "/", strVersions)
+        objServer.Start()
+        ' The update client's own setting (QuadeLix keeps it internal) points at the stand-in.
+        Dim objSettings = CType(GetType(QuadeLix.clsQUAVOVEXOnlineUpdates).Assembly.GetType("QuadeLix.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        objSettings("QuadeLix_QUAVOVEXOnlineUpdates_Service") = "http://127.0.0.1:" & intPort & "/VersionInfo.asmx"
+        QuadeLix.ProxySettings.ProxyInformation = New Net.WebProxy()
+        Dim fiMessage = GetType(ucAnnotationControl).GetField("m_strUpdateMessage", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Try
+            Using h As New Host
+                h.Control.mnuCheckForUpdates.PerformClick()
+                Dim dtEnd As Date = Date.Now.AddSeconds(20)
+                While CStr(fiMessage.GetValue(h.Control)) = "" AndAlso Date.Now < dtEnd
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                End While
+                Assert.Equal("Your software is currently up to date", fiMessage.GetValue(h.Control))
+            End Using
+        Finally
+            objServer.Stop()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AboutShowsTheAboutBox()
         Using h As New Host, d As New Dialogs
             h.Control.mnuAbout.PerformClick()
