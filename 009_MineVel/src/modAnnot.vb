@@ -540,7 +540,7 @@ Module modAnnot
             ' message is returned.
             If (Not doc.FirstChild Is Nothing) Then
                 If (Not doc.FirstChild.Attributes Is Nothing) Then
-                    xmlNamespace = doc.FirstChild.Attributes.Item(CONST_XMLNAMESPACE).InnerText
+                    xmlNamespace = doc.FirstChild.Attributes.ItemOf(CONST_XMLNAMESPACE).InnerText
                 End If
             End If
 
