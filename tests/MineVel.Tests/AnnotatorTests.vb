@@ -180,6 +180,18 @@ Public Class AnnotatorTests
     End Sub
 
     <Fact>
+    Public Sub ManufacturerTabShowsTheClausesProductPage()
+        Using h As New Host
+            h.Control.OpenFile(Write("Office.spec", SPEC))
+            h.Tree.SelectedNode = h.Node("F Masonry\F10 Brick walling\110 Clay facing brickwork")
+            h.Control.tcMain.SelectedTab = h.Control.tpManuf
+            Assert.Equal(modAnnot.g_strQUAVOVEXPlusURL & "/QUAVOVEXPlusManufacturerCollection.aspx?g=F&ws=10&c=110&ll=QUAVOVEXBuildingFull",
+                         GetType(ucAnnotationControl).GetField("m_strManuf_URL", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(h.Control))
+            Assert.True(h.Control.tsbManuf.Checked)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ContextMenuCollapsesAndExpandsAll()
         Using h As New Host
             h.Control.OpenFile(Write("Office.spec", SPEC))
