@@ -1,6 +1,6 @@
 ''' <summary>
 ''' A cost-tracking sheet (.sdlx): the XML file the cost-tracking program saves, whose
-''' Constructions are shown grouped under their top-level heading titles.
+''' constructions are shown grouped under their top-level heading titles.
 ''' </summary>
 Friend Class clsCTDoc
     Implements iQUAVOVEXDoc
@@ -45,24 +45,26 @@ Friend Class clsCTDoc
 
     ''' <summary>
     ''' One CostTrackingParent node per top-level heading title, in order of first use, each
-    ''' holding its constructions as CostTrackingChild nodes (Code = the construction's key).
+    ''' holding its constructions as CostTrackingChild nodes (Code = the construction's visible
+    ''' key). The sheet reads &lt;CostTrackingSpreadSheet&gt;&lt;Schedule&gt;&lt;Constructions&gt;
+    ''' &lt;Construction key visKey title headingtitle&gt;.
     ''' </summary>
     Friend Function GetTreeFormatXML() As Xml.XmlDocument Implements iQUAVOVEXDoc.GetTreeFormatXML
         If m_xmlSheet Is Nothing Then Return Nothing
         Dim xmlTree As New Xml.XmlDocument
         xmlTree.LoadXml("<TreeNodes DeepLoad=""True""/>")
         Dim dicParents As New Dictionary(Of String, Xml.XmlElement)
-        For Each xmlCons As Xml.XmlElement In m_xmlSheet.SelectNodes("/*/Constructions/Construction")
-            Dim strHeading As String = ChildText(xmlCons, "TopLevelHeadingTitle")
+        For Each xmlCons As Xml.XmlElement In m_xmlSheet.SelectNodes("/*/Schedule/Constructions/Construction")
+            Dim strHeading As String = xmlCons.GetAttribute("headingtitle")
             Dim xmlParent As Xml.XmlElement = Nothing
             If Not dicParents.TryGetValue(strHeading, xmlParent) Then
                 xmlParent = NewNode(xmlTree, "CostTrackingParent", strHeading, "")
                 xmlTree.DocumentElement.AppendChild(xmlParent)
                 dicParents.Add(strHeading, xmlParent)
             End If
-            Dim strKey As String = ChildText(xmlCons, "VisibleKey")
-            If strKey = "" Then strKey = ChildText(xmlCons, "Index")
-            xmlParent.AppendChild(NewNode(xmlTree, "CostTrackingChild", ChildText(xmlCons, "Title"), strKey))
+            Dim strKey As String = xmlCons.GetAttribute("visKey")
+            If strKey = "" Then strKey = xmlCons.GetAttribute("key")
+            xmlParent.AppendChild(NewNode(xmlTree, "CostTrackingChild", xmlCons.GetAttribute("title"), strKey))
         Next
         Return xmlTree
     End Function
@@ -77,12 +79,6 @@ Friend Class clsCTDoc
         xmlNode.SetAttribute("Code", strCode)
         xmlNode.SetAttribute("reportCode", strCode)
         Return xmlNode
-    End Function
-
-    Private Shared Function ChildText(ByVal xmlElem As Xml.XmlElement, ByVal strName As String) As String
-        Dim xmlChild As Xml.XmlNode = xmlElem.SelectSingleNode(strName)
-        If xmlChild Is Nothing Then Return ""
-        Return xmlChild.InnerText
     End Function
 
     Friend Function GetNodeImage(ByVal objNode As Xml.XmlElement) As ImageIndexes Implements iQUAVOVEXDoc.GetNodeImage

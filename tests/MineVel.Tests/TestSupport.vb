@@ -76,12 +76,13 @@ Friend Module Samples
         "<Clause Number='130' Title='Concrete blockwork' Status='30'/></Worksection></Group>" &
         "</Specification>"
 
+    ''' <summary>A cost-tracking sheet as the cost-tracking program saves it.</summary>
     Friend Const COST_SHEET As String =
-        "<CostTrackingSpreadSheet><Title>Office</Title><Constructions>" &
-        "<Construction><Index>01</Index><VisibleKey>1</VisibleKey><Title>Walls</Title><TopLevelHeadingTitle>Groundworks</TopLevelHeadingTitle></Construction>" &
-        "<Construction><Index>02</Index><VisibleKey>2</VisibleKey><Title>Drains</Title><TopLevelHeadingTitle>Groundworks</TopLevelHeadingTitle></Construction>" &
-        "<Construction><Index>03</Index><VisibleKey>3</VisibleKey><Title>Pipes</Title><TopLevelHeadingTitle>Plumbing</TopLevelHeadingTitle></Construction>" &
-        "</Constructions></CostTrackingSpreadSheet>"
+        "<CostTrackingSpreadSheet><Schedule title='Office' currency='GPB'><Constructions>" &
+        "<Construction key='01' visKey='1' title='Walls' contractCost='0.00' headingtitle='Groundworks'><ProgressDetails/></Construction>" &
+        "<Construction key='02' visKey='2' title='Drains' contractCost='0.00' headingtitle='Groundworks'><ProgressDetails/></Construction>" &
+        "<Construction key='03' visKey='3' title='Pipes' contractCost='0.00' headingtitle='Plumbing'><ProgressDetails/></Construction>" &
+        "</Constructions><Prelims/><ProvSums/></Schedule></CostTrackingSpreadSheet>"
 
     Friend Const OUTLINE As String =
         "<Root><Outline><Heading ID='H10' Title='Groundworks' Code='10'>" &
