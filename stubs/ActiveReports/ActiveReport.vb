@@ -16,7 +16,7 @@
 '              Name="GroupHeader1" Height="0.25" Visible="True" CanGrow="True"
 '              NewPage="None|Before|After|BeforeAfter" KeepTogether="False" DataField="">
 '       <Control Type="RichTextBox|TextBox|Label|Line|SubReport|Picture|Shape|CheckBox|PageBreak"
-'                Name="rtbTitle" Left="0" Top="0" Width="6.5" Height="0.2" Text="" DataField=""
+'                Name="rtbTitle" Left="0" Top="0" Width="6.5" Height="0.2" Visible="True" Text="" DataField=""
 '                SummaryType="None|PageCount" SummaryRunning="None|Group|All" />
 '     </Section>
 '   </ActiveReportsLayout>
@@ -26,7 +26,7 @@
 ' Section.Controls(i) returns the controls in the order they are listed. A Line uses X1, Y1, X2, Y2.
 ' A TextBox with SummaryType="PageCount" shows the page number (SummaryRunning Group or All) or the
 ' report's page total (None). The total is known only when the run ends: until then the box holds
-' the mark 9000000, and every recorded number from 8999000 to 9099999 (the mark plus an offset the
+' the mark 9000000, and every recorded number from 8990000 to 9099999 (the mark plus an offset the
 ' report code added) is then rewritten to the total plus that offset.
 Imports System.ComponentModel
 Imports System.IO

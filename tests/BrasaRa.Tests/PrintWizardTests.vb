@@ -73,6 +73,24 @@ Public Class PrintWizardTests
     End Sub
 
     <Fact>
+    Public Sub Preview_FillsThePageFieldsOfTheFooter()
+        Dim doc As clsScheduleDocument = MakeSchedule()
+        doc.GetNamedPrintStyleSheet("ScheduleOfWork").FooterCentre = "{\rtf1\ansi Page PAGENO of PAGETOTAL\par}"
+        Dim strText As String = Nothing
+        Using pm As New PublishManager(doc, Nothing)
+            InWizard(pm, PrintDocumentType.ScheduleOfWork, Sub(w) w.btnPrintPreview.PerformClick(),
+                Sub(f)
+                    If TypeOf f Is frmPreview Then
+                        Dim report = DirectCast(f, frmPreview).Viewer1.Document
+                        strText = report.Pages(report.Pages.Count - 1).Text
+                        f.Close()
+                    End If
+                End Sub)
+        End Using
+        Assert.Matches("Page +(\d+) +of +\1 ", strText)
+    End Sub
+
+    <Fact>
     Public Sub Preview_OfATrade_KeepsOnlyItsConstructions()
         Dim strText As String = Nothing
         Using pm As New PublishManager(MakeSchedule(), Nothing)
