@@ -124,6 +124,7 @@ Public Class PrintWizardTests
                 End Sub)
         End Using
         Assert.Contains("Project particulars", strText)
+        Assert.Contains("The site", strText)
     End Sub
 
     <Fact>
@@ -154,6 +155,26 @@ Public Class PrintWizardTests
         End Using
         Assert.Contains("""Insert name"" is used once", strWarning)
         Assert.False(bPreviewed)
+    End Sub
+
+    <Fact>
+    Public Sub IncompletePrelims_AreWarnedOfAndYesGoesOnToThePreview()
+        Dim strWarning As String = ""
+        Dim bPreviewed As Boolean
+        Using pm As New PublishManager(MakePrelims(True), Nothing)
+            InWizard(pm, PrintDocumentType.Prelims, Sub(w) w.btnPrintPreview.PerformClick(),
+                Sub(f)
+                    If TypeOf f Is frmPreview Then
+                        bPreviewed = True
+                        f.Close()
+                    ElseIf MessageText(f) <> "" Then
+                        strWarning = MessageText(f)
+                        ClickButton(f, "Yes")
+                    End If
+                End Sub)
+        End Using
+        Assert.Contains("""Insert details"" is used once", strWarning)
+        Assert.True(bPreviewed)
     End Sub
 
     <Fact>

@@ -24,10 +24,10 @@ Friend Module Samples
         Return New clsScheduleDocument(NewFile(".sdl", "Schedules", "default"), raw)
     End Function
 
-    Friend Function MakePrelims() As clsPrelimDocument
+    Friend Function MakePrelims(Optional ByVal bIncomplete As Boolean = False) As clsPrelimDocument
         Dim raw As New XmlDocument
         raw.LoadXml("<Prelims><SectionHeading key='A10' title='Project particulars' chk='1'>" &
-            "<Clause id='c1' key='A10/110' title='Site address' chk='1' disabled='0'/></SectionHeading>" &
+            "<Clause id='c1' key='A10/110' title='Site address' chk='1' disabled='0'><Frag type='T' value='" & If(bIncomplete, "Insert details", "The site") & "'/></Clause></SectionHeading>" &
             "<SectionHeading key='A20' title='Contract' chk='0'/></Prelims>")
         Return New clsPrelimDocument(NewFile(".plm", "Prelims"), raw)
     End Function
