@@ -235,6 +235,32 @@ Public Class ViewerTests
     End Sub
 
     <Fact>
+    Public Sub CheckForUpdates_AsksTheUpdateServiceForTheViewer()
+        Dim strVersions As String = NewPath(".xml")
+        File.WriteAllText(strVersions, "<Versions><Product><ID>PrisaNex</ID><Version>99.0.0.0</Version><RequiredVersion>1.0</RequiredVersion>" &
+            "<URLDownload>http://127.0.0.1:1/p.msi</URLDownload><URLInfo>http://127.0.0.1:1/p.htm</URLInfo></Product></Versions>")
+        Dim objPort As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        objPort.Start()
+        Dim strPrefix As String = "http://127.0.0.1:" & CType(objPort.LocalEndpoint, Net.IPEndPoint).Port & "/"
+        objPort.Stop()
+        Dim objServer As New UpdateServer.VersionServer(strPrefix, strVersions)
+        objServer.Start()
+        Dim objSettings As Configuration.ApplicationSettingsBase = DirectCast(GetType(QuadeLix.clsQUAVOVEXOnlineUpdates).Assembly _
+            .GetType("QuadeLix.My.MySettings").GetProperty("Default").GetValue(Nothing, Nothing), Configuration.ApplicationSettingsBase)
+        objSettings("QuadeLix_QUAVOVEXOnlineUpdates_Service") = strPrefix & "VersionInfo.asmx"
+        QuadeLix.ProxySettings.ProxyInformation = New Net.WebProxy()
+        Try
+            m_viewer.mnuCheckForUpdates.PerformClick()
+            Dim objUpdates As QuadeLix.clsQUAVOVEXOnlineUpdates = DirectCast(Member(m_viewer, "m_objOnlineUpdates"), QuadeLix.clsQUAVOVEXOnlineUpdates)
+            Assert.True(WaitFor(Function() Not CBool(Member(m_viewer, "m_boolCheckUpdates"))))
+            Assert.Equal(1, objUpdates.SoftwareUpdateAvailable)
+            Assert.Equal("http://127.0.0.1:1/p.htm", objUpdates.InfoURL)
+        Finally
+            objServer.Stop()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PinAndAlwaysOnTop_AreHandedToTheHost()
         Dim lstPin As New List(Of Boolean), lstTop As New List(Of Boolean)
         AddHandler m_viewer.PinClicked, Sub(s, b) lstPin.Add(b)
