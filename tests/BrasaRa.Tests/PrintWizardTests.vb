@@ -194,7 +194,7 @@ Public Class PrintWizardTests
 
     <Fact>
     Public Sub StyleSheetFile_SavedThenLoadedIntoAnotherDocument()
-        Dim strFile As String = Path.Combine(Path.GetTempPath(), "br" & Guid.NewGuid().ToString("N") & ".nbspxml")
+        Dim strFile As String = NewPath(".nbspxml")
         Using pm As New PublishManager(MakeSchedule(), Nothing)
             InWizard(pm, PrintDocumentType.ScheduleOfWork,
                 Sub(w)

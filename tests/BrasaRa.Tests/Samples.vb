@@ -33,8 +33,19 @@ Friend Module Samples
     End Function
 
     ''' <summary>An empty compound file with the nested storages the document keeps its settings in.</summary>
+    ''' <summary>
+    ''' A new file name in a folder of this run's own: the file dialogs list that folder, and a
+    ''' short listing keeps Mono's dialog from hanging on a button pressed while it still lists.
+    ''' </summary>
+    Friend Function NewPath(ByVal strExt As String) As String
+        Dim strDir As String = Path.Combine(Path.GetTempPath(), "BrasaRa.Tests." & Process.GetCurrentProcess().Id)
+        Directory.CreateDirectory(strDir)
+        Environment.CurrentDirectory = strDir
+        Return Path.Combine(strDir, Guid.NewGuid().ToString("N") & strExt)
+    End Function
+
     Private Function NewFile(ByVal strExt As String, ParamArray storages As String()) As String
-        Dim strFile As String = Path.Combine(Path.GetTempPath(), "br" & Guid.NewGuid().ToString("N") & strExt)
+        Dim strFile As String = NewPath(strExt)
         Using root As RootStorage = RootStorage.Create(strFile, OpenMcdf.Version.V3, StorageModeFlags.None)
             Dim stg As Storage = root
             For Each strName As String In storages
@@ -50,6 +61,10 @@ Friend Module Samples
     ''' test can hang on a dialog. The progress window is left to the code that shows it.
     ''' </summary>
     Friend Sub WithForms(ByVal body As Action, ByVal onForm As Action(Of Form))
+        OnUiThread(Sub() WithFormsHere(body, onForm))
+    End Sub
+
+    Private Sub WithFormsHere(ByVal body As Action, ByVal onForm As Action(Of Form))
         Dim seen As New HashSet(Of Form)
         Dim started As DateTime = DateTime.Now
         Dim failure As Exception = Nothing
@@ -82,6 +97,46 @@ Friend Module Samples
             t.Dispose()
         End Try
         If failure IsNot Nothing Then Throw New InvalidOperationException("A window's handling failed", failure)
+    End Sub
+
+    Private s_ui As Control
+    Private ReadOnly s_uiLock As New Object()
+
+    ''' <summary>
+    ''' Runs the action on the one thread that makes every window of the tests (Mono's file
+    ''' dialogs can hang when windows come from several threads) and rethrows what it throws.
+    ''' </summary>
+    Friend Sub OnUiThread(ByVal action As Action)
+        SyncLock s_uiLock
+            If s_ui Is Nothing Then
+                Dim ready As New Threading.ManualResetEvent(False)
+                Dim t As New Threading.Thread(
+                    Sub()
+                        s_ui = New Control()
+                        s_ui.CreateControl()
+                        ready.Set()
+                        Application.Run()
+                    End Sub)
+                t.IsBackground = True
+                t.SetApartmentState(Threading.ApartmentState.STA)
+                t.Start()
+                ready.WaitOne()
+            End If
+        End SyncLock
+        If Not s_ui.InvokeRequired Then
+            action()
+            Return
+        End If
+        Dim failure As Exception = Nothing
+        s_ui.Invoke(New MethodInvoker(
+            Sub()
+                Try
+                    action()
+                Catch ex As Exception
+                    failure = ex
+                End Try
+            End Sub))
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 
     ''' <summary>The message text of a Mono message box form ("" for other forms).</summary>
@@ -123,13 +178,36 @@ Friend Module Dialogs
         Return f.GetType().FullName.Contains("CommonDialog+DialogForm")
     End Function
 
-    ''' <summary>Types the path (unless Nothing, keeping the one offered) and presses Save/Open.</summary>
+    ''' <summary>Types the path in the file name box (unless Nothing, keeping the one offered) and presses Save/Open.</summary>
     Friend Sub ChooseFile(ByVal f As Form, ByVal strPath As String)
+        ' Mono's dialog lists the folder on a worker thread; pressing a button before the listing
+        ' is done can leave the dialog hanging, so give it time first.
+        Settle()
         If strPath IsNot Nothing Then
             For Each c As Control In AllControls(f)
-                If TypeOf c Is ComboBox AndAlso c.Visible Then c.Text = strPath
+                ' The file type list is set to the type naming the file's extension alone (Mono's
+                ' dialog does not return on a typed name while a several-extension type is chosen);
+                ' the file name box takes the path.
+                Dim cbo As ComboBox = TryCast(c, ComboBox)
+                If cbo Is Nothing OrElse Not cbo.Visible Then Continue For
+                If cbo.GetType() Is GetType(ComboBox) AndAlso cbo.DropDownStyle = ComboBoxStyle.DropDownList Then
+                    For i As Integer = 0 To cbo.Items.Count - 1
+                        If cbo.Items(i).ToString().Contains("*" & Path.GetExtension(strPath) & ")") Then cbo.SelectedIndex = i
+                    Next
+                ElseIf cbo.DropDownStyle = ComboBoxStyle.DropDown Then
+                    cbo.Text = strPath
+                End If
             Next
+            Settle()
         End If
         DirectCast(f.AcceptButton, Button).PerformClick()
+    End Sub
+
+    Private Sub Settle()
+        Dim until As DateTime = DateTime.Now.AddMilliseconds(1000)
+        While DateTime.Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
     End Sub
 End Module
