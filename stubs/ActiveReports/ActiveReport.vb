@@ -15,7 +15,7 @@
 '     <Section Type="ReportHeader|PageHeader|GroupHeader|Detail|GroupFooter|PageFooter|ReportFooter"
 '              Name="GroupHeader1" Height="0.25" Visible="True" CanGrow="True"
 '              NewPage="None|Before|After|BeforeAfter" KeepTogether="False" DataField="">
-'       <Control Type="RichTextBox|TextBox|Label|Line|SubReport|Picture|Shape|CheckBox|PageBreak"
+'       <Control Type="RichTextBox|TextBox|Label|Line|SubReport"
 '                Name="rtbTitle" Left="0" Top="0" Width="6.5" Height="0.2" Visible="True" Text="" DataField=""
 '                SummaryType="None|PageCount" SummaryRunning="None|Group|All" />
 '     </Section>
@@ -47,9 +47,7 @@ Public Class ActiveReport
     Public Event ReportEnd As EventHandler
     Public Event DataInitialize As EventHandler
     Public Event FetchData As FetchEventHandler
-    Public Event PageStart As EventHandler
     Public Event PageEnd As EventHandler
-    Public Event NoData As EventHandler
 
     Private ReadOnly m_sections As New SectionCollection()
     Private ReadOnly m_fields As New FieldCollection()
@@ -61,11 +59,7 @@ Public Class ActiveReport
     Private m_currentRow As Object
 
     Public Property DataSource As Object
-    Public Property DataMember As String = ""
     Public Property PrintWidth As Single = 6.5F
-    Public Property ShowParameterUI As Boolean
-    Public Property MaxPages As Integer
-    Public Property Name As String = ""
 
     Public ReadOnly Property Sections As SectionCollection
         Get
@@ -226,7 +220,6 @@ Public Class ActiveReport
     ''' <summary>Runs the report into a new Document: events, data, sections, pages.</summary>
     Public Sub Run(ByVal syncDocument As Boolean)
         m_document = New Document.Document()
-        m_document.Name = Name
         m_cancelled = False
         RaiseEvent ReportStart(Me, EventArgs.Empty)
         m_writer = New PageWriter(Me, m_document)
@@ -252,10 +245,6 @@ Public Class ActiveReport
         Finally
             m_writer = previous
         End Try
-    End Sub
-
-    Friend Sub OnPageStart()
-        RaiseEvent PageStart(Me, EventArgs.Empty)
     End Sub
 
     Friend Sub OnPageEnd()
@@ -293,11 +282,7 @@ Public Class ActiveReport
             Next
             PrintSection(Detail, w)
         Loop
-        If count > 0 Then
-            CloseGroups(0, opened, footers, w)
-        Else
-            RaiseEvent NoData(Me, EventArgs.Empty)
-        End If
+        If count > 0 Then CloseGroups(0, opened, footers, w)
         PrintSection(ReportFooter, w)
     End Sub
 
@@ -413,7 +398,6 @@ Friend Class PageWriter
         m_y = ps.Margins.Top
         m_bodyPlaced = False
         m_breakPending = False
-        m_root.OnPageStart()
         m_inPageBand = True
         m_root.PrintSection(m_root.PageHeader, Me)
         m_inPageBand = False

@@ -35,7 +35,6 @@ Namespace Document
         Text
         Line
         Rect
-        Image
     End Enum
 
     ''' <summary>One thing recorded on a page: a printed control's value or a drawing call (inches).</summary>
@@ -71,8 +70,7 @@ Namespace Document
         Public Property ForeColor As Color = Color.Black
         Public Property BackColor As Color = Color.Transparent
         Public Property PenWidth As Single = 1
-        Public Property PenStyle As Integer
-        Public Property LineColor As Color = Color.Black
+            Public Property LineColor As Color = Color.Black
         Public Property TextAlignment As TextAlignment = TextAlignment.Left
         Public Property VerticalTextAlignment As VerticalTextAlignment = VerticalTextAlignment.Top
         Public Property Orientation As PageOrientation = PageOrientation.Default
@@ -138,10 +136,6 @@ Namespace Document
             DrawRect(bounds.X, bounds.Y, bounds.Width, bounds.Height)
         End Sub
 
-        Public Sub DrawImage(ByVal image As Image, ByVal x As Single, ByVal y As Single, ByVal width As Single, ByVal height As Single)
-            m_items.Add(New PageItem With {.Kind = PageItemKind.Image, .Bounds = New RectangleF(x, y, width, height)})
-        End Sub
-
         ''' <summary>Paints the recorded items (inches) on a graphics surface.</summary>
         Friend Sub Paint(ByVal g As Graphics, ByVal dpi As Single)
             For Each it As PageItem In m_items
@@ -174,10 +168,6 @@ Namespace Document
                 index += 1
             Next
         End Sub
-
-        Public Sub AddRange(ByVal pages As IEnumerable(Of Page))
-            InsertRange(Count, pages)
-        End Sub
     End Class
 
     Public Class Bookmark
@@ -191,7 +181,6 @@ Namespace Document
         Public Property Label As String
         Public Property PageNumber As Integer
         Public Property Offset As Single
-        Public ReadOnly Property Children As New BookmarksCollection()
     End Class
 
     Public Class BookmarksCollection
@@ -220,14 +209,6 @@ Namespace Document
 
         Public Property PaperKind As PaperKind = PaperKind.Letter
         Public Property Landscape As Boolean
-        Public Property PrinterName As String
-            Get
-                Return PrinterSettings.PrinterName
-            End Get
-            Set(ByVal value As String)
-                PrinterSettings.PrinterName = value
-            End Set
-        End Property
 
         ''' <summary>Pages painted by the last Print.</summary>
         Public Property PagesPrinted As Integer
@@ -276,8 +257,6 @@ Namespace Document
         Public Sub New()
             m_printer = New Printer(Me)
         End Sub
-
-        Public Property Name As String = ""
 
         Public ReadOnly Property Pages As PagesCollection
             Get

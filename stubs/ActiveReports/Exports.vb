@@ -13,10 +13,6 @@ Namespace Export
             End Using
         End Sub
 
-        Public Sub Export(ByVal document As Document.Document, ByVal filePath As String, ByVal pageRange As String)
-            Export(document, filePath)
-        End Sub
-
         Public MustOverride Sub Export(ByVal document As Document.Document, ByVal stream As Stream)
 
         ''' <summary>The page's texts, one item a line, in recording order.</summary>
@@ -35,10 +31,8 @@ Namespace Export.Pdf
 
     Public Class PdfSecurity
         Public Property UserPassword As String = ""
-        Public Property OwnerPassword As String = ""
         Public Property Encrypt As Boolean
         Public Property Use128Bit As Boolean = True
-        Public Property Permissions As Integer
     End Class
 
     ''' <summary>A real PDF of the recorded pages, optionally protected by a user password.</summary>
@@ -48,8 +42,6 @@ Namespace Export.Pdf
         Public Property ShowBookmarks As Boolean
         Public Property ExportBookmarks As Boolean = True
         Public Property ConvertMetaToPng As Boolean
-        Public Property ImageQuality As Integer
-        Public Property Version As Integer
         Public ReadOnly Property Security As New PdfSecurity()
 
         Public Overrides Sub Export(ByVal document As Document.Document, ByVal stream As Stream)
@@ -88,7 +80,6 @@ Namespace Export.Pdf
                 If PdfSharp.Fonts.GlobalFontSettings.FontResolver Is Nothing Then PdfSharp.Fonts.GlobalFontSettings.FontResolver = New FontFiles()
             End SyncLock
             Dim pdf As New PdfSharp.Pdf.PdfDocument()
-            pdf.Info.Title = doc.Name
             For Each page As Document.Page In doc.Pages
                 Dim pp As PdfSharp.Pdf.PdfPage = pdf.AddPage()
                 pp.Width = PdfSharp.Drawing.XUnit.FromInch(page.Width)
@@ -119,7 +110,7 @@ Namespace Export.Pdf
             Next
             If options.Security.Encrypt OrElse options.Security.UserPassword <> "" Then
                 If options.Security.UserPassword <> "" Then pdf.SecuritySettings.UserPassword = options.Security.UserPassword
-                pdf.SecuritySettings.OwnerPassword = If(options.Security.OwnerPassword <> "", options.Security.OwnerPassword, Guid.NewGuid().ToString("N"))
+                pdf.SecuritySettings.OwnerPassword = Guid.NewGuid().ToString("N")
             End If
             If options.ShowBookmarks OrElse options.ExportBookmarks Then
                 For Each b As Document.Bookmark In doc.Bookmarks
@@ -162,14 +153,11 @@ Namespace Export.Text
         Inherits DocumentExport
 
         Public Property Encoding As Encoding = System.Text.Encoding.Default
-        Public Property PageDelimiter As String = vbFormFeed
-        Public Property TextDelimiter As String = ""
-        Public Property SuppressEmptyLines As Boolean
 
         Public Overrides Sub Export(ByVal document As Document.Document, ByVal stream As Stream)
             Dim w As New StreamWriter(stream, Encoding)
             For i As Integer = 0 To document.Pages.Count - 1
-                If i > 0 Then w.Write(PageDelimiter)
+                If i > 0 Then w.Write(vbFormFeed)
                 For Each line As String In Lines(document.Pages(i))
                     w.WriteLine(line)
                 Next
@@ -189,7 +177,6 @@ Namespace Export.Xls
         Public Property AutoRowHeight As Boolean
         Public Property RemoveVerticalSpace As Boolean
         Public Property UseCellMerging As Boolean
-        Public Property MultiSheet As Boolean
 
         Public Overrides Sub Export(ByVal document As Document.Document, ByVal stream As Stream)
             Dim w As XmlWriter = XmlWriter.Create(stream, New XmlWriterSettings() With {.Encoding = New UTF8Encoding(False), .Indent = True})

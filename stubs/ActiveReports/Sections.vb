@@ -26,14 +26,6 @@ Public Enum GroupKeepTogether
     All
 End Enum
 
-Public Enum RepeatStyle
-    None
-    OnPage
-    OnColumn
-    All
-    OnPageIncludeNoDetail
-End Enum
-
 Public Enum TextAlignment
     Left
     Center
@@ -75,14 +67,6 @@ Public Enum SummaryRunning
     None
     Group
     All
-End Enum
-
-Public Enum SummaryFunc
-    Sum
-    Avg
-    Count
-    Min
-    Max
 End Enum
 
 ''' <summary>
@@ -129,7 +113,6 @@ Public MustInherit Class ReportSection
     Public Property Height As Single = 0.25F
     Public Property Visible As Boolean = True
     Public Property CanGrow As Boolean = True
-    Public Property CanShrink As Boolean
     Public Property KeepTogether As Boolean
     Friend PageBreak As Global.DataDynamics.ActiveReports.NewPage = Global.DataDynamics.ActiveReports.NewPage.None
 
@@ -141,9 +124,6 @@ Public MustInherit Class ReportSection
             PageBreak = value
         End Set
     End Property
-    Public Property BackColor As Color = Color.Transparent
-    Public Property Tag As Object
-
     Public ReadOnly Property Controls As ControlCollection
         Get
             Return m_controls
@@ -215,7 +195,6 @@ End Class
 
 Public Class Detail
     Inherits ReportSection
-    Public Property ColumnCount As Integer = 1
     Public Sub New()
         MyBase.New(SectionType.Detail)
     End Sub
@@ -226,7 +205,6 @@ Public Class GroupHeader
     ''' <summary>The field whose change of value starts a new group ("" = one group round all records).</summary>
     Public Property DataField As String = ""
     Public Property GroupKeepTogether As Global.DataDynamics.ActiveReports.GroupKeepTogether = Global.DataDynamics.ActiveReports.GroupKeepTogether.None
-    Public Property RepeatStyle As Global.DataDynamics.ActiveReports.RepeatStyle = Global.DataDynamics.ActiveReports.RepeatStyle.None
     Public Sub New()
         MyBase.New(SectionType.GroupHeader)
     End Sub
@@ -234,7 +212,6 @@ End Class
 
 Public Class GroupFooter
     Inherits ReportSection
-    Public Property PrintAtBottom As Boolean
     Public Sub New()
         MyBase.New(SectionType.GroupFooter)
     End Sub
@@ -346,13 +323,7 @@ Public MustInherit Class TextControl
     Public Property ForeColor As Color = Color.Black
     Public Property BackColor As Color = Color.Transparent
     Public Property Alignment As TextAlignment = TextAlignment.Left
-    Public Property VerticalAlignment As VerticalTextAlignment = VerticalTextAlignment.Top
-    Public Property WordWrap As Boolean = True
     Public Property CanGrow As Boolean = True
-    Public Property CanShrink As Boolean
-    Public Property MultiLine As Boolean = True
-    Public Property Style As String = ""
-    Public Property ClassName As String = ""
     Public ReadOnly Property Border As New Border()
 
     Friend Overrides Function PrintedText() As String
@@ -372,11 +343,9 @@ Public Class TextBox
     Inherits TextControl
     Private m_value As Object
 
-    Public Property OutputFormat As String = ""
     Public Property SummaryType As Global.DataDynamics.ActiveReports.SummaryType = Global.DataDynamics.ActiveReports.SummaryType.None
     Public Property SummaryRunning As Global.DataDynamics.ActiveReports.SummaryRunning = Global.DataDynamics.ActiveReports.SummaryRunning.None
     Public Property SummaryGroup As String = ""
-    Public Property SummaryFunc As Global.DataDynamics.ActiveReports.SummaryFunc = Global.DataDynamics.ActiveReports.SummaryFunc.Sum
 
     Public Property Value As Object
         Get
@@ -384,7 +353,7 @@ Public Class TextBox
         End Get
         Set(ByVal v As Object)
             m_value = v
-            MyBase.Text = If(v Is Nothing, "", If(OutputFormat <> "" AndAlso TypeOf v Is IFormattable, CType(v, IFormattable).ToString(OutputFormat, Nothing), v.ToString()))
+            MyBase.Text = If(v Is Nothing, "", v.ToString())
         End Set
     End Property
 
@@ -408,14 +377,10 @@ Public Class RichTextBox
     Public Property ForeColor As Color = Color.Black
     Public Property BackColor As Color = Color.Transparent
     Public Property CanGrow As Boolean = True
-    Public Property CanShrink As Boolean
-    Public Property AutoReplaceFields As Boolean
     Public Property SelectionStart As Integer
     Public Property SelectionLength As Integer
     Public Property SelectionFont As Font
-    Public Property SelectionColor As Color = Color.Black
     Public Property SelectionAlignment As TextAlignment = TextAlignment.Left
-    Public Property MaxLength As Integer
     Public ReadOnly Property Border As New Border()
 
     Public Property RTF As String
@@ -457,15 +422,6 @@ Public Class RichTextBox
         Return i
     End Function
 
-    Public Sub SelectAll()
-        SelectionStart = 0
-        SelectionLength = Text.Length
-    End Sub
-
-    Public Sub InsertField(ByVal fieldName As String)
-        m_rtf = RtfText.FromPlain(Text & "[!" & fieldName & "]")
-    End Sub
-
     Friend Overrides Function PrintedText() As String
         Return Text
     End Function
@@ -482,42 +438,12 @@ Public Class Line
     Public Property X2 As Single
     Public Property Y2 As Single
     Public Property LineColor As Color = Color.Black
-    Public Property LineWeight As Single = 1
-    Public Property LineStyle As Integer
-End Class
-
-Public Class Shape
-    Inherits ARControl
-    Public Property BackColor As Color = Color.Transparent
-    Public Property LineColor As Color = Color.Black
-    Public Property LineWeight As Single = 1
-End Class
-
-Public Class Picture
-    Inherits ARControl
-    Public Property Image As Image
-    Public Property SizeMode As Integer
-    Public Property LineColor As Color = Color.Black
-End Class
-
-Public Class CheckBox
-    Inherits TextControl
-    Public Property Checked As Boolean
-End Class
-
-Public Class PageBreak
-    Inherits ARControl
-    Public Property Enabled As Boolean = True
 End Class
 
 ''' <summary>Holds a report that runs inside the section that prints this control.</summary>
 Public Class SubReport
     Inherits ARControl
     Public Property Report As ActiveReport
-    Public Property ReportName As String = ""
-    Public Property CanGrow As Boolean = True
-    Public Property CanShrink As Boolean
-    Public Property CloseBorder As Boolean
 End Class
 
 Public Class Field
@@ -583,11 +509,7 @@ Public Class PageSettings
     Public Property Margins As New Document.Margins(1, 1, 1, 1)
     Public Property Orientation As Document.PageOrientation = Document.PageOrientation.Default
     Public Property DefaultPaperSize As Boolean = True
-    Public Property DefaultPaperSource As Boolean = True
     Public Property PaperKind As PaperKind = PaperKind.Letter
-    Public Property Gutter As Single
-    Public Property Collate As Integer
-    Public Property Duplex As Duplex = Duplex.Default
 End Class
 
 Friend Module Layout
@@ -625,10 +547,6 @@ Friend Module Layout
             Case "label" : c = New Label()
             Case "line" : c = New Line()
             Case "subreport" : c = New SubReport()
-            Case "picture" : c = New Picture()
-            Case "shape" : c = New Shape()
-            Case "checkbox" : c = New CheckBox()
-            Case "pagebreak" : c = New PageBreak()
             Case Else : c = New TextBox()
         End Select
         c.Name = el.GetAttribute("Name")
