@@ -285,7 +285,7 @@ Friend Class clsSpecDoc
                         d = Convert.ToDouble(objNode.GetAttribute("fractcomplete"))
                         'turn into int
                         If objNode.GetAttribute("signedoff") = "1" Then
-                            Return CType(Convert.ToInt32(ImageIndexes.SignedOffSmall), ImageIndexes) 'needs signed-off pie chart
+                            Return CType(Convert.ToInt32(ImageIndexes.SignedOffSmall), ImageIndexes)
                         Else
                             'gives us a range from 0 to 8, a not quite complete value stays below the full pie
                             f = CInt(d * 8)

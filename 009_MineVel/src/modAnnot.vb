@@ -536,7 +536,7 @@ Module modAnnot
 
             ' Only the first node is read. If the file opens with an XML declaration or a comment,
             ' that node has no Attributes and the namespace stays "". If the root has no xmlns
-            ' attribute, Item returns Nothing, and the exception goes to the general Catch, whose
+            ' attribute, ItemOf returns Nothing, and the exception goes to the general Catch, whose
             ' message is returned.
             If (Not doc.FirstChild Is Nothing) Then
                 If (Not doc.FirstChild.Attributes Is Nothing) Then
