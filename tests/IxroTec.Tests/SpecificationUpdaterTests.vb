@@ -69,7 +69,7 @@ Public Class SpecificationUpdaterTests
         objUpdater.LoadSpecFile(strFile)
         Dim strInfo As String = Nothing
         Assert.Equal(clsSpecificationUpdater.UpdateResult.SUCCEEDED, objUpdater.Update(strInfo))
-        Assert.Equal("1.4.0.0", objUpdater.FileVersion)
+        Assert.Equal("1.5", objUpdater.FileVersion)
     End Sub
 
     <Fact>
