@@ -14,6 +14,9 @@ Partial Public Class ucDocumentViewer
 
         ' This call is required by the designer.
         InitializeComponent()
+        ' Mono lays a tool-strip panel's strips out by TabIndex and sizes it to one row: the tool
+        ' bar goes below the menu, and the panel keeps the height of both rows.
+        tsToolStrip.TabIndex = 2 : tscToolStripContainer.TopToolStripPanel.AutoSize = False
 
         ' Add any initialization after the InitializeComponent() call.
 
