@@ -171,12 +171,13 @@ Public Class Worksection
     End Function
 
     ''' <summary>The print XML of the worksection: clauses of the chosen states, and of the
-    ''' report type when one is given (see SpecData2.vb).</summary>
+    ''' report type when one is given (see SpecData2.vb). Its SectionKey is Key, the one clause
+    ''' bookmarks and the Viewer's clause nodes are both named by.</summary>
     Public Function GetPrintXML(ByVal bIncluded As Boolean, ByVal bPending As Boolean, ByVal bExcluded As Boolean, Optional ByVal enuReport As smReportType = smReportType.None) As String
         Dim xmlOut As New XmlDocument
         Dim elRoot As XmlElement = CType(xmlOut.AppendChild(xmlOut.CreateElement("Section")), XmlElement)
         elRoot.SetAttribute("GroupKey", m_objGroup.Key)
-        elRoot.SetAttribute("SectionKey", WorksectionKey)
+        elRoot.SetAttribute("SectionKey", Key)
         elRoot.SetAttribute("SectionTitle", Title)
         elRoot.AppendChild(xmlOut.ImportNode(m_objGroup.Specification.StyleSheet.Element, True))
         Dim elClauses As XmlElement = CType(elRoot.AppendChild(xmlOut.CreateElement("Clauses")), XmlElement)
