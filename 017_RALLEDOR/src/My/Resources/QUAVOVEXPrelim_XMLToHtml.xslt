@@ -20,7 +20,7 @@
       <h2><xsl:value-of select="concat(@key, ' ', @title)" /></h2>
       <xsl:for-each select="Clause">
         <h3><xsl:value-of select="@title" /></h3>
-        <p><xsl:value-of select="." /></p>
+        <p><xsl:for-each select=".//Frag[@type='T']"><xsl:value-of select="concat(@value, ' ')" /></xsl:for-each></p>
       </xsl:for-each>
     </div>
   </xsl:template>
