@@ -65,7 +65,7 @@ Friend Module Samples
                 "<Clause key='c1' title='Site address'/></SectionHeading></Prelims>") : fa.CleanUp()
             fa.StreamSave("Prelims", "default",
                 "<Prelims><SectionHeading key='A10' title='Project particulars'>" &
-                "<Clause key='c1' title='Site address'>1 High Street</Clause></SectionHeading></Prelims>") : fa.CleanUp()
+                "<Clause key='c1' title='Site address'><Frag type='T' value='1 High Street'/></Clause></SectionHeading></Prelims>") : fa.CleanUp()
         End Using
         Return strFile
     End Function

@@ -108,6 +108,16 @@ Public Class ViewerTests
     End Sub
 
     <Fact>
+    Public Sub SelectClause_MovesThePreviewToItsPage()
+        OpenSpecAndPreviewWorksection()
+        Dim tnWorksection As TreeNode = Tree.Nodes(1).Nodes(0)
+        tnWorksection.Expand()
+        Tree.SelectedNode = tnWorksection.Nodes(59)
+        Assert.Equal(m_viewer.arvViewer.Document.Pages.Count, m_viewer.arvViewer.ReportViewer.CurrentPage)
+        Assert.Contains("Text of clause 160.", m_viewer.arvViewer.PageText)
+    End Sub
+
+    <Fact>
     Public Sub SelectTitlePage_PreviewsTheTitlePage()
         Open(MakeSpec())
         Tree.SelectedNode = Tree.Nodes(0)
@@ -273,6 +283,9 @@ Public Class ViewerTests
 
     <Fact>
     Public Sub OptionsHelpAndAbout_OpenTheirWindows()
+        ' The menu bar, and the tool bar below it, lie inside the panel that shows them.
+        Assert.True(m_viewer.msMenu.Bottom <= m_viewer.tsToolStrip.Top AndAlso
+                    m_viewer.tsToolStrip.Bottom <= m_viewer.tscToolStripContainer.TopToolStripPanel.Height)
         Dim names = ShownForms(Sub()
                                    m_viewer.OptionsToolStripMenuItem.PerformClick()
                                    m_viewer.mnuHelpAbout.PerformClick()
