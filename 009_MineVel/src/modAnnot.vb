@@ -380,8 +380,9 @@ Module modAnnot
 
                 ' Spaces in the path become "||" so the command line splits on spaces into switch,
                 ' path, group, section and clause. Example: "C:\My Docs\a.spec" with keys G1, S2,
-                ' C3 gives "\an C:\My||Docs\a.spec G1 S2 C3". Empty keys leave trailing spaces.
-                Dim strArgs As String = "\an " & fileName.Replace(" ", "||")
+                ' C3 gives \an C:\My||Docs\a.spec G1 S2 C3, the switch quoted so that Mono's shell-like
+                ' split keeps its backslash. Empty keys leave trailing spaces.
+                Dim strArgs As String = """\an"" " & fileName.Replace(" ", "||")
                 strArgs = strArgs & " " & groupKey
                 strArgs = strArgs & " " & sectionKey
                 strArgs = strArgs & " " & clauseKey
@@ -468,7 +469,7 @@ Module modAnnot
                 .StartInfo.FileName = appToUse
                 ' Only the path is passed, with the same "||" substitution, so the viewer opens
                 ' the document without group, section or clause keys.
-                .StartInfo.Arguments = " \an " & strViewerArgs.Replace(" ", "||")
+                .StartInfo.Arguments = " ""\an"" " & strViewerArgs.Replace(" ", "||")
                 .StartInfo.UseShellExecute = True
                 .StartInfo.CreateNoWindow = False
                 .Start()

@@ -209,6 +209,11 @@ Public Class AnnotatorTests
             h.Tree.SelectedNode = h.Node("F Masonry\F10 Brick walling\110 Clay facing brickwork")
             h.ClickTreeMenu("tsmi_ViewInParentDoc")
             Assert.Single(d.Shown)
+            ' With the Viewer installed, a schedule's item starts it with \an and the path.
+            Dim strSchedule As String = MakeSchedule()
+            h.Control.OpenFile(strSchedule)
+            h.Tree.SelectedNode = h.Node("10 Groundworks\1 Walls")
+            Assert.Equal("[\an][" & strSchedule & "]", ViewerArguments(Sub() h.ClickTreeMenu("tsmi_ViewInParentDoc")))
         End Using
     End Sub
 

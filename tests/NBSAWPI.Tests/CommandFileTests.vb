@@ -120,6 +120,12 @@ Public Class CommandFileTests
         Dim xmlElem As Xml.XmlElement = Result()
         Assert.Equal("displayClause", xmlElem.Name)
         Assert.False(xmlElem.HasAttribute("error"))
+        ' With the Viewer installed it starts with \an, the path (spaces as "||") and the keys.
+        Dim strSpaced As String = Path.Combine(m_strFolder, "My Docs", "Office.spec")
+        Directory.CreateDirectory(Path.GetDirectoryName(strSpaced))
+        File.Copy(strSpec, strSpaced)
+        Dim strBody As String = "<nbsPath>" & strSpaced & "</nbsPath><annotation><section>F</section><code>10</code><number>110</number></annotation>"
+        Assert.Equal("[\an][" & strSpaced.Replace(" ", "||") & "][F][10][110]", ViewerArguments(Sub() Run(Command("displayClause", strBody))))
     End Sub
 
     <Fact>
