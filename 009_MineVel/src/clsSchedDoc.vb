@@ -64,15 +64,16 @@ Friend Class clsSchedDoc
 
 
     ''' <summary>
-    ''' The Finally block always closes the document, so each call consumes the opened file and
-    ''' OpenDoc must be called again before a second call. The result is Nothing when no document is
-    ''' open or when any step throws.
+    ''' The Finally block always closes the document, so a later call opens it again. The result is
+    ''' Nothing when the document cannot be opened or when any step throws.
     ''' </summary>
     Friend Function GetTreeFormatXML() As System.Xml.XmlDocument Implements iQUAVOVEXDoc.GetTreeFormatXML
 
         Dim objTreeDoc As Xml.XmlDocument
 
         Try
+
+            If m_objSchedDoc Is Nothing Then OpenDoc()
 
             If Not m_objSchedDoc Is Nothing Then
 

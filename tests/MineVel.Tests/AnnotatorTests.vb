@@ -144,6 +144,10 @@ Public Class AnnotatorTests
             h.Control.mnuToolsHideExcluded.PerformClick()
             Assert.DoesNotContain("F Masonry\F10 Brick walling\130 Concrete blockwork", h.Paths())
             Assert.Contains("F Masonry\F10 Brick walling\110 Clay facing brickwork", h.Paths())
+            ' A schedule's tree is built again as well.
+            h.Control.OpenFile(MakeSchedule())
+            h.Control.mnuToolsHideExcluded.PerformClick()
+            Assert.Equal({"10 Groundworks", "10 Groundworks\1 Walls", "10 Groundworks\2 Drains"}, h.Paths())
         End Using
     End Sub
 
