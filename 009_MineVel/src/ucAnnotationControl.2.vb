@@ -857,7 +857,7 @@ Partial Public Class ucAnnotationControl
         If e.KeyCode = Keys.Enter Then
             NodeToAnnotateSelected()
         ElseIf e.Control = True Then
-            If e.KeyValue = Keys.C Then
+            If e.KeyCode = Keys.C Then
                 NodeToAnnotateSelected()
             End If
         End If

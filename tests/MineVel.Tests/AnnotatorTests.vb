@@ -108,6 +108,11 @@ Public Class AnnotatorTests
             Assert.Equal("F10/110 Clay facing brickwork", Clipboard.GetText())
             Dim ann As Annotation = Assert.Single(h.Selected)
             Assert.Equal({"F", "10", "110", "F_10_110", "Clay facing brickwork"}, {ann.Group, ann.SectionKey, ann.Number, ann.HiddenNumber, ann.QUAVOVEXTitle})
+            ' Ctrl+C on the tree copies too.
+            h.Tree.SelectedNode = h.Node("A Preliminaries\A10 Project particulars\110 The project")
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                Invoke(h.Tree, {New KeyEventArgs(Keys.Control Or Keys.C)})
+            Assert.Equal("A10/110 The project", Clipboard.GetText())
         End Using
     End Sub
 
