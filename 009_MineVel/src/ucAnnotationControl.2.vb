@@ -398,6 +398,10 @@ Partial Public Class ucAnnotationControl
 
         End If
 
+        'annotation report has not been implemeted in the mainline yet
+        tsbReport.Enabled = False
+        mnuToolsAnnoReport.Enabled = False
+
     End Sub
 
 
@@ -886,34 +890,8 @@ Partial Public Class ucAnnotationControl
 
 #End Region
 
-    ''' <summary>
-    ''' Reports the annotations that the open document offers (every clause, construction and
-    ''' cost item of the tree) with their titles in the document.
-    ''' </summary>
     Private Sub mnuToolsAnnoReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuToolsAnnoReport.Click
-        OpenDiologTopmostCheck()
 
-        Dim objAnnotations As New Annotations
-        AddReportAnnotations(tvFilePreview.Nodes, objAnnotations)
-
-        Using objReport As New frmReport
-            objReport.Init(m_strFilename, "", objAnnotations)
-            objReport.ShowDialog()
-        End Using
-
-        CloseDiologTopmostCheck()
-    End Sub
-
-    Private Sub AddReportAnnotations(ByVal colNodes As TreeNodeCollection, ByVal objAnnotations As Annotations)
-        For Each objNode As TreeNode In colNodes
-            Dim objTag As clsNodeTag = TryCast(objNode.Tag, clsNodeTag)
-            If objTag IsNot Nothing AndAlso objNode.Nodes.Count = 0 Then
-                Dim objAnn As Annotation = objTag.Annotation
-                objAnn.NBSTitle = objAnn.QUAVOVEXTitle
-                objAnnotations.Add(objAnn)
-            End If
-            AddReportAnnotations(objNode.Nodes, objAnnotations)
-        Next
     End Sub
 
     Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click

@@ -248,21 +248,6 @@ Public Class AnnotatorTests
     End Sub
 
     <Fact>
-    Public Sub AnnotationsReportListsTheDocumentsClauses()
-        Dim nRows As Integer = -1
-        Using h As New Host, d As New Dialogs
-            h.Control.OpenFile(Write("Office.spec", SPEC))
-            Assert.True(h.Control.tsbReport.Enabled)
-            d.Answer(Of frmReport)(Sub(f)
-                                       nRows = f.lvReport.Items.Count
-                                       f.Close()
-                                   End Sub)
-            h.Control.tsbReport.PerformClick()
-        End Using
-        Assert.Equal(3, nRows)
-    End Sub
-
-    <Fact>
     Public Sub OptionsChangeHowCopiedTextIsCased()
         Using h As New Host, d As New Dialogs
             h.Control.OpenFile(Write("Office.spec", SPEC))
