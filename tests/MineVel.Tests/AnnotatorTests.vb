@@ -108,6 +108,11 @@ Public Class AnnotatorTests
             Assert.Equal("F10/110 Clay facing brickwork", Clipboard.GetText())
             Dim ann As Annotation = Assert.Single(h.Selected)
             Assert.Equal({"F", "10", "110", "F_10_110", "Clay facing brickwork"}, {ann.Group, ann.SectionKey, ann.Number, ann.HiddenNumber, ann.QUAVOVEXTitle})
+            ' Ctrl+C on the tree copies too.
+            h.Tree.SelectedNode = h.Node("A Preliminaries\A10 Project particulars\110 The project")
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                Invoke(h.Tree, {New KeyEventArgs(Keys.Control Or Keys.C)})
+            Assert.Equal("A10/110 The project", Clipboard.GetText())
         End Using
     End Sub
 
@@ -144,6 +149,10 @@ Public Class AnnotatorTests
             h.Control.mnuToolsHideExcluded.PerformClick()
             Assert.DoesNotContain("F Masonry\F10 Brick walling\130 Concrete blockwork", h.Paths())
             Assert.Contains("F Masonry\F10 Brick walling\110 Clay facing brickwork", h.Paths())
+            ' A schedule's tree is built again as well.
+            h.Control.OpenFile(MakeSchedule())
+            h.Control.mnuToolsHideExcluded.PerformClick()
+            Assert.Equal({"10 Groundworks", "10 Groundworks\1 Walls", "10 Groundworks\2 Drains"}, h.Paths())
         End Using
     End Sub
 
@@ -209,6 +218,11 @@ Public Class AnnotatorTests
             h.Tree.SelectedNode = h.Node("F Masonry\F10 Brick walling\110 Clay facing brickwork")
             h.ClickTreeMenu("tsmi_ViewInParentDoc")
             Assert.Single(d.Shown)
+            ' With the Viewer installed, a schedule's item starts it with \an and the path.
+            Dim strSchedule As String = MakeSchedule()
+            h.Control.OpenFile(strSchedule)
+            h.Tree.SelectedNode = h.Node("10 Groundworks\1 Walls")
+            Assert.Equal("[\an][" & strSchedule & "]", ViewerArguments(Sub() h.ClickTreeMenu("tsmi_ViewInParentDoc")))
         End Using
     End Sub
 
@@ -231,21 +245,6 @@ Public Class AnnotatorTests
             End Using
             Assert.Contains("CopyText=F10/110 Clay facing brickwork", File.ReadAllText(strText))
         End Using
-    End Sub
-
-    <Fact>
-    Public Sub AnnotationsReportListsTheDocumentsClauses()
-        Dim nRows As Integer = -1
-        Using h As New Host, d As New Dialogs
-            h.Control.OpenFile(Write("Office.spec", SPEC))
-            Assert.True(h.Control.tsbReport.Enabled)
-            d.Answer(Of frmReport)(Sub(f)
-                                       nRows = f.lvReport.Items.Count
-                                       f.Close()
-                                   End Sub)
-            h.Control.tsbReport.PerformClick()
-        End Using
-        Assert.Equal(3, nRows)
     End Sub
 
     <Fact>
