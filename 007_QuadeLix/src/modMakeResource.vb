@@ -23,13 +23,13 @@ Public Module modMakeResource
         Images
         fldPath
         RES_FILE
-        resPath
         enrtDataWithPath
         enHTMLImages
         enImages
         enPubFiles
         ' The program's help file
         Help
+        resPath
         HelpFile
         HelpFilePath
         RES_HELP

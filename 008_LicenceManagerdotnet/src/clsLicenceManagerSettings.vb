@@ -512,7 +512,9 @@ Public Class clsLicenceManagerSettings
                 End If
 
             Else
-                objAppInstallPathKey = Registry.LocalMachine.OpenSubKey(m_strRegistryKey)
+                ' An empty key (Perspective's) names no key, since OpenSubKey("") gives HKLM itself:
+                ' its settings are in the file below.
+                objAppInstallPathKey = If(m_strRegistryKey = "", Nothing, Registry.LocalMachine.OpenSubKey(m_strRegistryKey))
             End If
 
         Catch ex As Exception

@@ -128,8 +128,7 @@ Public Class arAdditionalItems
             If m_intCurrent >= m_printSSheet.AdditionalPayments.Count - 0 Then
                 Exit Sub
             End If
-            ' Additional payments build their progress key from Index rather than Key and use the
-            ' Construction item type for the percentage.
+            ' Additional payments build their progress key from Index rather than Key.
             Dim tempConstruction As Construction = m_printSSheet.AdditionalPayments(m_intCurrent)
             Me.rtbAITitle.RTF = m_printSettings.rtfReportString(tempConstruction.Title, Drawing.FontStyle.Regular, clsPrintSettings.FontAlign.Left)
             If tempConstruction.AgreedCost < 0 Then
@@ -146,7 +145,7 @@ Public Class arAdditionalItems
                     Dim progDetail As ProgressDetail = m_printSSheet.ProgressDetails(tempConstruction.Index & "_" & progPeriod.Index)
                     If Not progDetail Is Nothing Then
                         CType(Me.Detail.Controls("dtPP" & progPeriod.Index), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfReportString(m_printSSheet.ReturnFormatedNumberForPrinting(progDetail.CostToDate))
-                        CType(Me.Detail.Controls("dtPPpcent" & progPeriod.Index), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, tempConstruction.Index, progPeriod.Index, False, False))
+                        CType(Me.Detail.Controls("dtPPpcent" & progPeriod.Index), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.AdditionalPayment, tempConstruction.Index, progPeriod.Index, False, False))
                     Else
                         CType(Me.Detail.Controls("dtPP" & progPeriod.Index), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfReportString(m_printSSheet.ReturnFormatedNumberForPrinting(0))
                         CType(Me.Detail.Controls("dtPPpcent" & progPeriod.Index), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(0)
@@ -156,7 +155,7 @@ Public Class arAdditionalItems
                 Dim progDetail As ProgressDetail = m_printSSheet.ProgressDetails(tempConstruction.Index & "_" & My.Settings.Print_SelectedPP)
                 If Not progDetail Is Nothing Then
                     CType(Me.Detail.Controls("dtPP" & My.Settings.Print_SelectedPP), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfReportString(m_printSSheet.ReturnFormatedNumberForPrinting(progDetail.CostToDate))
-                    CType(Me.Detail.Controls("dtPPpcent" & My.Settings.Print_SelectedPP), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, tempConstruction.Index, My.Settings.Print_SelectedPP, False, False))
+                    CType(Me.Detail.Controls("dtPPpcent" & My.Settings.Print_SelectedPP), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.AdditionalPayment, tempConstruction.Index, My.Settings.Print_SelectedPP, False, False))
                 Else
                     CType(Me.Detail.Controls("dtPP" & My.Settings.Print_SelectedPP), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfReportString(m_printSSheet.ReturnFormatedNumberForPrinting(0))
                     CType(Me.Detail.Controls("dtPPpcent" & My.Settings.Print_SelectedPP), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(0)

@@ -165,16 +165,20 @@ Public Class frmCostTrackingCompare
             xmlCon.SetAttribute("code", objCon.Index)
             xmlCon.SetAttribute("visKey", objCon.VisibleKey)
             xmlCon.SetAttribute("title", objCon.Title)
+            Dim dblBase As Double
             For i As Integer = 0 To lstSheets.Count - 1
                 Dim objOther As Construction = lstSheets(i).Constructions(objCon.Index)
                 Dim dblPrice As Double = If(objOther Is Nothing, 0, objOther.AgreedCost)
+                ' A sheet holds its provisional sums itself, not in its "PS" item.
+                If objCon.Index = "PS" Then dblPrice = lstSheets(i).ProvisionalSumsContractCost
+                If i = 0 Then dblBase = dblPrice
                 Dim xmlItem As XmlElement = objXML.CreateElement("Item")
                 xmlItem.SetAttribute("key", CStr(i))
                 xmlItem.SetAttribute("price", CostTrackingSpreadSheet.ReturnFormatedNumberAsString(dblPrice))
                 If i > 0 Then
-                    Dim strPer As String = PercentDifference(objCon.AgreedCost, dblPrice)
+                    Dim strPer As String = PercentDifference(dblBase, dblPrice)
                     xmlItem.SetAttribute("per", strPer)
-                    xmlItem.SetAttribute("color", CStr(Math.Sign(dblPrice - objCon.AgreedCost)))
+                    xmlItem.SetAttribute("color", CStr(Math.Sign(dblPrice - dblBase)))
                 End If
                 xmlCon.AppendChild(xmlItem)
             Next

@@ -206,6 +206,17 @@ Public Class ProxyTests
 
 End Class
 
+Public Class ResourceTests
+
+    ' Help Topics asks for resPath with no name: the program's help file in its Resources folder.
+    <Fact>
+    Public Sub HelpPath_IsTheHelpFileNamedAfterTheProgram()
+        Dim strHelp As String = Path.GetFileNameWithoutExtension(Application.ExecutablePath) & ".chm"
+        Assert.Equal(Path.Combine(modMakeResource.QUAVOVEXSystemPath(), strHelp), modMakeResource.MakeResource(modMakeResource.enResType.resPath, ""))
+    End Sub
+
+End Class
+
 Public Class LicenceTests
 
     <Fact>

@@ -12,14 +12,24 @@ Imports TalnoVel
 
 Public Class StartTests
 
+    ' A new user in the UK locale, with no licence settings: the first-licence wizard is offered,
+    ' and when it ends with no licence the start is refused. The wizard saves its settings in the
+    ' Licences folder shipped beside the program.
     <Fact>
-    Public Sub Start_WithNoLicence_ShowsTheRefusalAndEnds()
-        Using d As New Dialogs
-            Using frm As New frmMain
-                Assert.True(CBool(Member(frm, "m_boolClosing")))
+    Public Sub Start_WithNoLicence_OffersTheWizardThenRefusesAndEnds()
+        Dim objCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            Using d As New Dialogs
+                Using frm As New frmMain
+                    Assert.True(CBool(Member(frm, "m_boolClosing")))
+                End Using
+                Assert.Contains(d.Shown, Function(s) s.StartsWith("frmLicenceWizard"))
             End Using
-            Assert.NotEmpty(d.Shown)
-        End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = objCulture
+        End Try
+        Assert.True(Directory.Exists(Path.Combine(Path.GetDirectoryName(New Uri(GetType(frmMain).Assembly.CodeBase).LocalPath), "Licences")))
     End Sub
 
     <Fact>
@@ -149,6 +159,7 @@ Public Class FileTests
             Dim strCsv As String = Path.Combine(p.Folder, "Job.csv")
             p.Manager.ExportSpreadSheet(strCsv)
             Assert.Contains("""Month 1 cost to date""", File.ReadAllText(strCsv))
+            Assert.Contains(",""Provisional Sums"",500.00,", File.ReadAllText(strCsv))
             Dim boolOk As Boolean
             Dim colItems As quavovexList(Of Construction) = csvReader.Read(strCsv, boolOk)
             Assert.True(boolOk)
@@ -166,14 +177,21 @@ Public Class PrintAndMailTests
         Using p As New Program
             Dim objSheet As CostTrackingSpreadSheet = SampleSheet(1)
             objSheet.Variations.Add(New Variation With {.Key = "var00001", .Title = "Extra door", .AgreedCost = 400})
+            objSheet.AdditionalPayments.Add(NewConstruction("pay00001", "Site fee", 800))
+            objSheet.SetItemCostToDate(SchedulerPriceableItemType.AdditionalPayment, "pay00001", "1", 200)
             p.Open(objSheet)
             Dim objPrint As New clsPrintManager(p.Host)
             objPrint.PrintWizard(p.Sheet)
             Run(objPrint, "m_PrintOptions_PreviewDocument", New clsPrintSettings)
             Dim objDoc As DataDynamics.ActiveReports.Document.Document = CType(Member(objPrint, "m_report"), DataDynamics.ActiveReports.Document.Document)
             Dim strText As String = String.Join("|", objDoc.Pages.Cast(Of DataDynamics.ActiveReports.Document.Page)().SelectMany(Function(pg) pg.Items).Select(Function(i) i.Text))
-            For Each strExpected As String In {"Job", "Walls", "H60", "Month 1", "£1,000.00", "Extra door", "£400.00"}
+            For Each strExpected As String In {"Job", "Walls", "H60", "Month 1", "£1,000.00", "Extra door", "£400.00", "Site fee", "25%"}
                 Assert.Contains(strExpected, strText)
+            Next
+            ' Each footer label stands on its figure's row.
+            Dim lstItems = objDoc.Pages.Cast(Of DataDynamics.ActiveReports.Document.Page)().SelectMany(Function(pg) pg.Items).ToList()
+            For Each strPair As String() In {({"Amount certified to date", "dtPPactd1"}), ({"Total for progress period", "dtPPtpp1"}), ({"Total", "dtPPft1"})}
+                Assert.Equal(lstItems.Single(Function(i) i.Name = strPair(1)).Bounds.Top, lstItems.Single(Function(i) i.Text = strPair(0)).Bounds.Top)
             Next
             Assert.Contains(Application.OpenForms.Cast(Of Form)(), Function(f) TypeOf f Is frmPrintPreview)
             For Each frm As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot p.Host).ToList()
@@ -213,6 +231,7 @@ Public Class PrintAndMailTests
             Dim strCsv As String = Path.Combine(p.Folder, "compare.csv")
             frmCostTrackingCompare.ExportComparison(xmlCompare, TalnoVel.My.Resources.XSL_TenderComparisonsCSV, strCsv)
             Assert.Contains("F10,""Walls"",2000.00,,2200.00,10", File.ReadAllText(strCsv))
+            Assert.Contains(",""Provisional Sums"",500.00,,500.00,0", File.ReadAllText(strCsv))
             Dim arReport As New arCompare(xmlCompare, New clsPrintSettings, True)
             arReport.Run()
             Assert.Contains(arReport.Document.Pages.Cast(Of DataDynamics.ActiveReports.Document.Page)().SelectMany(Function(pg) pg.Items), Function(i) i.Text.Contains("(-10%)"))

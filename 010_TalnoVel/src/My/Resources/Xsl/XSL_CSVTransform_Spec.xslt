@@ -27,7 +27,10 @@
       <xsl:when test="self::Construction"><xsl:value-of select="@visKey" /></xsl:when>
     </xsl:choose>
     <xsl:text>,"</xsl:text><xsl:value-of select="@title" /><xsl:text>",</xsl:text>
-    <xsl:value-of select="@contractCost | @agreedCost" />
+    <xsl:choose>
+      <xsl:when test="self::ProvSums"><xsl:value-of select="/Schedule/@provSumsCosts" /></xsl:when>
+      <xsl:otherwise><xsl:value-of select="@contractCost | @agreedCost" /></xsl:otherwise>
+    </xsl:choose>
     <xsl:call-template name="progress" />
     <xsl:text>&#13;&#10;</xsl:text>
   </xsl:template>
