@@ -57,6 +57,7 @@ Public Class ActiveReport
     Private m_writer As PageWriter
     Private m_cancelled As Boolean
     Private m_currentRow As Object
+    Private m_fetchEnded As Boolean
 
     Public Property DataSource As Object
     Public Property PrintWidth As Single = 6.5F
@@ -253,6 +254,7 @@ Public Class ActiveReport
 
     Private Sub RunBody(ByVal w As PageWriter)
         RaiseEvent DataInitialize(Me, EventArgs.Empty)
+        m_fetchEnded = False
         Dim rows As IEnumerator = Nothing
         Dim src As IEnumerable = TryCast(DataSource, IEnumerable)
         If src IsNot Nothing Then rows = src.GetEnumerator()
@@ -316,8 +318,12 @@ Public Class ActiveReport
             count += 1
             Return count = 1
         End If
+        If m_fetchEnded Then Return False
         RaiseEvent FetchData(Me, e)
-        If e.EOF Then Return False
+        ' A first fetch that already ends the data still gives one record, the fields as it set them
+        ' (011's title page fills its title so); nothing is fetched after the end.
+        m_fetchEnded = e.EOF
+        If e.EOF AndAlso count > 0 Then Return False
         count += 1
         Return True
     End Function

@@ -113,6 +113,7 @@ Public Class ViewerTests
         Tree.SelectedNode = Tree.Nodes(0)
         Assert.True(WaitFor(Function() m_viewer.arvViewer.Document IsNot Nothing AndAlso m_viewer.pnlActiveReportsViewer.Visible))
         Assert.StartsWith("Title Page, page 1 of ", m_viewer.txtPageNum.Text)
+        Assert.Contains("Office refurbishment", m_viewer.arvViewer.PageText)
     End Sub
 
     <Fact>
