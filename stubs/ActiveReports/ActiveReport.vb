@@ -265,9 +265,10 @@ Public Class ActiveReport
         Dim opened As Integer = 0
         Dim count As Integer = 0
 
+        ' The first record is fetched before the report header, so the first page header sees it too.
+        Dim more As Boolean = NextRecord(rows, count)
         PrintSection(ReportHeader, w)
-        Do While Not (m_cancelled OrElse w.Cancelled)
-            If Not NextRecord(rows, count) Then Exit Do
+        Do While more AndAlso Not (m_cancelled OrElse w.Cancelled)
             ' The outermost group whose field value changed closes, with every group inside it.
             Dim breakAt As Integer = headers.Count
             For g As Integer = 0 To headers.Count - 1
@@ -283,6 +284,7 @@ Public Class ActiveReport
                 opened = g + 1
             Next
             PrintSection(Detail, w)
+            more = NextRecord(rows, count)
         Loop
         If count > 0 Then CloseGroups(0, opened, footers, w)
         PrintSection(ReportFooter, w)
@@ -375,6 +377,7 @@ Friend Class PageWriter
     Private m_bodyPlaced As Boolean
     Private m_breakPending As Boolean
     Private m_inPageBand As Boolean
+    Private m_pages As Integer
     Public Page As Document.Page
     Public Cancelled As Boolean
 
@@ -383,9 +386,11 @@ Friend Class PageWriter
         m_doc = doc
     End Sub
 
+    ''' <summary>Pages this run has written; pages the report code put in the document before (011's
+    ''' title page and contents in ReportStart) are not counted.</summary>
     Public ReadOnly Property PageNumber As Integer
         Get
-            Return m_doc.Pages.Count
+            Return m_pages
         End Get
     End Property
 
@@ -401,6 +406,7 @@ Friend Class PageWriter
         Dim ps As PageSettings = m_root.PageSettings
         Page = New Document.Page(ps.PaperWidth, ps.PaperHeight, ps.Margins)
         m_doc.Pages.Add(Page)
+        m_pages += 1
         m_y = ps.Margins.Top
         m_bodyPlaced = False
         m_breakPending = False
@@ -443,7 +449,7 @@ Friend Class PageWriter
     Private Sub Record(ByVal report As ActiveReport, ByVal sec As ReportSection)
         sec.OnBeforePrint()
         Dim height As Single = sec.MeasureHeight()
-        Dim pageNo As Integer = PageNumber
+        Dim pageNo As Integer = m_doc.Pages.Count
         Page.AddSection(sec, m_y, pageNo)
         For Each b As String In sec.TakeBookmarks()
             m_doc.Bookmarks.Add(b, pageNo)
@@ -462,7 +468,7 @@ Friend Class PageWriter
 
     ''' <summary>Rewrites the page-total mark (plus any offset) in the recorded texts to the real total.</summary>
     Public Sub ResolvePageTotal()
-        Dim total As Integer = m_doc.Pages.Count
+        Dim total As Integer = m_pages
         Dim rx As New Text.RegularExpressions.Regex("\b(899\d{4}|90\d{5})\b")
         For Each p As Document.Page In m_doc.Pages
             For Each it As Document.PageItem In p.Items

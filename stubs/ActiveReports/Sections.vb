@@ -383,33 +383,43 @@ Public Class RichTextBox
     Public Property SelectionAlignment As TextAlignment = TextAlignment.Left
     Public ReadOnly Property Border As New Border()
 
+    Private ReadOnly m_fieldValues As New Dictionary(Of String, String)
+
+    ''' <summary>The RTF with each merge field showing the value ReplaceField last gave it.</summary>
     Public Property RTF As String
         Get
-            Return m_rtf
+            Dim merged As String = m_rtf
+            For Each kv As KeyValuePair(Of String, String) In m_fieldValues
+                merged = merged.Replace("[!" & kv.Key & "]", kv.Value)
+            Next
+            Return merged
         End Get
         Set(ByVal value As String)
             m_rtf = If(value, "")
+            m_fieldValues.Clear()
         End Set
     End Property
 
     Public Property Text As String
         Get
-            Return If(m_rtf.TrimStart().StartsWith("{\rtf"), RtfText.ToPlain(m_rtf), m_rtf)
+            Dim merged As String = RTF
+            Return If(merged.TrimStart().StartsWith("{\rtf"), RtfText.ToPlain(merged), merged)
         End Get
         Set(ByVal value As String)
-            m_rtf = RtfText.FromPlain(If(value, ""))
+            RTF = RtfText.FromPlain(If(value, ""))
         End Set
     End Property
 
     Public Sub Clear()
-        m_rtf = ""
+        RTF = ""
         SelectionStart = 0
         SelectionLength = 0
     End Sub
 
-    ''' <summary>Replaces every [!fieldName] in the text with the value.</summary>
+    ''' <summary>Shows the value in every merge field [!fieldName]. The fields stay, so the next
+    ''' page's Format gives them that page's values.</summary>
     Public Sub ReplaceField(ByVal fieldName As String, ByVal value As String)
-        m_rtf = m_rtf.Replace("[!" & fieldName & "]", RtfText.Escape(If(value, "")))
+        m_fieldValues(fieldName) = RtfText.Escape(If(value, ""))
     End Sub
 
     ''' <summary>Position of the text in the plain text, -1 when absent; selects it.</summary>

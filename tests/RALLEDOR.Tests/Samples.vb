@@ -27,7 +27,7 @@ Friend Module Samples
         File.WriteAllText(strFile,
             "<Specification Title='Office refurbishment' CoverSheet='1'>" &
             "<StyleSheet CashColumnCount='0' CashColumnWidth='1440'/>" &
-            "<PageLayout TopMargin='1440' BottomMargin='1440' LeftMargin='1440' RightMargin='1440' Indent='720'/>" &
+            "<PageLayout TopMargin='1440' BottomMargin='1440' LeftMargin='1440' RightMargin='1440' Indent='720' FooterLeft='[!PageXofY] [!SectionCode]'/>" &
             "<Group Key='A' Title='Preliminaries'><Worksection Key='10' Title='Project particulars' FractionComplete='0.5'>" &
             strClauses & "</Worksection></Group>" &
             "<Group Key='F' Title='Masonry'><Worksection Key='10' Title='Brick walling' SignedOff='1' FractionComplete='1'/></Group>" &

@@ -105,6 +105,11 @@ Public Class ViewerTests
         Assert.True(nPages > 1)
         Assert.Equal(String.Format("A10, page 1 of {0}", nPages), m_viewer.txtPageNum.Text)
         Assert.Contains("Text of clause 101.", m_viewer.arvViewer.PageText)
+        ' The footer's fields show each page's number, the page count and the section; no other page count is printed.
+        Assert.Contains(String.Format("Page 1  of  {0} A10", nPages), m_viewer.arvViewer.PageText)
+        Dim strLastPage As String = m_viewer.arvViewer.Document.Pages(nPages - 1).Text
+        Assert.Contains(String.Format("Page {0}  of  {0} A10", nPages), strLastPage)
+        Assert.DoesNotContain("Section", strLastPage)
     End Sub
 
     <Fact>
