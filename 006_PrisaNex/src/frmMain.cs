@@ -107,6 +107,8 @@ namespace PrisaNex {
         
         private void frmMain_FormClosing(object sender, FormClosingEventArgs e) {
             this.UcDocumentViewer1.CloseViewer();
+            AppDomain.CurrentDomain.UnhandledException -= new UnhandledExceptionEventHandler(UnhandledExceptionHandler);
+            Application.ThreadException -= new ThreadExceptionEventHandler(ThreadExceptionHandler);
             if (this.m_bSaveWindowInfo) {
                 // A maximized window stores only its state, keeping the last normal size and
                 // location so restoring goes back to them; a minimized window stores nothing.
