@@ -519,9 +519,10 @@ namespace IxroTec
                                 Logging.WriteLogEntry(er);
                                 Logging.WriteLogEntry(Logging.enumItemSeverity.ACTION,
                                     "Failed to commit");
-                                // A failed commit is reported as a warning, not a failure, even
-                                // though the changes may not have been stored.
-                                objResult = UpdateResult.SUCCEEDED_WITH_WARNINGS;   
+                                // A failed commit is reported as a failure, since the changes
+                                // are not stored once the connection closes.
+                                strUpdateInfo = "Failed to commit";
+                                objResult = UpdateResult.FAILED;
                             }
                         }
                     }
