@@ -84,6 +84,8 @@ Partial Public Class ucDocumentViewer
         ' Dispose the control cannot be reused, including after only the document is closed.
         My.Settings.Save()
 
+        RemoveHandler AppDomain.CurrentDomain.UnhandledException, AddressOf UnhandledExceptionHandler
+        RemoveHandler Application.ThreadException, AddressOf ThreadExceptionHandler
         Me.Dispose(True)
     End Sub
 
