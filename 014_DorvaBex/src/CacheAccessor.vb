@@ -1850,7 +1850,7 @@ Partial Public Class CacheAccessor
                     CacheKeywordsForEntity(conn, ent, makeProvisional)
                 Next
 
-                'QUAVOVEX-6981 Just need to prime the contractors in the create from outline workflow
+                'Just need to prime the contractors in the create from outline workflow
                 '''' Fetch job specific contractor
                 PrimeCacheUsingRepository(Of SourceDocumentEntityLinkInfo)(conn)
 

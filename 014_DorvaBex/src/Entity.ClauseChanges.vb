@@ -228,7 +228,7 @@ Partial Public MustInherit Class Entity
         End If
     End Sub
 
-#Region "Adjusted existing method for 1636 operational change "
+#Region "Adjusted existing method for operational change "
     Public Function IsBasedOnOfficeMaster(Optional ByVal bCheckParentOMTest As Boolean = True) As Boolean
 
         If bCheckParentOMTest Then

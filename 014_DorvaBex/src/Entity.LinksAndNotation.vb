@@ -274,7 +274,7 @@ Partial Public MustInherit Class Entity
     ''' <returns>ExternalDocument[]</returns>
     ''' <remarks></remarks>
     ''' <history>
-    ''' 2012.04.04 - Updated to enforce GOLD-3185.  This required that once filtered by keyword, 
+    ''' 2012.04.04 - Updated so that once filtered by keyword, 
     ''' the list of documents are competed to fairly distribute them across all filter sets.  
     ''' </history>
     Function GetExternalDocuments() As ExternalDocument()
@@ -530,7 +530,7 @@ Partial Public MustInherit Class Entity
             Dim strNotation As String = String.Empty
             Dim pattern As String
 
-            'GOLD-4983 Added QUAVOVEX Defines renumbering
+            'Added QUAVOVEX Defines renumbering
             strNotation = Me.Notation
             ' Preliminary standard clauses get the PrelimNotation treatment, keeping the
             ' underscore. Other entities lose each underscore together with the letter after it.
@@ -582,13 +582,13 @@ Partial Public MustInherit Class Entity
         ' never appear in the result.
         For Each strValue As String In objClauses.Distinct()
             If Guid.TryParse(strValue, intParent) Then
-                'add the value to the collection. GOLD-3005
+                'add the value to the collection.
                 objEntities.Add(intParent)
             End If
         Next
 
         'use the entityId collection as a filter for a better performant query
-        'GOLD-3566 - refactored section to trim up keywordlinks to those child entities only.
+        'refactored section to trim up keywordlinks to those child entities only.
         '        collection will grow at this point, but number should approach two (2).
         'create new objects as the QUAVOVEXDbObject is freed after a new connection is created and
         ',  Entity -> ProtectedEntity -> PreliminaryEntity system is entirely protected.
@@ -720,7 +720,7 @@ Partial Public MustInherit Class Entity
         blnStatusNotification = Changes.Keys.Cast(Of Object).Where(Function(x) x.ToString = "Status").Any
         objHashTemp.Add("StatusChanged", blnStatusNotification)
 
-        'GOLD-2912 Whether it is simple Update Notification or not.
+        'Whether it is simple Update Notification or not.
 
         Dim blnSimpleUpdateNotification As Boolean = True
         ' SimpleUpdate is false only when Type is among the changes.

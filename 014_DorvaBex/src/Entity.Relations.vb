@@ -163,7 +163,7 @@ Partial Public MustInherit Class Entity
     ''' </summary>
     ''' <remarks>
     ''' This method was added to enable the ability to add a lock to child entities based on the parent from
-    ''' the Exclusion Page.  See TFS 4978
+    ''' the Exclusion Page.
     ''' </remarks>
     Public Function GetLinkedItemsSpidered(Optional ByVal getChildEntitiesViaLinkTable As Boolean = True) As List(Of QUAVOVEXSpecObject)
         Try

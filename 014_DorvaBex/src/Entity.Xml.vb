@@ -95,7 +95,7 @@ Partial Public MustInherit Class Entity
         'It was supress in the keyword level instead of the entity level because we may not know whether the entity is custom at the entity level
         '   until we got all been through all the keywords of the entity.
         If bScopeXML Then keywordsAll = (From x In keywordsAll Where x.InclusionType <> Keyword.InclusionTypes.Excluded).ToArray
-        'Bug 3791: only include keywords that are not the lib keywords without site specific parent in the base xml
+        'Only include keywords that are not the lib keywords without site specific parent in the base xml
 
         'assign a flag for if we include validation info in the export file
 
@@ -110,7 +110,7 @@ Partial Public MustInherit Class Entity
             ' XML and this flag is copied onto it first.
             objKeyword.IncludeValidateInfo = Me.IncludeValidateInfo
 
-            ' Bug 5089 TFS #697:  if Me.IncludeValidateInfo is false, do not include temporary validate keywords
+            ' If Me.IncludeValidateInfo is false, do not include temporary validate keywords
             If objKeyword.IsTemporaryValidate And Not Me.IncludeValidateInfo Then
                 'don't include temp validate keywords at all (or in scope xml)
             ElseIf bScopeXML Then
@@ -123,7 +123,6 @@ Partial Public MustInherit Class Entity
             Else
                 'SCOPE_XML: Universal keyword is put into a separate node for db xml since it is not lower case.
                 If objKeyword.KeywordType = Keyword.KeywordTypes.Universal Then
-                    'Bug 5848
                     If bRevisionXML Then
                         ' Revision XML uses GetXMLForRevision, which takes no keyword list, and
                         ' this applies to both Universal and other keywords.
@@ -132,7 +131,6 @@ Partial Public MustInherit Class Entity
                         xeBodyUniversal.Add(objKeyword.GetXML(keywordsAll))
                     End If
                 Else
-                    'Bug 5848
                     If bRevisionXML Then
                         xeBody.Add(objKeyword.GetXMLForRevision())
                     Else
@@ -176,7 +174,6 @@ Partial Public MustInherit Class Entity
         ' OMTags is always written in the non-revision form. In scope mode it is left empty.
         Dim xeOfficeMasterTags As New XElement("OMTags")
 
-        'bug#6273 and bug#5718
         If bScopeXML = False Then
             For Each objReport As Report In Me.GetReports()
                 ' Only OFFICE_MASTER_TAG reports become tags; Nothing entries are skipped.

@@ -1284,7 +1284,6 @@ Partial Public Class Keyword
         ' value throws.
         If Not String.IsNullOrEmpty(Me.KeywordValue) Then
             xPrV = XElement.Parse(Me.KeywordValue, LoadOptions.PreserveWhitespace)
-            'A012 #613 Module 10 New SENT Module Probs Feb 2010
             If xPrV.Descendants("Man").Any Then
                 ' ToList takes a snapshot first, because replacing nodes while enumerating
                 ' Descendants lazily would change the sequence being walked.

@@ -289,7 +289,7 @@ Public Class KeywordRepository
         ' Building the id list is inside the Try, so a bad argument is logged rather than
         ' thrown.
         Try
-            ' Task #969 - Added cleaning tool filters
+            ' Added cleaning tool filters
             '============================================================================================
             Dim sb As New System.Text.StringBuilder
             ' A null parentEntityIDs throws here, inside the Try, so the error is logged and
