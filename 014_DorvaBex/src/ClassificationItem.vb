@@ -863,9 +863,7 @@ Public Class ClassificationItem
                ' different key from a base instance with the same ID. String hash codes are only
                ' meaningful within the running process, so the key must not be stored.
                Dim strKeyData As String = Me.GetType().Name + "|" + Me.ClassificationItemID.ToString()
-               Dim intKey As Integer = strKeyData.GetHashCode()
-
-               Return intKey
+               Return strKeyData.GetHashCode()
            End Get
        End Property
 
@@ -1072,8 +1070,7 @@ Public Class ClassificationItem
            Try
                Dim key As Integer = GetEntityKey(Of ClassificationItem)(objID)
 
-               Dim objci As ClassificationItem = objSpecification.CacheAccessor.Read(Of ClassificationItem)(key)
-               Return objci
+               Return objSpecification.CacheAccessor.Read(Of ClassificationItem)(key)
            Catch ex As Exception
                'Broad Catch for obtuse cases - this is a little alien
                Return Nothing
@@ -1693,8 +1690,7 @@ Public Class ClassificationItem
        Public Function HasSystems() As Boolean
            Dim objSysEnts = From c As SystemEntity In Me.ParentSpec.CacheAccessor.Read(Of SystemEntity)()
                             Where Not c.IsExcluded
-           Dim val As Boolean = objSysEnts.Where(Function(e) e.PrimaryClassificationItem.Notation.StartsWith(Me.Notation)).Any()
-           Return val
+           Return objSysEnts.Where(Function(e) e.PrimaryClassificationItem.Notation.StartsWith(Me.Notation)).Any()
 
        End Function
 
@@ -1787,9 +1783,7 @@ Public Class ClassificationItem
            ' sets system flag
            Dim isSystem As Boolean = objEntities.Any(Function(x As Entity) x.Type <> Entity.enumEntityType.SystemOutline)
 
-           Dim objTable = New XElement("Sched", New XAttribute("isSystem", Not isSystem), New XAttribute("ci", Me.Notation), New XElement("Entities", usedByElement), New XElement("UsedBy", usedBy), objKeywordList)
-
-           Return objTable
+           Return New XElement("Sched", New XAttribute("isSystem", Not isSystem), New XAttribute("ci", Me.Notation), New XElement("Entities", usedByElement), New XElement("UsedBy", usedBy), objKeywordList)
 
        End Function
 

@@ -81,8 +81,7 @@ Partial Public MustInherit Class Entity
     Public Function GetKeywordByID(objKeywordID As Guid) As Keyword
 
         Dim key As Int32 = GetEntityKey(Of Keyword)(objKeywordID)
-        Dim keyword As Keyword = ParentSpec.CacheAccessor.Read(Of Keyword)(key)
-        Return keyword
+        Return ParentSpec.CacheAccessor.Read(Of Keyword)(key)
 
     End Function
 
@@ -92,8 +91,7 @@ Partial Public MustInherit Class Entity
         ' GetKeywordByID.
         Try
             Dim key As Int32 = GetEntityKey(Of Entity)(objEntityID)
-            Dim entity As Entity = ParentSpec.CacheAccessor.Read(Of Entity)(key)
-            Return entity
+            Return ParentSpec.CacheAccessor.Read(Of Entity)(key)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -285,8 +283,7 @@ Partial Public MustInherit Class Entity
 
         ' Union merges the repository's descendants with the checked-out cached ones and drops
         ' duplicates.
-        Dim descendantEntities = descendantEntityIdsVia.Union(checkedoutDescendantEntityIds).ToList()
-        Return descendantEntities
+        Return descendantEntityIdsVia.Union(checkedoutDescendantEntityIds).ToList()
     End Function
 
     Private Function GetCheckedOutDescendantEntityIds() As List(Of Entity)

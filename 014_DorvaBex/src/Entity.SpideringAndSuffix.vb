@@ -438,8 +438,7 @@ Partial Public MustInherit Class Entity
                 Return thisSuffix.Split(New Char() {" "c}).LastOrDefault
             Else
                 thisSuffix = thisSuffix.Trim()
-                Dim typeIdentifier = thisSuffix.Split(New Char() {" "c}).LastOrDefault
-                Return typeIdentifier
+                Return thisSuffix.Split(New Char() {" "c}).LastOrDefault
             End If
         End Get
     End Property

@@ -1112,8 +1112,7 @@ Partial Public MustInherit Class Entity
 
     Public Overridable ReadOnly Property IsOfficeMaster As Boolean
         Get
-            Dim _result As Boolean = Not OfficeMasterID Is Nothing AndAlso Not Guid.Empty.Equals(OfficeMasterID)
-            Return _result
+            Return Not OfficeMasterID Is Nothing AndAlso Not Guid.Empty.Equals(OfficeMasterID)
         End Get
     End Property
 

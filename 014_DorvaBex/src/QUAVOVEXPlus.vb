@@ -674,8 +674,7 @@ Public Class Manufacturer
         ' Every cached ManufacturerLinkInfo is scanned on each call. The result is a new
         ' array, which is empty when no link carries this manufacturer's ID. ParentSpec must
         ' be set before calling.
-        Dim lnkInfoItems As ManufacturerLinkInfo() = ParentSpec.CacheAccessor.Read(Of ManufacturerLinkInfo).Where(Function(l) l.ManufacturerID = ManufacturerID).ToArray()
-        Return lnkInfoItems
+        Return ParentSpec.CacheAccessor.Read(Of ManufacturerLinkInfo).Where(Function(l) l.ManufacturerID = ManufacturerID).ToArray()
     End Function
 
 #End Region

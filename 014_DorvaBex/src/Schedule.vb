@@ -977,8 +977,7 @@ Partial Public Class Schedule
             ' Any failure here shows the exception text in a message box and returns an empty
             ' Horizontal element, so the schedule XML is still produced.
             MessageBox.Show(ex.ToString)
-            Dim objHoriz As XElement = <Horizontal/>
-            Return objHoriz
+            Return <Horizontal/>
         End Try
 
     End Function

@@ -76,8 +76,7 @@ Public Class SourceDocumentEntityLinkInfo
         Get
             ' The entity must already be in the cache. First throws InvalidOperationException
             ' otherwise, and there is no database fallback.
-            Dim objEntity = Me.ParentSpec.CacheAccessor.Read(Of Entity).Where(Function(e) e.EntityID = m_objEntityID).First()
-            Return objEntity
+            Return Me.ParentSpec.CacheAccessor.Read(Of Entity).Where(Function(e) e.EntityID = m_objEntityID).First()
         End Get
     End Property
 

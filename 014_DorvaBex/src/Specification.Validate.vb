@@ -318,8 +318,7 @@ Partial Public Class Specification
 
     Public Function SystemHasOutstandingValidateActions(ByVal objSystemID As Guid) As Boolean
         Dim objIncompletePollingID As Guid = GetIncompleteValidatePollingIDOrEmpty()
-        Dim bResult As Boolean = Me.CacheAccessor.Read(Of ValidateAction)().Where(Function(objAction) Not objAction.Complete.GetValueOrDefault() AndAlso Not objAction.ValidatePollingID.Equals(objIncompletePollingID) AndAlso objAction.ParentSystemID.Equals(objSystemID)).Any()
-        Return bResult
+        Return Me.CacheAccessor.Read(Of ValidateAction)().Where(Function(objAction) Not objAction.Complete.GetValueOrDefault() AndAlso Not objAction.ValidatePollingID.Equals(objIncompletePollingID) AndAlso objAction.ParentSystemID.Equals(objSystemID)).Any()
     End Function
 
     Public Function GetSystemOrPrelimIDsWithOutstandingValidateActions() As List(Of Guid)
@@ -504,16 +503,14 @@ Partial Public Class Specification
             Dim intKey As Integer = QUAVOVEXSpecObject.GetEntityKey(Of ValidateGuidance)(objValidateGuidanceID)
             ' Looks up the guidance directly by cache key instead of scanning every guidance
             ' item.
-            Dim objGuidance As ValidateGuidance = Me.CacheAccessor.Read(Of ValidateGuidance)(intKey)
-            Return objGuidance
+            Return Me.CacheAccessor.Read(Of ValidateGuidance)(intKey)
         Catch ex As Exception
             Throw
         End Try
     End Function
 
     Public Function GetValidateGuidanceByItemID(ByVal objItemID As Guid) As ValidateGuidance()
-        Dim arrGuidance As ValidateGuidance() = Me.CacheAccessor.Read(Of ValidateGuidance)().Where(Function(objGuidance) objGuidance.ItemID.Equals(objItemID)).ToArray()
-        Return arrGuidance
+        Return Me.CacheAccessor.Read(Of ValidateGuidance)().Where(Function(objGuidance) objGuidance.ItemID.Equals(objItemID)).ToArray()
     End Function
 
     Public Function GetLastValidateGuidanceDateBySourceID(ByVal objSourceItemID As Guid) As DateTime
@@ -529,8 +526,7 @@ Partial Public Class Specification
 
     Public Function GetValidatePollByID(ByVal objValidatePollID As Guid) As ValidatePolling
         Dim intKey As Integer = QUAVOVEXSpecObject.GetEntityKey(Of ValidatePolling)(objValidatePollID)
-        Dim objPoll As ValidatePolling = Me.CacheAccessor.Read(Of ValidatePolling)(intKey)
-        Return objPoll
+        Return Me.CacheAccessor.Read(Of ValidatePolling)(intKey)
     End Function
 
     ''' <summary>

@@ -352,9 +352,7 @@ Partial Public Class Specification
     Public Function GetCurrentValidatePolling() As ValidatePolling
 
         'get the current validate polling.
-        Dim objActiveValidatePolling As ValidatePolling = (From vp In Me.CacheAccessor.Read(Of ValidatePolling)() Order By vp.DateSaved Descending).FirstOrDefault
-
-        Return objActiveValidatePolling
+        Return (From vp In Me.CacheAccessor.Read(Of ValidatePolling)() Order By vp.DateSaved Descending).FirstOrDefault
 
     End Function
     Public Function GetValidateOptionsFromDb(Optional bForceReRead As Boolean = False) As String

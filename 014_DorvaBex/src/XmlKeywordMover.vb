@@ -225,8 +225,7 @@ Private Function GetXMLKeywordBySourceID(strSearchSourceId As String,
 End Function
 Private Function GetXMLKeywordBySourceID(strSearchSourceId As String) As XElement
     Dim lstKeywordsToSearch As IEnumerable(Of XElement) = EntityItems()
-    Dim xTarget As XElement = GetXMLKeywordBySourceID(strSearchSourceId, lstKeywordsToSearch)
-    Return xTarget
+    Return GetXMLKeywordBySourceID(strSearchSourceId, lstKeywordsToSearch)
 End Function
 'change the keyword ID of the given keyword
 Private Sub ChangeQUAVOVEXKeywordID(xKeyword As XElement, strNewQuavovexId As String)
@@ -348,8 +347,7 @@ Private Function ExtractSourceKeywordId(xKeyword As XElement) As String
     'note: l3 keywords aren't saved as quavovex keywords right now, so this doesn't work - so the way
     'this belongs in xmlkeyword with validatexml, it'snot very expandable.  however, fundamentally,
     'there is no expandability anywhere, so i'll give up on pointing that out - much.
-    Dim strSourceID As String = xKeyword.Elements("sourceKeywordID").Value
-    Return strSourceID
+    Return xKeyword.Elements("sourceKeywordID").Value
 End Function
 ' <summary>
 ' Extract the QUAVOVEX keyword ID directly from the keyword.
@@ -358,8 +356,7 @@ End Function
 '<returns>A string filled with the QUAVOVEX keyword ID or an empty string if the keyword is null or not an QUAVOVEX keyword..</returns>
 Private Function ExtractQUAVOVEXKeywordID(xKeyword As XElement) As String
     If xKeyword Is Nothing Then Return String.Empty
-    Dim strNBSID As String = xKeyword.Elements("quavovexKeywordID").Value
-    Return strNBSID
+    Return xKeyword.Elements("quavovexKeywordID").Value
 End Function
 ' <summary>
 ' Extract the sort order directly from the keyword.
@@ -388,8 +385,7 @@ Private Function Children(xKeywordParent As XElement) As IEnumerable(Of XElement
 End Function
 Private Function ParentKeyword(xKeywordChild As XElement) As XElement
     If xKeywordChild Is Nothing Then Return Nothing
-    Dim xParent As XElement = xKeywordChild.Ancestors("Pr").FirstOrDefault()
-    Return xParent
+    Return xKeywordChild.Ancestors("Pr").FirstOrDefault()
 End Function
 ' <summary>
 ' Returns the child keywords contained by the current QUAVOVEX entity .
@@ -397,15 +393,13 @@ End Function
 Private Function EntityItems() As IEnumerable(Of XElement)
     If m_xEntity Is Nothing Then Return {}
     ' Document order across all levels, which FixEntitySortOrder relies on.
-    Dim rgxAllParentKeywords As XElement() = m_xEntity.Descendants("Pr").ToArray()
-    Return rgxAllParentKeywords
+    Return m_xEntity.Descendants("Pr").ToArray()
 End Function
 Private Function EmptyChildElement() As XElement
     'map as though from xml directly to avoid any wierdness created here
     Dim xStandIn As New XElement(XName.Get("PrV"))
     xStandIn.Add("")
-    Dim xClone As XElement = New XElement(xStandIn)
-    Return xClone
+    Return New XElement(xStandIn)
 End Function
 
 Private m_idStartingID As NBSID
