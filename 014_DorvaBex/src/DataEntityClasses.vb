@@ -449,14 +449,14 @@ Public Class ExternalDocument
 
     Public Property Location() As Integer?
         Get
-            Return CType(m_intLocation, Integer?)
+            Return m_intLocation
         End Get
         Set(ByVal value As Integer?)
             ' Equals is used rather than <>. On Integer?, <> yields Nothing when either side
             ' is Nothing, and If reads that as False, so a change to or from Nothing would go
             ' unreported. Equals treats two Nothing values as equal.
             If Not m_intLocation.Equals(value) Then
-                Dim objOldValue As Integer? = CType(m_intLocation, Integer?)
+                Dim objOldValue As Integer? = m_intLocation
                 m_intLocation = value
                 OnPropertyChanged("Location", objOldValue)
             End If

@@ -336,7 +336,7 @@ Partial Public MustInherit Class Entity
             ' First fetch the parent systems ...
             Dim entityParentSystemLinkDictionary As New Dictionary(Of Guid, List(Of Guid))
 
-            Dim saveType As SaveListItemType = CType(If(isStructural, SaveListItemType.Structural, SaveListItemType.Editor), SaveListItemType)
+            Dim saveType As SaveListItemType = If(isStructural, SaveListItemType.Structural, SaveListItemType.Editor)
 
             For Each objEntToSync In entitiesToSync
                 Dim iParentSystemIDs = objEntToSync.GetParentSystemIDsSpidered.ToList

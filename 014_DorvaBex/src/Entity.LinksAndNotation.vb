@@ -295,9 +295,9 @@ Partial Public MustInherit Class Entity
                                  (From objKeyword In objDocuments, objDocument In ParentSpec.CacheAccessor.Read(Of ExternalDocument)()
                                           Where Not objDocument Is Nothing _
                                      And objKeyword.KeywordID = objDocument.KeywordID _
-                                     And objDocument.IsFiltered = CBool(objKeyword.Type = Keyword.enumItemType.FilterNotes) _
-                                     And objDocument.IsWorkflow = CBool(objKeyword.Type = Keyword.enumItemType.Workflow) _
-                                     And objDocument.IsAmendment = CBool(objKeyword.Type = Keyword.enumItemType.Amendment)
+                                     And objDocument.IsFiltered = (objKeyword.Type = Keyword.enumItemType.FilterNotes) _
+                                     And objDocument.IsWorkflow = (objKeyword.Type = Keyword.enumItemType.Workflow) _
+                                     And objDocument.IsAmendment = (objKeyword.Type = Keyword.enumItemType.Amendment)
                                           Group objDocument By ContentsType = objDocument.ContentsType, _
                                                                ImportantNotesType = objDocument.ImportantNotesType _
                                           Into GroupItems = Group

@@ -232,7 +232,7 @@ Partial Public MustInherit Class Entity
 
         ele = New XElement("hasComments")
         ' True when the entity has at least one user guidance item.
-        ele.Add(CBool(If(GetUserGuidance.Count > 0, 1, 0)))
+        ele.Add(GetUserGuidance.Count > 0)
         TempOM.Add(ele)
         ele = New XElement("type")
         ele.Add(Convert.ToInt32(Type))

@@ -339,7 +339,7 @@ Partial Public MustInherit Class Entity
                                     Function(k, kl) New With {.Keyword = k, .KeywordLink = kl}).Join(ParentSpec.CacheAccessor.Read(Of Entity),
                                     Function(kLink) kLink.KeywordLink.Entity.ParentEntityID,
                                     Function(en) en.EntityID,
-                                    Function(kl, en) New With {.KeywordLink = kl, .Entity = en}).Where(Function(e) CType(e.KeywordLink.Keyword.Keyword.EntityMatchesParent(parentEntityId), Boolean)).Select(Function(e) (e.Entity)).ToList()
+                                    Function(kl, en) New With {.KeywordLink = kl, .Entity = en}).Where(Function(e) e.KeywordLink.Keyword.Keyword.EntityMatchesParent(parentEntityId)).Select(Function(e) (e.Entity)).ToList()
 
         Return childEntities.Select(Function(e) e.EntityID).ToList()
 
@@ -357,7 +357,7 @@ Partial Public MustInherit Class Entity
 
     Public Function GetParentSystemIDs() As Guid()
 
-        Return ParentSpec.CacheAccessor.Read(Of EntityParentSystemLinkInfo)().Where(Function(link) link.Entity.EntityID = Me.EntityID).Select(Function(link) CType(link.ParentEntity.EntityID, System.Guid)).ToArray
+        Return ParentSpec.CacheAccessor.Read(Of EntityParentSystemLinkInfo)().Where(Function(link) link.Entity.EntityID = Me.EntityID).Select(Function(link) link.ParentEntity.EntityID).ToArray
 
     End Function
 

@@ -1697,7 +1697,7 @@ Partial Public Class Keyword
                     ' example, "A_B_C_USR" gives A, B and C. Fewer parts throw
                     ' IndexOutOfRangeException.
                     Dim idPieces() As String = Me.QUAVOVEXKeywordID.Split(New Char() {"_"c}, StringSplitOptions.RemoveEmptyEntries)
-                    Dim extDoc = ExternalDocument.CreateNewExternalDocument(DirectCast(ParentSpec, QUAVOVEXSpecObject), referenceID, extRef.@id, _
+                    Dim extDoc = ExternalDocument.CreateNewExternalDocument(ParentSpec, referenceID, extRef.@id, _
                         extRef.Elements("Txt").Value, Convert.ToInt16(extRef.Elements("Src").Value), _
                         idPieces(0), idPieces(1), idPieces(2))
 
@@ -2731,7 +2731,7 @@ Partial Public Class Keyword
         upperKeyword.SortOrder = actualPosition
 
         'we swapp only the isComponent property between upper and lower KW
-        Dim bTemp As Boolean = CBool(If(lowerKeyword.IsComponent, False))
+        Dim bTemp As Boolean = If(lowerKeyword.IsComponent, False)
         lowerKeyword.IsComponent = If(upperKeyword.IsComponent, False)
         upperKeyword.IsComponent = bTemp
 

@@ -52,7 +52,7 @@ Public Class KeywordLinkInfo
                         objKeyword = objRepository.Get(m_objParentKeywordID)
                         ' A keyword loaded from the repository is bound to this link's
                         ' specification before it is cached.
-                        objKeyword.ParentSpec = CType(Me.m_objParentSpec, Specification)
+                        objKeyword.ParentSpec = Me.m_objParentSpec
                     End Using
 
                     connection.Close()

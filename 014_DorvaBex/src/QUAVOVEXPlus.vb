@@ -473,7 +473,7 @@ Public Class Manufacturer
             End If
 
             Dim oldValue As Integer = m_intManufacturerType
-            m_intManufacturerType = Convert.ToInt32(CInt(value))
+            m_intManufacturerType = CInt(value)
             ' The old value is passed as an Integer, not as a ManufacturerTypes value.
             OnPropertyChanged("ManufacturerType", oldValue)
         End Set

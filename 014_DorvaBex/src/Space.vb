@@ -217,7 +217,7 @@ Partial Public Class Space : Inherits QUAVOVEXSpecObject
             keyword.KeywordValue = CStr(KeywordXmlHelper.RemoveSpaceFromKeywordValue(keyword.KeywordValue, Me.SpaceID))
             ' Removing a structural space saves each keyword to the structural queue;
             ' otherwise it goes to the editor queue.
-            keyword.Update(True, False, False, {ParentSpec.SpaceEditorId}.ToList(), CType(If(isStructural, SaveListItemType.Structural, SaveListItemType.Editor), SaveListItemType))
+            keyword.Update(True, False, False, {ParentSpec.SpaceEditorId}.ToList(), If(isStructural, SaveListItemType.Structural, SaveListItemType.Editor))
         Next
     End Function
 
