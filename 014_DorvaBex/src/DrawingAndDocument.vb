@@ -263,7 +263,7 @@ Public Class DrawingAndDocument
             k.KeywordValue = KeywordXmlHelper.RemoveDocumentFromKeywordValue(k.KeywordValue, Me.DocumentID)
             ' The save uses the spec's space editor, not the caller's editor list. isStructural
             ' maps to save type 1, otherwise 0.
-            k.Update(True, False, False, {ParentSpec.SpaceEditorId}.ToList(), CType(If(isStructural, 1, 0), SaveListItemType))
+            k.Update(True, False, False, {ParentSpec.SpaceEditorId}.ToList(), If(isStructural, SaveListItemType.Structural, SaveListItemType.Editor))
         Next
     End Function
 

@@ -318,7 +318,7 @@ Public MustInherit Class ValidateReportGenerator
         End If
 
         ' Check if any changes have renumbers
-        Dim bHasValidateRenumber = lstValidateActions.Where(Function(a) (a.ValidateGuidanceLink.ValidateFlagType = 6 Or a.ValidateGuidanceLink.ValidateFlagType = 26) And a.ItemID = objEntity.EntityID).Any
+        Dim bHasValidateRenumber = lstValidateActions.Where(Function(a) (a.ValidateGuidanceLink.ValidateFlagType = ValidateGuidance.enumValidateFlagType.NumberChanged Or a.ValidateGuidanceLink.ValidateFlagType = ValidateGuidance.enumValidateFlagType.ClauseRestructured) And a.ItemID = objEntity.EntityID).Any
 
 
         ' InServiceLevel is a bitwise test: true when the entity's service level shares any bit
@@ -371,7 +371,7 @@ Public MustInherit Class ValidateReportGenerator
         x.Add(New XElement("Notation", strNotation))
         x.Add(New XElement("Title", objAdded.Title))
         x.Add(New XElement("NoOfChanges", 1))
-        x.Add(New XElement("ClauseType", CInt(8)))
+        x.Add(New XElement("ClauseType", CInt(Entity.enumEntityType.Preliminary)))
 
         Return x
 
