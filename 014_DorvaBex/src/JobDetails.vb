@@ -274,222 +274,222 @@ Public Class JobDetails
         Dim xmlClassName As XElement
         Dim lstReturn As New List(Of XElement)
         'create the xdocument
-        Dim xeEnts_1 As New XElement((XNamespace.Get("") + "Ents"))
-        xeEnts_1.Add(New XAttribute((XNamespace.Get("") + "cde"), "0"))
-        xeEnts_1.Add(New XAttribute((XNamespace.Get("") + "ttl"), "General Details"))
-        With xeEnts_1
-            Dim xeEnt_1 As XElement = New XElement((XNamespace.Get("") + "Ent"))
+        Dim xeEnts As New XElement((XNamespace.Get("") + "Ents"))
+        xeEnts.Add(New XAttribute((XNamespace.Get("") + "cde"), "0"))
+        xeEnts.Add(New XAttribute((XNamespace.Get("") + "ttl"), "General Details"))
+        With xeEnts
+            Dim xeRefEnt As XElement = New XElement((XNamespace.Get("") + "Ent"))
             ' Row ids follow "GenDet|index|name", with indexes 0 to 6 in output order. Keep the
             ' indexes matching the order the rows are added in.
-            xeEnt_1.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|0|Ref"))
-            With xeEnt_1
+            xeRefEnt.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|0|Ref"))
+            With xeRefEnt
                 Dim xeEBdy As XElement = New XElement((XNamespace.Get("") + "EBdy"))
                 With xeEBdy
                     Dim xePr As XElement = New XElement((XNamespace.Get("") + "Pr"))
                     With xePr
                         ' The first five rows are marked isExcluded "true".
-                        Dim xeisExcluded_2 As XElement = New XElement((XNamespace.Get("") + "isExcluded"))
-                        xeisExcluded_2.Add("true")
-                        .Add(xeisExcluded_2)
-                        Dim xePrN_3 As XElement = New XElement((XNamespace.Get("") + "PrN"))
-                        With xePrN_3
-                            Dim xeTxt_4 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_4.Add("Reference")
-                            xePrN_3.Add(xeTxt_4)
+                        Dim xeisExcluded As XElement = New XElement((XNamespace.Get("") + "isExcluded"))
+                        xeisExcluded.Add("true")
+                        .Add(xeisExcluded)
+                        Dim xePrN As XElement = New XElement((XNamespace.Get("") + "PrN"))
+                        With xePrN
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add("Reference")
+                            xePrN.Add(xeTxt)
                         End With
-                        .Add(xePrN_3)
-                        Dim xePrV_5 As XElement = New XElement((XNamespace.Get("") + "PrV"))
-                        With xePrV_5
-                            Dim xeTxt_6 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_6.Add(ProjectNumber)
-                            xePrV_5.Add(xeTxt_6)
+                        .Add(xePrN)
+                        Dim xePrV As XElement = New XElement((XNamespace.Get("") + "PrV"))
+                        With xePrV
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add(ProjectNumber)
+                            xePrV.Add(xeTxt)
                         End With
-                        .Add(xePrV_5)
+                        .Add(xePrV)
                     End With
                     xeEBdy.Add(xePr)
                 End With
-                xeEnt_1.Add(xeEBdy)
+                xeRefEnt.Add(xeEBdy)
             End With
-            .Add(xeEnt_1)
-            Dim xeEnt_8 As XElement = New XElement((XNamespace.Get("") + "Ent"))
-            xeEnt_8.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|1|Title"))
-            With xeEnt_8
+            .Add(xeRefEnt)
+            Dim xeTitleEnt As XElement = New XElement((XNamespace.Get("") + "Ent"))
+            xeTitleEnt.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|1|Title"))
+            With xeTitleEnt
                 Dim xeEBdy As XElement = New XElement((XNamespace.Get("") + "EBdy"))
                 With xeEBdy
                     Dim xePr As XElement = New XElement((XNamespace.Get("") + "Pr"))
                     With xePr
-                        Dim xeisExcluded_12 As XElement = New XElement((XNamespace.Get("") + "isExcluded"))
-                        xeisExcluded_12.Add("true")
-                        .Add(xeisExcluded_12)
-                        Dim xePrN_9 As XElement = New XElement((XNamespace.Get("") + "PrN"))
-                        With xePrN_9
-                            Dim xeTxt_10 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_10.Add("Title")
-                            xePrN_9.Add(xeTxt_10)
+                        Dim xeisExcluded As XElement = New XElement((XNamespace.Get("") + "isExcluded"))
+                        xeisExcluded.Add("true")
+                        .Add(xeisExcluded)
+                        Dim xePrN As XElement = New XElement((XNamespace.Get("") + "PrN"))
+                        With xePrN
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add("Title")
+                            xePrN.Add(xeTxt)
                         End With
-                        .Add(xePrN_9)
-                        Dim xePrV_11 As XElement = New XElement((XNamespace.Get("") + "PrV"))
-                        With xePrV_11
-                            Dim xeTxt_12 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_12.Add(Title)
-                            xePrV_11.Add(xeTxt_12)
+                        .Add(xePrN)
+                        Dim xePrV As XElement = New XElement((XNamespace.Get("") + "PrV"))
+                        With xePrV
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add(Title)
+                            xePrV.Add(xeTxt)
                         End With
-                        .Add(xePrV_11)
+                        .Add(xePrV)
                     End With
                     xeEBdy.Add(xePr)
                 End With
-                xeEnt_8.Add(xeEBdy)
+                xeTitleEnt.Add(xeEBdy)
             End With
-            .Add(xeEnt_8)
-            Dim xeEnt_14 As XElement = New XElement((XNamespace.Get("") + "Ent"))
-            xeEnt_14.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|2|SubTitle"))
-            With xeEnt_14
+            .Add(xeTitleEnt)
+            Dim xeSubTitleEnt As XElement = New XElement((XNamespace.Get("") + "Ent"))
+            xeSubTitleEnt.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|2|SubTitle"))
+            With xeSubTitleEnt
                 Dim xeEBdy As XElement = New XElement((XNamespace.Get("") + "EBdy"))
                 With xeEBdy
                     Dim xePr As XElement = New XElement((XNamespace.Get("") + "Pr"))
                     With xePr
-                        Dim xeisExcluded_18 As XElement = New XElement((XNamespace.Get("") + "isExcluded"))
-                        xeisExcluded_18.Add("true")
-                        .Add(xeisExcluded_18)
-                        Dim xePrN_15 As XElement = New XElement((XNamespace.Get("") + "PrN"))
-                        With xePrN_15
-                            Dim xeTxt_16 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_16.Add("Subtitle")
-                            xePrN_15.Add(xeTxt_16)
+                        Dim xeisExcluded As XElement = New XElement((XNamespace.Get("") + "isExcluded"))
+                        xeisExcluded.Add("true")
+                        .Add(xeisExcluded)
+                        Dim xePrN As XElement = New XElement((XNamespace.Get("") + "PrN"))
+                        With xePrN
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add("Subtitle")
+                            xePrN.Add(xeTxt)
                         End With
-                        .Add(xePrN_15)
-                        Dim xePrV_17 As XElement = New XElement((XNamespace.Get("") + "PrV"))
-                        With xePrV_17
-                            Dim xeTxt_18 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_18.Add(SubTitle)
-                            xePrV_17.Add(xeTxt_18)
+                        .Add(xePrN)
+                        Dim xePrV As XElement = New XElement((XNamespace.Get("") + "PrV"))
+                        With xePrV
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add(SubTitle)
+                            xePrV.Add(xeTxt)
                         End With
-                        .Add(xePrV_17)
+                        .Add(xePrV)
                     End With
                     xeEBdy.Add(xePr)
                 End With
-                xeEnt_14.Add(xeEBdy)
+                xeSubTitleEnt.Add(xeEBdy)
             End With
-            .Add(xeEnt_14)
-            Dim xeEnt_20 As XElement = New XElement((XNamespace.Get("") + "Ent"))
-            xeEnt_20.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|3|Loc"))
-            With xeEnt_20
+            .Add(xeSubTitleEnt)
+            Dim xeLocationEnt As XElement = New XElement((XNamespace.Get("") + "Ent"))
+            xeLocationEnt.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|3|Loc"))
+            With xeLocationEnt
                 Dim xeEBdy As XElement = New XElement((XNamespace.Get("") + "EBdy"))
                 With xeEBdy
                     Dim xePr As XElement = New XElement((XNamespace.Get("") + "Pr"))
                     With xePr
-                        Dim xeisExcluded_24 As XElement = New XElement((XNamespace.Get("") + "isExcluded"))
-                        xeisExcluded_24.Add("true")
-                        .Add(xeisExcluded_24)
-                        Dim xePrN_21 As XElement = New XElement((XNamespace.Get("") + "PrN"))
-                        With xePrN_21
-                            Dim xeTxt_22 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_22.Add("Location")
-                            xePrN_21.Add(xeTxt_22)
+                        Dim xeisExcluded As XElement = New XElement((XNamespace.Get("") + "isExcluded"))
+                        xeisExcluded.Add("true")
+                        .Add(xeisExcluded)
+                        Dim xePrN As XElement = New XElement((XNamespace.Get("") + "PrN"))
+                        With xePrN
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add("Location")
+                            xePrN.Add(xeTxt)
                         End With
-                        .Add(xePrN_21)
-                        Dim xePrV_23 As XElement = New XElement((XNamespace.Get("") + "PrV"))
-                        With xePrV_23
-                            Dim xeTxt_24 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_24.Add(BuildingLocation)
-                            xePrV_23.Add(xeTxt_24)
+                        .Add(xePrN)
+                        Dim xePrV As XElement = New XElement((XNamespace.Get("") + "PrV"))
+                        With xePrV
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add(BuildingLocation)
+                            xePrV.Add(xeTxt)
                         End With
-                        .Add(xePrV_23)
+                        .Add(xePrV)
                     End With
                     xeEBdy.Add(xePr)
                 End With
-                xeEnt_20.Add(xeEBdy)
+                xeLocationEnt.Add(xeEBdy)
             End With
-            .Add(xeEnt_20)
-            Dim xeEnt_26 As XElement = New XElement((XNamespace.Get("") + "Ent"))
-            xeEnt_26.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|4|Desc"))
-            With xeEnt_26
+            .Add(xeLocationEnt)
+            Dim xeDescriptionEnt As XElement = New XElement((XNamespace.Get("") + "Ent"))
+            xeDescriptionEnt.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|4|Desc"))
+            With xeDescriptionEnt
                 Dim xeEBdy As XElement = New XElement((XNamespace.Get("") + "EBdy"))
                 With xeEBdy
                     Dim xePr As XElement = New XElement((XNamespace.Get("") + "Pr"))
                     With xePr
-                        Dim xeisExcluded_30 As XElement = New XElement((XNamespace.Get("") + "isExcluded"))
-                        xeisExcluded_30.Add("true")
-                        .Add(xeisExcluded_30)
-                        Dim xePrN_27 As XElement = New XElement((XNamespace.Get("") + "PrN"))
-                        With xePrN_27
-                            Dim xeTxt_28 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_28.Add("Description")
-                            xePrN_27.Add(xeTxt_28)
+                        Dim xeisExcluded As XElement = New XElement((XNamespace.Get("") + "isExcluded"))
+                        xeisExcluded.Add("true")
+                        .Add(xeisExcluded)
+                        Dim xePrN As XElement = New XElement((XNamespace.Get("") + "PrN"))
+                        With xePrN
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add("Description")
+                            xePrN.Add(xeTxt)
                         End With
-                        .Add(xePrN_27)
-                        Dim xePrV_29 As XElement = New XElement((XNamespace.Get("") + "PrV"))
-                        With xePrV_29
-                            Dim xeTxt_30 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_30.Add(Description)
-                            xePrV_29.Add(xeTxt_30)
+                        .Add(xePrN)
+                        Dim xePrV As XElement = New XElement((XNamespace.Get("") + "PrV"))
+                        With xePrV
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add(Description)
+                            xePrV.Add(xeTxt)
                         End With
-                        .Add(xePrV_29)
+                        .Add(xePrV)
                     End With
                     xeEBdy.Add(xePr)
                 End With
-                xeEnt_26.Add(xeEBdy)
+                xeDescriptionEnt.Add(xeEBdy)
             End With
-            .Add(xeEnt_26)
-            Dim xeEnt_32 As XElement = New XElement((XNamespace.Get("") + "Ent"))
-            xeEnt_32.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|5|BldTyp"))
-            With xeEnt_32
+            .Add(xeDescriptionEnt)
+            Dim xeBuildingTypeEnt As XElement = New XElement((XNamespace.Get("") + "Ent"))
+            xeBuildingTypeEnt.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|5|BldTyp"))
+            With xeBuildingTypeEnt
                 Dim xeEBdy As XElement = New XElement((XNamespace.Get("") + "EBdy"))
                 With xeEBdy
                     Dim xePr As XElement = New XElement((XNamespace.Get("") + "Pr"))
                     With xePr
                         ' The building and project type rows have no isExcluded element.
-                        Dim xePrN_33 As XElement = New XElement((XNamespace.Get("") + "PrN"))
-                        With xePrN_33
-                            Dim xeTxt_34 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_34.Add("Building type")
-                            xePrN_33.Add(xeTxt_34)
+                        Dim xePrN As XElement = New XElement((XNamespace.Get("") + "PrN"))
+                        With xePrN
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add("Building type")
+                            xePrN.Add(xeTxt)
                         End With
-                        .Add(xePrN_33)
-                        Dim xePrV_35 As XElement = New XElement((XNamespace.Get("") + "PrV"))
-                        With xePrV_35
-                            Dim xeTxt_36 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_36.Add(strBuildingType)
-                            xePrV_35.Add(xeTxt_36)
+                        .Add(xePrN)
+                        Dim xePrV As XElement = New XElement((XNamespace.Get("") + "PrV"))
+                        With xePrV
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add(strBuildingType)
+                            xePrV.Add(xeTxt)
                         End With
-                        .Add(xePrV_35)
+                        .Add(xePrV)
                     End With
                     xeEBdy.Add(xePr)
                 End With
-                xeEnt_32.Add(xeEBdy)
+                xeBuildingTypeEnt.Add(xeEBdy)
             End With
-            .Add(xeEnt_32)
-            Dim xeEnt_38 As XElement = New XElement((XNamespace.Get("") + "Ent"))
-            xeEnt_38.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|6|ProTyp"))
-            With xeEnt_38
+            .Add(xeBuildingTypeEnt)
+            Dim xeProjectTypeEnt As XElement = New XElement((XNamespace.Get("") + "Ent"))
+            xeProjectTypeEnt.Add(New XAttribute((XNamespace.Get("") + "id"), "GenDet|6|ProTyp"))
+            With xeProjectTypeEnt
                 Dim xeEBdy As XElement = New XElement((XNamespace.Get("") + "EBdy"))
                 With xeEBdy
                     Dim xePr As XElement = New XElement((XNamespace.Get("") + "Pr"))
                     With xePr
-                        Dim xePrN_39 As XElement = New XElement((XNamespace.Get("") + "PrN"))
-                        With xePrN_39
-                            Dim xeTxt_40 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_40.Add("Project Type")
-                            xePrN_39.Add(xeTxt_40)
+                        Dim xePrN As XElement = New XElement((XNamespace.Get("") + "PrN"))
+                        With xePrN
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add("Project Type")
+                            xePrN.Add(xeTxt)
                         End With
-                        .Add(xePrN_39)
-                        Dim xePrV_41 As XElement = New XElement((XNamespace.Get("") + "PrV"))
-                        With xePrV_41
-                            Dim xeTxt_42 As XElement = New XElement((XNamespace.Get("") + "Txt"))
-                            xeTxt_42.Add(strProjectType)
-                            xePrV_41.Add(xeTxt_42)
+                        .Add(xePrN)
+                        Dim xePrV As XElement = New XElement((XNamespace.Get("") + "PrV"))
+                        With xePrV
+                            Dim xeTxt As XElement = New XElement((XNamespace.Get("") + "Txt"))
+                            xeTxt.Add(strProjectType)
+                            xePrV.Add(xeTxt)
                         End With
-                        .Add(xePrV_41)
+                        .Add(xePrV)
                     End With
                     xeEBdy.Add(xePr)
                 End With
-                xeEnt_38.Add(xeEBdy)
+                xeProjectTypeEnt.Add(xeEBdy)
             End With
-            .Add(xeEnt_38)
+            .Add(xeProjectTypeEnt)
         End With
         ' The list holds only the Ents element. It is appended after PInf, so PInf comes first in
         ' the page.
-        xmlClassName = xeEnts_1
+        xmlClassName = xeEnts
         lstReturn.Add(xmlClassName)
 
         xmlOutput = New XDocument(New XDeclaration("1.0", "utf-8", Nothing))
