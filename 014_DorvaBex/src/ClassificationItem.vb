@@ -1443,10 +1443,10 @@ Public Class ClassificationItem
            ' Excluded and provisional systems are always left out. Systems are ordered by
            ' notation, then by suffix length, then by suffix, so "9" comes before "10". A Nothing
            ' suffix counts as length 0. Every system must have a PrimaryClassificationItem.
-           Dim griserterror = (From e As SystemEntity In Me.ParentSpec.CacheAccessor.Read(Of SystemEntity)()
+           Dim systems = (From e As SystemEntity In Me.ParentSpec.CacheAccessor.Read(Of SystemEntity)()
                                Where Not e.IsExcluded AndAlso Not e.IsProvisional AndAlso e.PrimaryClassificationItem.Notation.StartsWith(Me.Notation)
                                Select e Order By e.PrimaryClassificationItem.Notation, If(e.DisplaySuffix IsNot Nothing, e.DisplaySuffix.Length, 0), e.DisplaySuffix).ToArray()
-           Return griserterror
+           Return systems
 
        End Function
 

@@ -269,24 +269,24 @@ Partial Public MustInherit Class Entity
     End Function
 
     Public Function GetDescendantEntities() As List(Of Entity)
-        Dim checkedoutDescendantEntityIds As List(Of Entity)
+        Dim storedDescendantEntities As List(Of Entity)
 
         Using connection = DorvaBex.Factories.ConnectionFactory.GetIDBConnection(ParentSpec.URL)
             connection.Open()
             Using repo As New EntityRepository(ParentSpec, connection)
-                checkedoutDescendantEntityIds = repo.GetAllDescendentEntities(Me.EntityID)
+                storedDescendantEntities = repo.GetAllDescendentEntities(Me.EntityID)
             End Using
             connection.Close()
         End Using
 
-        Dim descendantEntityIdsVia = GetCheckedOutDescendantEntityIds()
+        Dim checkedOutDescendantEntities = GetCheckedOutDescendantEntities()
 
         ' Union merges the repository's descendants with the checked-out cached ones and drops
         ' duplicates.
-        Return descendantEntityIdsVia.Union(checkedoutDescendantEntityIds).ToList()
+        Return checkedOutDescendantEntities.Union(storedDescendantEntities).ToList()
     End Function
 
-    Private Function GetCheckedOutDescendantEntityIds() As List(Of Entity)
+    Private Function GetCheckedOutDescendantEntities() As List(Of Entity)
 
         Dim parentEntityIds As New List(Of System.Guid) From {Me.EntityID}
         Dim descendantIds As List(Of System.Guid)

@@ -56,7 +56,7 @@ Partial Public MustInherit Class Entity
                 ' Only the first link to each parent entity builds an element; later links to the
                 ' same parent are ignored.
                 If Not dictEntities.ContainsKey(parentEntity.EntityID) Then
-                    Dim noteration As String = parentEntity.Notation
+                    Dim parentNotation As String = parentEntity.Notation
                     Dim title As String = parentEntity.ClauseTitleFull
                     Dim xe As XElement = <RlEnt id=<%= parentEntity.EntityID %>><Txt><%= title %></Txt>
                                              <isExcluded><%= parentKeywordLink.Excluded %></isExcluded>

@@ -65,19 +65,19 @@ Public Class KeywordLinkInfoRepository
   Public Function GetByParentKeywordIDs(ByVal parentKeywordIDs() As Guid) As KeywordLinkInfo()
     ' Builds one IN query for all the ids, so the whole set is read in a single round trip.
     Dim lstKeywordLinkInfo As New List(Of KeywordLinkInfo)
-    Dim linkTesxt As New System.Text.StringBuilder
+    Dim idListBuilder As New System.Text.StringBuilder
     ' This loop runs outside the Try, so a Nothing array throws to the caller here instead of
     ' being logged. GetByEntityIds builds its list inside the Try.
     For Each keywordGuid As Guid In parentKeywordIDs
       Dim id As String = ConvertGuidToSqlLiteBlob(keywordGuid) + ", "
-      linkTesxt.Append(id)
+      idListBuilder.Append(id)
     Next
     ' Example: two ids give "a, b, ". Trim removes the final space so that TrimEnd can then remove
     ' the last comma, leaving "a, b". Without Trim the trailing comma would stay in the IN list.
-    Dim li As String = linkTesxt.ToString().Trim().TrimEnd(","c)
+    Dim idList As String = idListBuilder.ToString().Trim().TrimEnd(","c)
     ' No parameters are bound; the IN list is literal SQL text. An empty input array gives "IN
     ' ()".
-    Dim strSQL As String = String.Format("SELECT ""ParentKeywordID"", ""ChildEntityID"", ""Excluded"", ""LinkTitle"", ""SortOrder"" FROM ""LinkKeywordToEntity"" WHERE ""ParentKeywordID"" IN ({0})", li)
+    Dim strSQL As String = String.Format("SELECT ""ParentKeywordID"", ""ChildEntityID"", ""Excluded"", ""LinkTitle"", ""SortOrder"" FROM ""LinkKeywordToEntity"" WHERE ""ParentKeywordID"" IN ({0})", idList)
 
     Try
       Using objCmd As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
@@ -154,15 +154,15 @@ Public Class KeywordLinkInfoRepository
     Try
       ' The list is built inside the Try. A Nothing list or a conversion error is therefore logged
       ' and yields an empty array rather than reaching the caller.
-      Dim linkTesxt As New System.Text.StringBuilder
+      Dim idListBuilder As New System.Text.StringBuilder
       For Each entityGuid As Guid In entityGuids
         Dim id As String = ConvertGuidToSqlLiteBlob(entityGuid) + ", "
-        linkTesxt.Append(id)
+        idListBuilder.Append(id)
       Next
       ' Same trimming as in GetByParentKeywordIDs: "a, b, " becomes "a, b". An empty list gives
       ' "IN ()".
-      Dim li As String = linkTesxt.ToString().Trim().TrimEnd(","c)
-      Dim strSQL As String = String.Format("SELECT ""ParentKeywordID"", ""ChildEntityID"", ""Excluded"", ""LinkTitle"", ""SortOrder"" FROM ""LinkKeywordToEntity"" WHERE ""ChildEntityID"" IN ({0})", li)
+      Dim idList As String = idListBuilder.ToString().Trim().TrimEnd(","c)
+      Dim strSQL As String = String.Format("SELECT ""ParentKeywordID"", ""ChildEntityID"", ""Excluded"", ""LinkTitle"", ""SortOrder"" FROM ""LinkKeywordToEntity"" WHERE ""ChildEntityID"" IN ({0})", idList)
       Using objCmd As IDbCommand = ConnectionFactory.GetIDBCommand(m_objSpec.URL, strSQL, m_objConnection)
 
         ' The reader sits in its own Using, so it is disposed before the command.

@@ -69,11 +69,11 @@ Partial Public Class SystemEntity
     End Function
 
     Public Function GetAllChildEntities() As Entity()
-        Dim fourmer = ParentSpec.CacheAccessor.Read(Of EntityParentSystemLinkInfo)()
+        Dim systemLinks = ParentSpec.CacheAccessor.Read(Of EntityParentSystemLinkInfo)()
 
         ' Excluded links are left out, so an excluded child is not returned here or counted
         ' below.
-        Dim links = From l In fourmer
+        Dim links = From l In systemLinks
                     Where l.SystemID = EntityID AndAlso l.IsExcluded = False
                     Select l.EntityLink
 
@@ -83,17 +83,17 @@ Partial Public Class SystemEntity
 
     Public Function GetChildEntityLinkCount(childEntityID As Object) As Integer
 
-        Dim fourmer = ParentSpec.CacheAccessor.Read(Of EntityParentSystemLinkInfo)()
+        Dim systemLinks = ParentSpec.CacheAccessor.Read(Of EntityParentSystemLinkInfo)()
 
         ' childEntityID must hold a Guid value, since it is cast to Guid for each link
         ' compared.
-        Dim [integer] = Aggregate l In fourmer _
+        Dim linkCount = Aggregate l In systemLinks _
                      Where l.SystemID = EntityID _
                        AndAlso l.EntityID = CType(childEntityID, Guid) _
                        AndAlso l.IsExcluded = False _
                      Into Count()
 
-        Return [integer]
+        Return linkCount
     End Function
 
     Public Sub RemoveAsync(sender As BackgroundWorker, e As DoWorkEventArgs)

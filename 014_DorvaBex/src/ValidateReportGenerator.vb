@@ -246,7 +246,7 @@ Public MustInherit Class ValidateReportGenerator
         Dim grpAncestor As IGrouping(Of Guid, ValidateAction) = lkChangesForParentSystems.FirstOrDefault
 
         Dim x As XElement
-        Dim xxxSystem As XElement
+        Dim xSystem As XElement
 
         ' Build using grouped items
         If grpAncestor IsNot Nothing Then
@@ -288,13 +288,13 @@ Public MustInherit Class ValidateReportGenerator
                     If objAncestorEntity.OfficeMasterID.GetValueOrDefault <> Nothing Then bIsOfficeMasterGrandparentPending = True
 
                     ' Found parent chain to process, so add those
-                    xxxSystem = New XElement("System", _
+                    xSystem = New XElement("System", _
                                              New XAttribute("BasedOnOM", bIsOfficeMasterGrandparentPending.ToString.ToLower), _
                                              New XElement("GUID", objAncestorEntity.EntityID), _
                                              New XElement("Title", objAncestorEntity.ClauseTitleFull), _
                                              New XElement("Notation", objAncestorEntity.CAWSNotation), _
                                              New XElement("ClauseType", CInt(objAncestorEntity.Type)))
-                    xAncestors.Add(xxxSystem)
+                    xAncestors.Add(xSystem)
 
                 End If
 
