@@ -1284,7 +1284,6 @@ Partial Public Class Keyword
         ' value throws.
         If Not String.IsNullOrEmpty(Me.KeywordValue) Then
             xPrV = XElement.Parse(Me.KeywordValue, LoadOptions.PreserveWhitespace)
-            'A012 #613 Module 10 New SENT Module Probs Feb 2010
             If xPrV.Descendants("Man").Any Then
                 ' ToList takes a snapshot first, because replacing nodes while enumerating
                 ' Descendants lazily would change the sequence being walked.
@@ -1698,7 +1697,7 @@ Partial Public Class Keyword
                     ' example, "A_B_C_USR" gives A, B and C. Fewer parts throw
                     ' IndexOutOfRangeException.
                     Dim idPieces() As String = Me.QUAVOVEXKeywordID.Split(New Char() {"_"c}, StringSplitOptions.RemoveEmptyEntries)
-                    Dim extDoc = ExternalDocument.CreateNewExternalDocument(DirectCast(ParentSpec, QUAVOVEXSpecObject), referenceID, extRef.@id, _
+                    Dim extDoc = ExternalDocument.CreateNewExternalDocument(ParentSpec, referenceID, extRef.@id, _
                         extRef.Elements("Txt").Value, Convert.ToInt16(extRef.Elements("Src").Value), _
                         idPieces(0), idPieces(1), idPieces(2))
 
@@ -2732,7 +2731,7 @@ Partial Public Class Keyword
         upperKeyword.SortOrder = actualPosition
 
         'we swapp only the isComponent property between upper and lower KW
-        Dim bTemp As Boolean = CBool(If(lowerKeyword.IsComponent, False))
+        Dim bTemp As Boolean = If(lowerKeyword.IsComponent, False)
         lowerKeyword.IsComponent = If(upperKeyword.IsComponent, False)
         upperKeyword.IsComponent = bTemp
 

@@ -473,7 +473,7 @@ Public Class Manufacturer
             End If
 
             Dim oldValue As Integer = m_intManufacturerType
-            m_intManufacturerType = Convert.ToInt32(CInt(value))
+            m_intManufacturerType = CInt(value)
             ' The old value is passed as an Integer, not as a ManufacturerTypes value.
             OnPropertyChanged("ManufacturerType", oldValue)
         End Set
@@ -674,8 +674,7 @@ Public Class Manufacturer
         ' Every cached ManufacturerLinkInfo is scanned on each call. The result is a new
         ' array, which is empty when no link carries this manufacturer's ID. ParentSpec must
         ' be set before calling.
-        Dim lnkInfoItems As ManufacturerLinkInfo() = ParentSpec.CacheAccessor.Read(Of ManufacturerLinkInfo).Where(Function(l) l.ManufacturerID = ManufacturerID).ToArray()
-        Return lnkInfoItems
+        Return ParentSpec.CacheAccessor.Read(Of ManufacturerLinkInfo).Where(Function(l) l.ManufacturerID = ManufacturerID).ToArray()
     End Function
 
 #End Region

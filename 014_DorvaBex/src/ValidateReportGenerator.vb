@@ -246,7 +246,7 @@ Public MustInherit Class ValidateReportGenerator
         Dim grpAncestor As IGrouping(Of Guid, ValidateAction) = lkChangesForParentSystems.FirstOrDefault
 
         Dim x As XElement
-        Dim xxxSystem As XElement
+        Dim xSystem As XElement
 
         ' Build using grouped items
         If grpAncestor IsNot Nothing Then
@@ -288,13 +288,13 @@ Public MustInherit Class ValidateReportGenerator
                     If objAncestorEntity.OfficeMasterID.GetValueOrDefault <> Nothing Then bIsOfficeMasterGrandparentPending = True
 
                     ' Found parent chain to process, so add those
-                    xxxSystem = New XElement("System", _
+                    xSystem = New XElement("System", _
                                              New XAttribute("BasedOnOM", bIsOfficeMasterGrandparentPending.ToString.ToLower), _
                                              New XElement("GUID", objAncestorEntity.EntityID), _
                                              New XElement("Title", objAncestorEntity.ClauseTitleFull), _
                                              New XElement("Notation", objAncestorEntity.CAWSNotation), _
                                              New XElement("ClauseType", CInt(objAncestorEntity.Type)))
-                    xAncestors.Add(xxxSystem)
+                    xAncestors.Add(xSystem)
 
                 End If
 
@@ -318,7 +318,7 @@ Public MustInherit Class ValidateReportGenerator
         End If
 
         ' Check if any changes have renumbers
-        Dim bHasValidateRenumber = lstValidateActions.Where(Function(a) (a.ValidateGuidanceLink.ValidateFlagType = 6 Or a.ValidateGuidanceLink.ValidateFlagType = 26) And a.ItemID = objEntity.EntityID).Any
+        Dim bHasValidateRenumber = lstValidateActions.Where(Function(a) (a.ValidateGuidanceLink.ValidateFlagType = ValidateGuidance.enumValidateFlagType.NumberChanged Or a.ValidateGuidanceLink.ValidateFlagType = ValidateGuidance.enumValidateFlagType.ClauseRestructured) And a.ItemID = objEntity.EntityID).Any
 
 
         ' InServiceLevel is a bitwise test: true when the entity's service level shares any bit
@@ -371,7 +371,7 @@ Public MustInherit Class ValidateReportGenerator
         x.Add(New XElement("Notation", strNotation))
         x.Add(New XElement("Title", objAdded.Title))
         x.Add(New XElement("NoOfChanges", 1))
-        x.Add(New XElement("ClauseType", CInt(8)))
+        x.Add(New XElement("ClauseType", CInt(Entity.enumEntityType.Preliminary)))
 
         Return x
 

@@ -81,8 +81,7 @@ Partial Public MustInherit Class Entity
     Public Function GetKeywordByID(objKeywordID As Guid) As Keyword
 
         Dim key As Int32 = GetEntityKey(Of Keyword)(objKeywordID)
-        Dim keyword As Keyword = ParentSpec.CacheAccessor.Read(Of Keyword)(key)
-        Return keyword
+        Return ParentSpec.CacheAccessor.Read(Of Keyword)(key)
 
     End Function
 
@@ -92,8 +91,7 @@ Partial Public MustInherit Class Entity
         ' GetKeywordByID.
         Try
             Dim key As Int32 = GetEntityKey(Of Entity)(objEntityID)
-            Dim entity As Entity = ParentSpec.CacheAccessor.Read(Of Entity)(key)
-            Return entity
+            Return ParentSpec.CacheAccessor.Read(Of Entity)(key)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -163,7 +161,7 @@ Partial Public MustInherit Class Entity
     ''' </summary>
     ''' <remarks>
     ''' This method was added to enable the ability to add a lock to child entities based on the parent from
-    ''' the Exclusion Page.  See TFS 4978
+    ''' the Exclusion Page.
     ''' </remarks>
     Public Function GetLinkedItemsSpidered(Optional ByVal getChildEntitiesViaLinkTable As Boolean = True) As List(Of QUAVOVEXSpecObject)
         Try
@@ -271,25 +269,24 @@ Partial Public MustInherit Class Entity
     End Function
 
     Public Function GetDescendantEntities() As List(Of Entity)
-        Dim checkedoutDescendantEntityIds As List(Of Entity)
+        Dim storedDescendantEntities As List(Of Entity)
 
         Using connection = DorvaBex.Factories.ConnectionFactory.GetIDBConnection(ParentSpec.URL)
             connection.Open()
             Using repo As New EntityRepository(ParentSpec, connection)
-                checkedoutDescendantEntityIds = repo.GetAllDescendentEntities(Me.EntityID)
+                storedDescendantEntities = repo.GetAllDescendentEntities(Me.EntityID)
             End Using
             connection.Close()
         End Using
 
-        Dim descendantEntityIdsVia = GetCheckedOutDescendantEntityIds()
+        Dim checkedOutDescendantEntities = GetCheckedOutDescendantEntities()
 
         ' Union merges the repository's descendants with the checked-out cached ones and drops
         ' duplicates.
-        Dim descendantEntities = descendantEntityIdsVia.Union(checkedoutDescendantEntityIds).ToList()
-        Return descendantEntities
+        Return checkedOutDescendantEntities.Union(storedDescendantEntities).ToList()
     End Function
 
-    Private Function GetCheckedOutDescendantEntityIds() As List(Of Entity)
+    Private Function GetCheckedOutDescendantEntities() As List(Of Entity)
 
         Dim parentEntityIds As New List(Of System.Guid) From {Me.EntityID}
         Dim descendantIds As List(Of System.Guid)
@@ -342,7 +339,7 @@ Partial Public MustInherit Class Entity
                                     Function(k, kl) New With {.Keyword = k, .KeywordLink = kl}).Join(ParentSpec.CacheAccessor.Read(Of Entity),
                                     Function(kLink) kLink.KeywordLink.Entity.ParentEntityID,
                                     Function(en) en.EntityID,
-                                    Function(kl, en) New With {.KeywordLink = kl, .Entity = en}).Where(Function(e) CType(e.KeywordLink.Keyword.Keyword.EntityMatchesParent(parentEntityId), Boolean)).Select(Function(e) (e.Entity)).ToList()
+                                    Function(kl, en) New With {.KeywordLink = kl, .Entity = en}).Where(Function(e) e.KeywordLink.Keyword.Keyword.EntityMatchesParent(parentEntityId)).Select(Function(e) (e.Entity)).ToList()
 
         Return childEntities.Select(Function(e) e.EntityID).ToList()
 
@@ -360,7 +357,7 @@ Partial Public MustInherit Class Entity
 
     Public Function GetParentSystemIDs() As Guid()
 
-        Return ParentSpec.CacheAccessor.Read(Of EntityParentSystemLinkInfo)().Where(Function(link) link.Entity.EntityID = Me.EntityID).Select(Function(link) CType(link.ParentEntity.EntityID, System.Guid)).ToArray
+        Return ParentSpec.CacheAccessor.Read(Of EntityParentSystemLinkInfo)().Where(Function(link) link.Entity.EntityID = Me.EntityID).Select(Function(link) link.ParentEntity.EntityID).ToArray
 
     End Function
 
