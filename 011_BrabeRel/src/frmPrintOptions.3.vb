@@ -1,4 +1,0 @@
-Partial Public Class frmPrintOptions
-    Inherits System.Windows.Forms.Form
-
-End Class
