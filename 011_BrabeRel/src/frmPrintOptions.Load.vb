@@ -18,12 +18,12 @@ Partial Public Class frmPrintOptions
 
     ' Inactive pages colour
 
-    ' FRAMDNJELIC-74 : Specifier not recognising changes within elements: 2 ways to solve it - Supporting function based on the member below
-    ' FRAMDNJELIC-74 : Specifier not recognising changes within elements: 2 ways to solve it - Supporting function based on the member Below
+    ' Specifier not recognising changes within elements: 2 ways to solve it - Supporting function based on the member below
+    ' Specifier not recognising changes within elements: 2 ways to solve it - Supporting function based on the member Below
     Private WithEvents m_clsDocumentPublisher As clsPublisher
-    ' FRAMDNJELIC-74 : Specifier not recognising changes within elements: 2 ways to solve it - New collection calling to establish modifications to sections in the publisher
+    ' Specifier not recognising changes within elements: 2 ways to solve it - New collection calling to establish modifications to sections in the publisher
 
-    ' FRAMDNJELIC-74 : Specifier not recognising changes within elements: 2 ways to solve it - Exposed SectionsNeedSaving property
+    ' Specifier not recognising changes within elements: 2 ways to solve it - Exposed SectionsNeedSaving property
     Public ReadOnly Property SectionsNeedSaving As Boolean
         Get
             ' Tells the caller whether any sections still need saving once the dialog is finished
@@ -33,7 +33,7 @@ Partial Public Class frmPrintOptions
     End Property
 
 
-    ' FRAMDNJELIC-74 : Specifier not recognising changes within elements: 2 ways to solve it - Exposed the collection holding the dirty sections
+    ' Specifier not recognising changes within elements: 2 ways to solve it - Exposed the collection holding the dirty sections
     Public ReadOnly Property OriginalDirtySections As Collection
         Get
             ' Returns the form's own collection object, so anything the caller adds to or removes
@@ -87,7 +87,7 @@ Partial Public Class frmPrintOptions
 
             ' Set the user interface
             DoSetup()
-            'BUG 2926 12-04-05 Set the tooltips according to the personality
+            'Set the tooltips according to the personality
             SetToolTips()
 
             ' Runs only when DoSetup and SetToolTips have both finished without throwing.
@@ -114,7 +114,7 @@ Partial Public Class frmPrintOptions
         're-writing the frm_[form] method so that the tooltip delay is set for the forms ie buttons
         Dim toolTip1 As New ToolTip()
 
-        ' Set up the tooltip (when you hover over the command button) (BUG 2926)
+        ' Set up the tooltip (when you hover over the command button)
         toolTip1.ShowAlways = True
         ' A single ToolTip serves every control. With ShowAlways set, tips appear even when the
         ' form is not the active window.
