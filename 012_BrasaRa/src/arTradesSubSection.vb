@@ -93,7 +93,6 @@ Public Class arTradesSubSection
     Private Sub SetControlsSize()
         With Me.PageSettings
 
-            ' FORMER BUG FIX #81
             ' Calculate the width of the report and the subreports based only on the widths of the physical page of the printer, minus margins.
             ' Do not take into account report engine page adjustments.
             Me.PrintWidth = .PaperWidth - .Margins.Right - .Margins.Left
