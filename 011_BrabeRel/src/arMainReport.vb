@@ -991,8 +991,8 @@ Public Class arMainReport
                                      m_XSLDom, _
                                      m_colRevisedClauses, _
                                      m_strRevisionText)
-        CType(rptContent, SubReport).Visible = True
-        CType(rptContent, SubReport).Report = objARContent
+        rptContent.Visible = True
+        rptContent.Report = objARContent
         objARContent = Nothing
 
     End Sub

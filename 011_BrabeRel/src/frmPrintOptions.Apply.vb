@@ -435,7 +435,7 @@ Partial Public Class frmPrintOptions
                 txtCol4.Text = objStyleSheet.CashColumnTitle4
             End If
 
-            If CDec(numCashCol.Value) > 0 Then
+            If numCashCol.Value > 0 Then
                 lblCCVisible.Visible = False
             End If
         End If

@@ -533,16 +533,16 @@ Partial Public Class frmPrintOptions
     ''' </summary>
     Private Sub frmPrintOptions_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
         If MelreRix.frmProgressBar.CurrentProgressBar IsNot Nothing Then
-            CType(CType(frmProgressBar.CurrentProgressBar, Object), Form).TopMost = True
-            CType(CType(frmProgressBar.CurrentProgressBar, Object), Control).BringToFront()
+            frmProgressBar.CurrentProgressBar.TopMost = True
+            frmProgressBar.CurrentProgressBar.BringToFront()
         End If
         Application.DoEvents()
     End Sub
 
     Private Sub frmPrintOptions_Deactivate(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Deactivate
         If MelreRix.frmProgressBar.CurrentProgressBar IsNot Nothing Then
-            CType(CType(frmProgressBar.CurrentProgressBar, Object), Form).TopMost = False
-            CType(CType(frmProgressBar.CurrentProgressBar, Object), Control).SendToBack()
+            frmProgressBar.CurrentProgressBar.TopMost = False
+            frmProgressBar.CurrentProgressBar.SendToBack()
         End If
         Application.DoEvents()
     End Sub

@@ -691,11 +691,11 @@ Partial Public Class frmPrintOptions
         Next
 
         'Set the clicked on tab to the active colour and bring the panel to the front
-        CType(sender, Object).BackColor = m_activeColor
-        CType(sender, Object).tag.BringToFront()
+        sender.BackColor = m_activeColor
+        sender.tag.BringToFront()
 
         'Set the tab variable
-        pnlPanel = CType(sender, Object).tag
+        pnlPanel = sender.tag
 
         With pnlPanel
             ' The panel name, not the label, decides the tab value. The bottom panel content is

@@ -741,7 +741,7 @@ Partial Public Class frmPrintOptions
                     Dim data As String
                     data = String.Format("The selected logo file is too large to be used as a header or footer." & vbNewLine & _
                                          "Logos can be no larger than {0} x {1} pixels. The selected logo is {2} x {3} pixels.", _
-                                         CType(MAX_LOGO_WIDTH, Integer).ToString, CType(MAX_LOGO_HEIGHT, Integer).ToString, _
+                                         MAX_LOGO_WIDTH.ToString, MAX_LOGO_HEIGHT.ToString, _
                                          MyImage.Width.ToString, MyImage.Height.ToString)
 
                     MessageBox.Show(Me, data, GetProductName(ProductType.State), MessageBoxButtons.OK, MessageBoxIcon.Warning)

@@ -1361,7 +1361,7 @@ Public Class arSchedule
         Me.Fields.Add("Section")
 
         ' we now us a grouping header to control the data control of the report
-        CType(Me.ghSectionCollections, DataDynamics.ActiveReports.GroupHeader).DataField = "Section"
+        Me.ghSectionCollections.DataField = "Section"
     End Sub
     Private Sub Detail_BeforePrint(ByVal sender As Object, ByVal e As System.EventArgs) Handles Detail.BeforePrint
         ' Body pages always show headers and footers.

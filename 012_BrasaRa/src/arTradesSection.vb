@@ -211,7 +211,7 @@ Public Class arTradesSection
             ' A new sub-report is made for each row, so no state carries from one construction to
             ' the next.
             Dim objSubRpt As New arTradesConstruction(m_xslDoc, m_printStyleSheet, sect, m_strTradeName)
-            srConstructions.Report = CType(objSubRpt, arTradesConstruction)
+            srConstructions.Report = objSubRpt
 
         End If
     End Sub
@@ -221,7 +221,7 @@ Public Class arTradesSection
         If gfSubHeadings.Visible Then
             ' Passes the whole sub-heading list, and the sub-report prints one row per heading.
             Dim objSubRpt As New arTradesSubSection(m_xslDoc, m_printStyleSheet, m_objSection.GetSubHeadings, m_strParentPath, m_strTradeName)
-            srSubHeadings.Report = CType(objSubRpt, arTradesSubSection)
+            srSubHeadings.Report = objSubRpt
 
         End If
     End Sub

@@ -131,7 +131,7 @@ Public Class arTradesSubSection
             ' child prints.
             objSubRpt.ReInitalise(sect)
 
-            srHeading.Report = CType(objSubRpt, arTradesSection)
+            srHeading.Report = objSubRpt
         End If
     End Sub
 End Class
