@@ -46,10 +46,10 @@ Public Class arClauseAmendmentsSummary
         End If
         With PageSettings.Margins
             'Convert Twips to Inch   1 Inch = 1440 Twip
-            .Top = objPrintOptions.TopMargin / 1440
-            .Bottom = objPrintOptions.BottomMargin / 1440
-            .Left = objPrintOptions.LeftMargin / 1440
-            .Right = objPrintOptions.RightMargin / 1440
+            .Top = objPrintOptions.TopMargin / TWIPS_TOINCHES
+            .Bottom = objPrintOptions.BottomMargin / TWIPS_TOINCHES
+            .Left = objPrintOptions.LeftMargin / TWIPS_TOINCHES
+            .Right = objPrintOptions.RightMargin / TWIPS_TOINCHES
         End With
     End Sub
 

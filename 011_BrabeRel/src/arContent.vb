@@ -168,8 +168,8 @@ Public Class arContent
     Private Sub SetMargins()
         With Me.PageSettings.Margins
             ' Twips to inches. For example, 1440 becomes a 1 inch margin.
-            .Left = m_objPrintOptions.LeftMargin / 1440
-            .Right = m_objPrintOptions.RightMargin / 1440
+            .Left = m_objPrintOptions.LeftMargin / TWIPS_TOINCHES
+            .Right = m_objPrintOptions.RightMargin / TWIPS_TOINCHES
         End With
     End Sub
 

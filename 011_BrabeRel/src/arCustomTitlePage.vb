@@ -99,10 +99,10 @@ Public Class arCustomTitlePage
         With PageSettings.Margins
             ' Print options hold margins in twips, and dividing by 1440 gives inches. For example,
             ' 720 twips gives 0.5.
-            .Top = m_objPrintOptions.TopMargin / 1440
-            .Bottom = m_objPrintOptions.BottomMargin / 1440
-            .Left = m_objPrintOptions.LeftMargin / 1440
-            .Right = m_objPrintOptions.RightMargin / 1440
+            .Top = m_objPrintOptions.TopMargin / TWIPS_TOINCHES
+            .Bottom = m_objPrintOptions.BottomMargin / TWIPS_TOINCHES
+            .Left = m_objPrintOptions.LeftMargin / TWIPS_TOINCHES
+            .Right = m_objPrintOptions.RightMargin / TWIPS_TOINCHES
         End With
     End Sub
 

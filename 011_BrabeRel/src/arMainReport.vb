@@ -1374,10 +1374,10 @@ Public Class arMainReport
         With Me.PageSettings.Margins
             ' Print option margins are in twips, and the report works in inches. 1440 becomes 1
             ' inch.
-            .Top = m_objPrintOptions.TopMargin / 1440
-            .Bottom = m_objPrintOptions.BottomMargin / 1440
-            .Left = m_objPrintOptions.LeftMargin / 1440
-            .Right = m_objPrintOptions.RightMargin / 1440
+            .Top = m_objPrintOptions.TopMargin / TWIPS_TOINCHES
+            .Bottom = m_objPrintOptions.BottomMargin / TWIPS_TOINCHES
+            .Left = m_objPrintOptions.LeftMargin / TWIPS_TOINCHES
+            .Right = m_objPrintOptions.RightMargin / TWIPS_TOINCHES
         End With
 
     End Sub

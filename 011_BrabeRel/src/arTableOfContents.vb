@@ -155,10 +155,10 @@ Public Class arTableOfContents
     Private Sub SetMargins()
         With Me.PageSettings.Margins 'In inches
             ' Print option margins are in twips, 1440 per inch, e.g. 720 gives 0.5 in.
-            .Top = CSng(m_objPrintOptions.TopMargin / 1440)
-            .Bottom = CSng(m_objPrintOptions.BottomMargin / 1440)
-            .Left = CSng(m_objPrintOptions.LeftMargin / 1440)
-            .Right = CSng(m_objPrintOptions.RightMargin / 1440)
+            .Top = CSng(m_objPrintOptions.TopMargin / TWIPS_TOINCHES)
+            .Bottom = CSng(m_objPrintOptions.BottomMargin / TWIPS_TOINCHES)
+            .Left = CSng(m_objPrintOptions.LeftMargin / TWIPS_TOINCHES)
+            .Right = CSng(m_objPrintOptions.RightMargin / TWIPS_TOINCHES)
         End With
     End Sub
 

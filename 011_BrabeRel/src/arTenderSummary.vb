@@ -172,10 +172,10 @@ Public Class arTenderSummary
     Private Sub SetMargins()
         With PageSettings.Margins
             ' The margins arrive in twips, and 1440 twips make one inch.
-            .Top = m_objPrintOptions.TopMargin / 1440
-            .Bottom = m_objPrintOptions.BottomMargin / 1440
-            .Left = m_objPrintOptions.LeftMargin / 1440
-            .Right = m_objPrintOptions.RightMargin / 1440
+            .Top = m_objPrintOptions.TopMargin / TWIPS_TOINCHES
+            .Bottom = m_objPrintOptions.BottomMargin / TWIPS_TOINCHES
+            .Left = m_objPrintOptions.LeftMargin / TWIPS_TOINCHES
+            .Right = m_objPrintOptions.RightMargin / TWIPS_TOINCHES
         End With
     End Sub
 

@@ -253,10 +253,10 @@ Public Class arTitlePage
     Private Sub SetMargins()
         With Me.PageSettings
             ' Print option margins are divided by 1440 before use, so a value of 720 becomes 0.5.
-            .Margins.Top = m_objPrintOptions.TopMargin / 1440
-            .Margins.Bottom = m_objPrintOptions.BottomMargin / 1440
-            .Margins.Left = m_objPrintOptions.LeftMargin / 1440
-            .Margins.Right = m_objPrintOptions.RightMargin / 1440
+            .Margins.Top = m_objPrintOptions.TopMargin / TWIPS_TOINCHES
+            .Margins.Bottom = m_objPrintOptions.BottomMargin / TWIPS_TOINCHES
+            .Margins.Left = m_objPrintOptions.LeftMargin / TWIPS_TOINCHES
+            .Margins.Right = m_objPrintOptions.RightMargin / TWIPS_TOINCHES
         End With
     End Sub
 

@@ -22,10 +22,10 @@ Partial Public Class frmPrintOptions
     Private Sub UpdatePageLayouts()
         Try
             'convert to twips and use internal variables
-            m_objSpecification.PageLayout.TopMargin = CInt(nudTopMargin.Value * CDec(567))
-            m_objSpecification.PageLayout.BottomMargin = CInt(nudBottomMargin.Value * CDec(567))
-            m_objSpecification.PageLayout.LeftMargin = CInt(nudLeftMargin.Value * CDec(567))
-            m_objSpecification.PageLayout.RightMargin = CInt(nudRightMargin.Value * CDec(567))
+            m_objSpecification.PageLayout.TopMargin = CInt(nudTopMargin.Value * CDec(TWIPS_TOCM))
+            m_objSpecification.PageLayout.BottomMargin = CInt(nudBottomMargin.Value * CDec(TWIPS_TOCM))
+            m_objSpecification.PageLayout.LeftMargin = CInt(nudLeftMargin.Value * CDec(TWIPS_TOCM))
+            m_objSpecification.PageLayout.RightMargin = CInt(nudRightMargin.Value * CDec(TWIPS_TOCM))
         Catch ex As Exception
             Dim strMessage As String = "An error occurred while trying to update the page layouts"
             MsgBox(strMessage, MsgBoxStyle.Exclamation, GetProductName())
@@ -420,7 +420,7 @@ Partial Public Class frmPrintOptions
             numCashCol.Value = objStyleSheet.CashColumnCount
             ' The width is converted from twips to centimetres, so 1134 gives 2. Values outside
             ' the control's range fall back to its Minimum.
-            sng = objStyleSheet.CashColumnWidth / 567
+            sng = objStyleSheet.CashColumnWidth / TWIPS_TOCM
             If sng > CSng(numCCWidth.Maximum) Or sng < CSng(numCCWidth.Minimum) Then
                 numCCWidth.Value = numCCWidth.Minimum
                 objStyleSheet.CashColumnWidth = CInt(numCCWidth.Minimum)
@@ -442,7 +442,7 @@ Partial Public Class frmPrintOptions
         objStyleSheet = Nothing
         ' The indent is converted from twips to centimetres, and values outside the control's
         ' range fall back to its Minimum.
-        sng = m_objSpecification.PageLayout.Indent / 567
+        sng = m_objSpecification.PageLayout.Indent / TWIPS_TOCM
         If sng > CSng(numIndent.Maximum) Or sng < CSng(numIndent.Minimum) Then
             numIndent.Value = numIndent.Minimum
             m_objSpecification.PageLayout.Indent = CInt(numIndent.Minimum)
@@ -512,13 +512,13 @@ Partial Public Class frmPrintOptions
     ''' </summary>
     Private Sub GetSpecMargins()
         'convert to current measurement and display revised variables in textboxes
-        nudTopMargin.Text = m_objSpecification.PageLayout.TopMargin / 567
-        nudBottomMargin.Text = m_objSpecification.PageLayout.BottomMargin / 567
+        nudTopMargin.Text = m_objSpecification.PageLayout.TopMargin / TWIPS_TOCM
+        nudBottomMargin.Text = m_objSpecification.PageLayout.BottomMargin / TWIPS_TOCM
 
         'check left, right and paper width. if left margin + print width + right margin > paper width
         'then adjust to acceptable dimensions 
-        Dim sngLeftMargin As Single = m_objSpecification.PageLayout.LeftMargin / 567
-        Dim sngRightMargin As Single = m_objSpecification.PageLayout.RightMargin / 567
+        Dim sngLeftMargin As Single = m_objSpecification.PageLayout.LeftMargin / TWIPS_TOCM
+        Dim sngRightMargin As Single = m_objSpecification.PageLayout.RightMargin / TWIPS_TOCM
         If (sngLeftMargin + sngRightMargin + m_sngPrintWidth) > m_sngPaperWidth Then
             'adjust the left margin according to available space
             nudLeftMargin.Value = New Decimal(m_sngPaperWidth - (m_sngPrintWidth + sngRightMargin))

@@ -260,7 +260,7 @@ Partial Public Class frmPrintOptions
                 .CashColumnCount = numCashCol.Value
                 ' The width control is taken in centimetres and stored at 567 units per
                 ' centimetre, so a width of 2 becomes 1134.
-                .CashColumnWidth = numCCWidth.Value * 567
+                .CashColumnWidth = numCCWidth.Value * TWIPS_TOCM
                 ' All four column titles are copied whatever CashColumnCount is, so titles beyond
                 ' the chosen count are still kept in the stylesheet.
                 .CashColumnTitle1 = txtCol1.Text
@@ -271,7 +271,7 @@ Partial Public Class frmPrintOptions
 
             ' Same centimetre scaling as the cash column width: an indent of 1.5 becomes 850.5
             ' before it is stored.
-            m_objSpecification.PageLayout.Indent = numIndent.Value * 567
+            m_objSpecification.PageLayout.Indent = numIndent.Value * TWIPS_TOCM
 
             With m_objSpecification.StyleSheet
                 ' The cover flags copy the two radio buttons directly. If neither is checked, both
