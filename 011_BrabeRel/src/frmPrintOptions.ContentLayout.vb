@@ -677,10 +677,10 @@ Partial Public Class frmPrintOptions
         ' Nothing is written until OFS_StylesSetUP has set this flag, since the element lookups
         ' below are not checked for Nothing.
         If Not m_bWBStylesIsLoaded Then Return
-        Dim strTmpUpdateString1 As String
-        Dim strTmpUpdateString2 As String
-        Dim strTmpUpdateString3 As String
-        Dim strTmpUpdateString4 As String
+        Dim strDivCC1Text As String
+        Dim strDivCC2Text As String
+        Dim strDivCC3Text As String
+        Dim strDivCC4Text As String
         Dim intDiv As Integer = 4
         Dim divCash As HtmlElement
 
@@ -705,50 +705,50 @@ Partial Public Class frmPrintOptions
             intDiv -= 1
         Loop
 
-        strTmpUpdateString1 = " "
-        strTmpUpdateString2 = " "
-        strTmpUpdateString3 = " "
-        strTmpUpdateString4 = " "
+        strDivCC1Text = " "
+        strDivCC2Text = " "
+        strDivCC3Text = " "
+        strDivCC4Text = " "
 
         ' The text boxes are written in reverse order, so txtCol1 lands in the highest shown div.
         ' For example, with 3 columns divCC1 gets txtCol3, divCC2 gets txtCol2 and divCC3 gets
         ' txtCol1.
         Select Case numCashCol.Value
             Case 1
-                strTmpUpdateString1 = txtCol1.Text
+                strDivCC1Text = txtCol1.Text
 
             Case 2
-                strTmpUpdateString1 = txtCol2.Text
-                strTmpUpdateString2 = txtCol1.Text
+                strDivCC1Text = txtCol2.Text
+                strDivCC2Text = txtCol1.Text
 
             Case 3
-                strTmpUpdateString1 = txtCol3.Text
-                strTmpUpdateString2 = txtCol2.Text
-                strTmpUpdateString3 = txtCol1.Text
+                strDivCC1Text = txtCol3.Text
+                strDivCC2Text = txtCol2.Text
+                strDivCC3Text = txtCol1.Text
 
             Case 4
-                strTmpUpdateString1 = txtCol4.Text
-                strTmpUpdateString2 = txtCol3.Text
-                strTmpUpdateString3 = txtCol2.Text
-                strTmpUpdateString4 = txtCol1.Text
+                strDivCC1Text = txtCol4.Text
+                strDivCC2Text = txtCol3.Text
+                strDivCC3Text = txtCol2.Text
+                strDivCC4Text = txtCol1.Text
 
         End Select
 
         ' A cleared text box writes a single space rather than empty text, the same as the unused
         ' divs get.
-        If strTmpUpdateString1 = "" Then strTmpUpdateString1 = " "
-        If strTmpUpdateString2 = "" Then strTmpUpdateString2 = " "
-        If strTmpUpdateString3 = "" Then strTmpUpdateString3 = " "
-        If strTmpUpdateString4 = "" Then strTmpUpdateString4 = " "
+        If strDivCC1Text = "" Then strDivCC1Text = " "
+        If strDivCC2Text = "" Then strDivCC2Text = " "
+        If strDivCC3Text = "" Then strDivCC3Text = " "
+        If strDivCC4Text = "" Then strDivCC4Text = " "
 
         divCash = wbStyles.Document.GetElementById("divCC1")
-        divCash.InnerText = strTmpUpdateString1
+        divCash.InnerText = strDivCC1Text
         divCash = wbStyles.Document.GetElementById("divCC2")
-        divCash.InnerText = strTmpUpdateString2
+        divCash.InnerText = strDivCC2Text
         divCash = wbStyles.Document.GetElementById("divCC3")
-        divCash.InnerText = strTmpUpdateString3
+        divCash.InnerText = strDivCC3Text
         divCash = wbStyles.Document.GetElementById("divCC4")
-        divCash.InnerText = strTmpUpdateString4
+        divCash.InnerText = strDivCC4Text
 
     End Sub
 

@@ -271,13 +271,13 @@ Public Class arSchedule
         With Me.PageSettings
             m_printStyleSheet.PaperWidth = .PaperWidth
             'This calculates the width of the usable area in a page
-            Dim dblTmp As Single = .PaperWidth - (.Margins.Right + .Margins.Left)
+            Dim sngPrintWidth As Single = .PaperWidth - (.Margins.Right + .Margins.Left)
             ' When the margins are wider than the paper, the designed widths are kept.
-            If dblTmp > 0 Then
-                Me.PrintWidth = dblTmp
+            If sngPrintWidth > 0 Then
+                Me.PrintWidth = sngPrintWidth
                 Me.srSections.Width = Me.PrintWidth
-                Me.srTitlePage.Width = dblTmp
-                Me.srTOC.Width = dblTmp
+                Me.srTitlePage.Width = sngPrintWidth
+                Me.srTOC.Width = sngPrintWidth
                 'We know that a range of string may occur in the header and footer
                 'These include 
                 ' Page #
@@ -1154,51 +1154,51 @@ Public Class arSchedule
         '*************************
 
         Dim dblBottomPageStart As Single
-        Dim strText1 As String
-        Dim strText2 As String
+        Dim strTotalText As String
+        Dim strCarryForwardText As String
         If Not bMultiPageSectionCollectionOveride Then
             If Not m_printStyleSheet.StartSectionOnNewPage Then
-                strText1 = "Total for page <Currency Symbol>"
-                strText2 = "To be carried forward to Tender Summary (page <General Summary Page #>)  "
+                strTotalText = "Total for page <Currency Symbol>"
+                strCarryForwardText = "To be carried forward to Tender Summary (page <General Summary Page #>)  "
             Else
                 If Not bIsCollectionPage Then
-                    strText1 = "Total for page <Currency Symbol>"
-                    strText2 = "To be carried forward to Section <Number> collection (page <Summary Page #>)  "
+                    strTotalText = "Total for page <Currency Symbol>"
+                    strCarryForwardText = "To be carried forward to Section <Number> collection (page <Summary Page #>)  "
                 Else
                     If bIsSectSummary Then
-                        strText1 = "Total for page <Currency Symbol>"
-                        strText2 = "To be carried forward to Section <Number> collection (page <Summary Page #>)  "
+                        strTotalText = "Total for page <Currency Symbol>"
+                        strCarryForwardText = "To be carried forward to Section <Number> collection (page <Summary Page #>)  "
                     Else
-                        strText1 = "Total for Section <Number> <Currency Symbol>"
+                        strTotalText = "Total for Section <Number> <Currency Symbol>"
 
-                        strText2 = "To be carried forward to Tender Summary (page <General Summary Page #>)  "
+                        strCarryForwardText = "To be carried forward to Tender Summary (page <General Summary Page #>)  "
 
                     End If
                 End If
             End If
         Else
 
-            strText1 = "Total for page <Currency Symbol>"
-            strText2 = "To be carried to next page  "
+            strTotalText = "Total for page <Currency Symbol>"
+            strCarryForwardText = "To be carried to next page  "
         End If
-        strText1 = strText1.Replace("<Currency Symbol>", m_printStyleSheet.CurrencySymbol)
+        strTotalText = strTotalText.Replace("<Currency Symbol>", m_printStyleSheet.CurrencySymbol)
         ' Without a section entry the <Number> and <Summary Page #> placeholders stay unfilled.
         ' Only the continuous mode wording, which has none, is used that way.
         If Not objSectTmp Is Nothing Then
-            strText1 = strText1.Replace("<Number>", objSectTmp.SectionNumber)
-            strText2 = strText2.Replace("<Number>", objSectTmp.SectionNumber)
+            strTotalText = strTotalText.Replace("<Number>", objSectTmp.SectionNumber)
+            strCarryForwardText = strCarryForwardText.Replace("<Number>", objSectTmp.SectionNumber)
             If m_printStyleSheet.DisplaySectionCollection Then
-                strText2 = strText2.Replace("<Summary Page #>", objSectTmp.PageOfSectionCollection)
+                strCarryForwardText = strCarryForwardText.Replace("<Summary Page #>", objSectTmp.PageOfSectionCollection)
             Else
                 ' With no separate collection pages, the reference falls back to the section's own
                 ' last page. A PageOfSectionCollection of 13 prints as page 12.
-                strText2 = strText2.Replace("<Summary Page #>", objSectTmp.PageOfSectionCollection - 1)
+                strCarryForwardText = strCarryForwardText.Replace("<Summary Page #>", objSectTmp.PageOfSectionCollection - 1)
             End If
         End If
 
         ' This is the last page of the tender summary, not its first. Continuing summary pages run
         ' backwards from it.
-        strText2 = strText2.Replace("<General Summary Page #>", m_intPageOfGeneralSummary + m_intPageOffset)
+        strCarryForwardText = strCarryForwardText.Replace("<General Summary Page #>", m_intPageOfGeneralSummary + m_intPageOffset)
 
         With pageToDrawOn
             .ForeColor = Color.Black
@@ -1207,12 +1207,12 @@ Public Class arSchedule
             dblBottomPageStart = .Height - (.Margins.Bottom + Me.PageFooter.Height)
             ' Both lines sit just below the footer-top rule, at 0.05 and 0.25, left of the
             ' rightmost cash column.
-            .DrawText(strText1, _
+            .DrawText(strTotalText, _
               0, dblBottomPageStart + 0.05, _
               .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
             .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
 
-            .DrawText(strText2, _
+            .DrawText(strCarryForwardText, _
               0, dblBottomPageStart + 0.25, _
               .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
         End With
@@ -1280,7 +1280,7 @@ Public Class arSchedule
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
 
                 Dim dblBottomPageStart As Single
-                Dim strText1 As String
+                Dim strCollectionText As String
 
                 dblBottomPageStart = .Height - (.Margins.Bottom + Me.PageFooter.Height)
                 .DrawLine(.Margins.Left, dblBottomPageStart, .Width - m_singPseudoRightMargin, dblBottomPageStart)
@@ -1333,7 +1333,7 @@ Public Class arSchedule
                 sngTop = dblBottomPageStart + 0.05
                 sngWidth = Me.m_printStyleSheet.CashColumnWidth * 0.39 - 0.05
                 sngHeight = 0.25
-                strText1 = "Collection for Section " & objSectTmp.SectionTitle
+                strCollectionText = "Collection for Section " & objSectTmp.SectionTitle
                 'Draw vertical line to left of column
                 .DrawLine(.Width - m_singPseudoRightMargin, dblBottomPageStart, .Width - m_singPseudoRightMargin, .Height - (.Margins.Bottom + Me.PageFooter.Height / 2))
 
@@ -1342,7 +1342,7 @@ Public Class arSchedule
                 .DrawText(m_printStyleSheet.GetCashColumnTitle(m_printStyleSheet.CashColumnTotal - 1), sngLeft, sngTop, sngWidth, sngHeight)
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
                 .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
-                .DrawText(strText1, _
+                .DrawText(strCollectionText, _
                   0, dblBottomPageStart + 0.05, _
                   .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
 
@@ -1461,7 +1461,7 @@ Public Class arSchedule
 
         End If
         If m_printStyleSheet.DisplayTOC Then
-            Dim intTmp As Integer = 0
+            Dim intTocPageCount As Integer = 0
             'build an array of the pages that the headings are on - just stack the titles
 
             If Not Me.ghTitle.Visible Then
@@ -1475,8 +1475,8 @@ Public Class arSchedule
             m_intStartCashColumnsPage = m_intStartCashColumnsPage + tocTmp.Document.Pages.Count
 
             If Me.ghTOC.Visible Then
-                intTmp = tocTmp.Document.Pages.Count
-                For intJj As Integer = 0 To intTmp - 1
+                intTocPageCount = tocTmp.Document.Pages.Count
+                For intJj As Integer = 0 To intTocPageCount - 1
                     ' The number of pages removed is the final TOC's page count. The provisional
                     ' TOC built in the constructor must therefore have the same length, or the
                     ' body pages shift and every cash column index lands on the wrong page.

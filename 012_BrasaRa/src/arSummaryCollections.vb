@@ -16,7 +16,7 @@ Public Class arSummaryCollections
 
     Private m_intNumPages As Integer
     Private m_intCurrent As Integer = 0
-    Private m_tmpLst As List(Of String)
+    Private m_lstPageNumbers As List(Of String)
 
 #End Region
 
@@ -52,13 +52,13 @@ Public Class arSummaryCollections
             End If
         End If
 
-        m_tmpLst = New List(Of String)
+        m_lstPageNumbers = New List(Of String)
 
         For intCt As Integer = 1 To m_intNumPages
-            m_tmpLst.Add(CStr(intCt))
+            m_lstPageNumbers.Add(CStr(intCt))
         Next
 
-        Dim l As New DataDynamics.ActiveReports.DataSources.ListDataSource(m_tmpLst)
+        Dim l As New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstPageNumbers)
 
         Me.DataSource = l
 
@@ -87,9 +87,9 @@ Public Class arSummaryCollections
     Private TextBox As DataDynamics.ActiveReports.TextBox
 
     Private Sub Detail_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles Detail.Format
-        If m_intCurrent < m_tmpLst.Count Then
+        If m_intCurrent < m_lstPageNumbers.Count Then
 
-            Dim intPageNumber As Integer = CInt(m_tmpLst.Item(m_intCurrent))
+            Dim intPageNumber As Integer = CInt(m_lstPageNumbers.Item(m_intCurrent))
             m_intCurrent += 1
             Me.TextBox.Text = intPageNumber.ToString
             Me.TextBox.Visible = False
