@@ -780,8 +780,7 @@ Public Class clsPublisher
     Private Function GetParentFolder(ByVal filename As String) As String
 
         Try
-            Dim file As New System.IO.FileInfo(filename)
-            Return file.DirectoryName
+            Return New System.IO.FileInfo(filename).DirectoryName
         Catch ex As Exception
             Return ""
         End Try

@@ -108,8 +108,7 @@ Public Class PublishManager
 
     'Tidy up the options form
     Private Sub m_frmPrintOptions_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles m_frmPrintOptions.FormClosed
-        Dim result As DialogResult = m_frmPrintOptions.DialogResult
-        If result <> DialogResult.Cancel Then
+        If m_frmPrintOptions.DialogResult <> DialogResult.Cancel Then
         End If
     End Sub
 
@@ -1014,8 +1013,7 @@ Public Class PublishManager
     Private Sub ExportToKeynote(ByVal strFileToExportTo As String, ByVal exportType As frmExportOptions.ExportOptions)
         Dim lstHead As List(Of SchedData.SDHeading)
 
-        Dim eDocType As PrintDocumentType = m_frmPrintOptions.SelectedDocumentType
-        If eDocType = PrintDocumentType.ScheduleOfWork Then
+        If m_frmPrintOptions.SelectedDocumentType = PrintDocumentType.ScheduleOfWork Then
             lstHead = New List(Of SchedData.SDHeading)
             If m_frmPrintOptions.PrintTradesReport Then
                 ' Trades reports are not exported to keynotes, and nothing is written.

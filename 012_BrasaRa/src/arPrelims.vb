@@ -74,8 +74,7 @@ Public Class arPrelims : Inherits ActiveReport
         Me.m_xslDoc = xslDoc
         Me.m_listSections = lstSect
         Me.m_printStyleSheet = sStyleSheet
-        Dim DS As New DataSources.ListDataSource(lstSect)
-        Me.DataSource = DS
+        Me.DataSource = New DataSources.ListDataSource(lstSect)
 
         Call SetMargins()
         Call SetControlsSize()

@@ -192,10 +192,9 @@ Public Class arPrelimsSectionHeading
 
         m_lstSubSects = objSection.ListOfClauseIDsToPrint
 
-        Dim objList As New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstSubSects)
 
 
-        Me.DataSource = objList
+        Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstSubSects)
 
         Me.Detail.KeepTogether = False
 

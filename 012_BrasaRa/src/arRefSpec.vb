@@ -44,8 +44,7 @@ Public Class arRefSpec
         m_printStyleSheet = sStyleSheet
         ' The data source only drives one Detail pass per section. Detail_Format reads the section
         ' itself from m_listSections by m_intCurrent.
-        Dim ds As New DataDynamics.ActiveReports.DataSources.ListDataSource(lstSect)
-        Me.DataSource = ds
+        Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(lstSect)
 
         Me.SetMargins()
         Me.SetControlsSize()

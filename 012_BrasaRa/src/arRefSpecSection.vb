@@ -108,8 +108,7 @@ Public Class arRefSpecSection
             Me.shpThumb.Visible = False
         End If
 
-        Dim ds As New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstSubSects)
-        Me.DataSource = ds
+        Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstSubSects)
     End Sub
 
     Private Sub SetMargins()

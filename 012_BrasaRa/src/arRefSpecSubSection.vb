@@ -70,8 +70,7 @@ Public Class arRefSpecSubSection
         m_lstClause = objSection.GetListClauseXML(strSubSectionTitle)
 
         ' Set TOP LEVEL LIST FOR SUBREPORT.
-        Dim ds As New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstClause)
-        Me.DataSource = ds
+        Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstClause)
 
         '' Turn KeepTogether off.
         Me.Detail.KeepTogether = False

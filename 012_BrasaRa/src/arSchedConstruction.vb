@@ -49,8 +49,7 @@ Public Class arSchedConstruction
         m_lstWI = objCons.WorkItems
 
         '' Send them to the data source.
-        Dim ds As New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstWI)
-        Me.DataSource = ds
+        Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstWI)
 
 
         '' ***

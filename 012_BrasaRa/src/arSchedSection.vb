@@ -87,8 +87,7 @@ Public Class arSchedSection
 
         ' This same list is indexed by Detail_Format, so each data row gets exactly one
         ' construction subreport.
-        Dim objDS As New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstConstructions)
-        Me.DataSource = objDS
+        Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstConstructions)
 
         ' Keeps the title on the same page as the first construction. With no constructions, the
         ' whole group is kept together instead.

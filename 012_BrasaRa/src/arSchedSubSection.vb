@@ -27,8 +27,7 @@ Public Class arSchedSubSection
 
         ' This same list is the data source and is indexed by Detail_Format, one heading per row.
         m_lstSection = lstHeadings
-        Dim objDS As New DataDynamics.ActiveReports.DataSources.ListDataSource(lstHeadings)
-        Me.DataSource = objDS
+        Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(lstHeadings)
 
         SetMargins()
         SetControlsSize()

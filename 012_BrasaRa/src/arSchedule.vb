@@ -146,8 +146,7 @@ Public Class arSchedule
         If Me.m_printStyleSheet.DisplayTOC Then
             ' Provisional TOC with placeholder page numbers. It reserves the TOC pages, which
             ' ReportEnd replaces.
-            Dim tocTmp As arTOC = New arTOC(m_listSectionPages, xslDoc, sStyleSheet, Nothing, 0, 0)
-            srTOC.Report = tocTmp
+            srTOC.Report = New arTOC(m_listSectionPages, xslDoc, sStyleSheet, Nothing, 0, 0)
             m_intTocEnd = Me.Document.Pages.Count
         Else
             Me.ghTOC.Visible = False
@@ -1132,8 +1131,7 @@ Public Class arSchedule
         If Me.m_printStyleSheet.CashColumnTotal > 0 Then
             ' The live dictionary is passed. Entries made after this point are still added to the
             ' same object.
-            Dim objSumColl As arSummaryCollections = New arSummaryCollections(Me.m_printStyleSheet, Me.m_listCashColumnSections)
-            srGeneralSummary.Report = objSumColl
+            srGeneralSummary.Report = New arSummaryCollections(Me.m_printStyleSheet, Me.m_listCashColumnSections)
             Me.gfSectionBasedGeneralSummary.Visible = True
         Else
             Me.srGeneralSummary.Visible = False

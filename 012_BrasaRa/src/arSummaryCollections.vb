@@ -58,9 +58,8 @@ Public Class arSummaryCollections
             m_lstPageNumbers.Add(CStr(intCt))
         Next
 
-        Dim l As New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstPageNumbers)
 
-        Me.DataSource = l
+        Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstPageNumbers)
 
 
         Me.Detail.NewPage = DataDynamics.ActiveReports.NewPage.Before

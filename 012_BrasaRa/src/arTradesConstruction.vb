@@ -59,9 +59,8 @@ Public Class arTradesConstruction
 
         ' Detail_Format walks m_lstWI with its own counter, so this source only sets how many
         ' detail rows are formatted.
-        Dim objReportList As New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstWI)
 
-        Me.DataSource = objReportList
+        Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstWI)
 
         Me.rtbConsTitle.Clear()
 

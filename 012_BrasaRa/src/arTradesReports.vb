@@ -94,8 +94,7 @@ Partial Public Class arTradesReport
         m_strTradeName = strTradeName
         m_listSections = lstSect '' Store reference.
         m_printStyleSheet = sStyleSheet
-        Dim dsData As ListDataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(lstSect)
-        Me.DataSource = dsData '' Now set the binding for the main report.
+        Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(lstSect) '' Now set the binding for the main report.
 
         ''Call functions to dynamically set up report. 
         SetMargins()
@@ -134,8 +133,7 @@ Partial Public Class arTradesReport
         If m_printStyleSheet.DisplayTOC Then
             ' Preview TOC built with placeholder page numbers so it takes up space. ReportEnd
             ' replaces its pages.
-            Dim rTOC As arTOC = New arTOC(m_listSectionPages, xslDoc, sStyleSheet, Nothing, 0, 0)
-            Me.srTOC.Report = rTOC
+            Me.srTOC.Report = New arTOC(m_listSectionPages, xslDoc, sStyleSheet, Nothing, 0, 0)
             m_intTocEnd = Me.Document.Pages.Count
         Else
             Me.ghTOC.Visible = False
@@ -1134,8 +1132,7 @@ Partial Public Class arTradesReport
     Private Sub gfSectionBasedGeneralSummary_Format(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles gfSectionBasedGeneralSummary.Format
         If m_printStyleSheet.CashColumnTotal > 0 Then
             ' The summary subreport gets the dictionary as it stands when this footer formats.
-            Dim repSectionTotals As arSummaryCollections = New arSummaryCollections(m_printStyleSheet, m_listCashColumnSections)
-            Me.srGeneralSummary.Report = repSectionTotals
+            Me.srGeneralSummary.Report = New arSummaryCollections(m_printStyleSheet, m_listCashColumnSections)
             Me.gfSectionBasedGeneralSummary.Visible = True
         Else
             Me.srGeneralSummary.Visible = False

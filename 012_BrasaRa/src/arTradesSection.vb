@@ -134,8 +134,7 @@ Public Class arTradesSection
         Next sec
 
 
-        Dim objDynaSource As New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstConstructions)
-        DataSource = objDynaSource
+        DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstConstructions)
 
         GroupHeader1.GroupKeepTogether = DataDynamics.ActiveReports.GroupKeepTogether.FirstDetail
         ' The test uses the unfiltered constructions, so a section whose constructions all lack

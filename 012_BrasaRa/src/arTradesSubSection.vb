@@ -38,8 +38,7 @@ Public Class arTradesSubSection
         m_lstSection = lstHeadings
 
         ' One Detail row is printed per heading, so an empty list prints no rows.
-        Dim objDynaSource As New DataDynamics.ActiveReports.DataSources.ListDataSource(lstHeadings)
-        DataSource = objDynaSource
+        DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(lstHeadings)
         ' Must run before SetControlsSize, which reads the margins set here.
         SetMargins()
         SetControlsSize()

@@ -225,9 +225,8 @@ Partial Public Class frmPrintOptions
             Me.m_printStyleSheet.SaveSelectedStyle(Me.m_selectedStyleElement.Name, Me.m_selectedStyleElement)
         End If
 
-        Dim bValidate As Boolean = Me.ValidateSettings
 
-        If bValidate = False Then
+        If Me.ValidateSettings = False Then
             Exit Sub
         End If
         If Me.radContentSections.Checked Then
@@ -278,9 +277,8 @@ Partial Public Class frmPrintOptions
             Me.m_printStyleSheet.SaveSelectedStyle(Me.m_selectedStyleElement.Name, Me.m_selectedStyleElement)
         End If
 
-        Dim bValidate As Boolean = Me.ValidateSettings
 
-        If bValidate = False Then
+        If Me.ValidateSettings = False Then
             Exit Sub
         End If
         If Me.radContentSections.Checked Then
@@ -327,8 +325,7 @@ Partial Public Class frmPrintOptions
         If Me.m_selectedStyleElement IsNot Nothing Then
             Me.m_printStyleSheet.SaveSelectedStyle(Me.m_selectedStyleElement.Name, Me.m_selectedStyleElement)
         End If
-        Dim bValidate As Boolean = Me.ValidateSettings
-        If bValidate = False Then
+        If Me.ValidateSettings = False Then
             Exit Sub
         End If
         RaiseEvent ApplySettings(Me.m_printStyleSheet)
@@ -344,8 +341,7 @@ Partial Public Class frmPrintOptions
             Me.m_printStyleSheet.SaveSelectedStyle(Me.m_selectedStyleElement.Name, Me.m_selectedStyleElement)
         End If
 
-        Dim bValidate As Boolean = Me.ValidateSettings
-        If bValidate = False Then
+        If Me.ValidateSettings = False Then
             Exit Sub
         End If
 
@@ -371,8 +367,7 @@ Partial Public Class frmPrintOptions
         If Me.m_selectedStyleElement IsNot Nothing Then
             Me.m_printStyleSheet.SaveSelectedStyle(Me.m_selectedStyleElement.Name, Me.m_selectedStyleElement)
         End If
-        Dim bValidate As Boolean = Me.ValidateSettings
-        If bValidate = False Then
+        If Me.ValidateSettings = False Then
             Exit Sub
         End If
         RaiseEvent ApplySettings(Me.m_printStyleSheet)
