@@ -42,7 +42,7 @@ Public Class arCustomTitlePage
     ''' This holds the cover text read once during construction. It is never Nothing, because a
     ''' failed read stores the placeholder message instead.
     ''' </summary>
-    Private m_bRTFString As String
+    Private m_strCoverSheetRTF As String
     Private m_objPrintOptions As clsPrintOptions
     Private m_strPageNumber As String
     Private m_strPageXofY As String
@@ -89,7 +89,7 @@ Public Class arCustomTitlePage
         ' layout checks which boxes are empty. SetMargins must also run first, because PrintWidth
         ' is worked out from the margins.
         Call SetHeaderFooterData()
-        Me.m_bRTFString = GetCoverSheetRTFString()
+        Me.m_strCoverSheetRTF = GetCoverSheetRTFString()
 
         SetMargins()
         SetControlsSize()
@@ -281,8 +281,8 @@ DO_LINES:
     End Function
 
     Private Sub Detail_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles Detail.Format
-        If Not m_bRTFString Is Nothing Then
-            RichTextBox1.RTF = m_bRTFString
+        If Not m_strCoverSheetRTF Is Nothing Then
+            RichTextBox1.RTF = m_strCoverSheetRTF
         End If
     End Sub
 
