@@ -134,8 +134,7 @@ Public Class arTradesSection
         Next sec
 
 
-        Dim objDynaSource As New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstConstructions)
-        DataSource = objDynaSource
+        DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstConstructions)
 
         GroupHeader1.GroupKeepTogether = DataDynamics.ActiveReports.GroupKeepTogether.FirstDetail
         ' The test uses the unfiltered constructions, so a section whose constructions all lack
@@ -173,7 +172,6 @@ Public Class arTradesSection
     ''' <remarks></remarks>
     Private Sub SetControlsSize()
         With Me.PageSettings
-            ' FORMER BUG FIX #81
             ' Calculate the width of the report and the subreports based only on the widths of the physical page of the printer, minus margins.
             ' Do not take into account report engine page adjustments.
             Me.PrintWidth = .PaperWidth - .Margins.Right - .Margins.Left
@@ -212,7 +210,7 @@ Public Class arTradesSection
             ' A new sub-report is made for each row, so no state carries from one construction to
             ' the next.
             Dim objSubRpt As New arTradesConstruction(m_xslDoc, m_printStyleSheet, sect, m_strTradeName)
-            srConstructions.Report = CType(objSubRpt, arTradesConstruction)
+            srConstructions.Report = objSubRpt
 
         End If
     End Sub
@@ -222,7 +220,7 @@ Public Class arTradesSection
         If gfSubHeadings.Visible Then
             ' Passes the whole sub-heading list, and the sub-report prints one row per heading.
             Dim objSubRpt As New arTradesSubSection(m_xslDoc, m_printStyleSheet, m_objSection.GetSubHeadings, m_strParentPath, m_strTradeName)
-            srSubHeadings.Report = CType(objSubRpt, arTradesSubSection)
+            srSubHeadings.Report = objSubRpt
 
         End If
     End Sub

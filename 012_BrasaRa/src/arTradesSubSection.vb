@@ -38,8 +38,7 @@ Public Class arTradesSubSection
         m_lstSection = lstHeadings
 
         ' One Detail row is printed per heading, so an empty list prints no rows.
-        Dim objDynaSource As New DataDynamics.ActiveReports.DataSources.ListDataSource(lstHeadings)
-        DataSource = objDynaSource
+        DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(lstHeadings)
         ' Must run before SetControlsSize, which reads the margins set here.
         SetMargins()
         SetControlsSize()
@@ -93,7 +92,6 @@ Public Class arTradesSubSection
     Private Sub SetControlsSize()
         With Me.PageSettings
 
-            ' FORMER BUG FIX #81
             ' Calculate the width of the report and the subreports based only on the widths of the physical page of the printer, minus margins.
             ' Do not take into account report engine page adjustments.
             Me.PrintWidth = .PaperWidth - .Margins.Right - .Margins.Left
@@ -132,7 +130,7 @@ Public Class arTradesSubSection
             ' child prints.
             objSubRpt.ReInitalise(sect)
 
-            srHeading.Report = CType(objSubRpt, arTradesSection)
+            srHeading.Report = objSubRpt
         End If
     End Sub
 End Class
