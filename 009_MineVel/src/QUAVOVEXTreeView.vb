@@ -100,7 +100,6 @@ Friend Class QUAVOVEXTreeView
 #End Region
 
 #Region " Tree Population Functions "
-    ' bug 25
     ' This routine populates the tree nodes from the XML formatted for
     ' TreeView Control.
 
@@ -173,7 +172,7 @@ Friend Class QUAVOVEXTreeView
                 End If
             Next
         Catch ex As Exception
-            ' bug 16: Phantom extra sections are no longer being created in Creditmanager
+            ' Phantom extra sections are no longer being created in Creditmanager
             ' therefore this code throws errors on start-up, we will do nothing
             ' this error check may no longer be necessary
         End Try
@@ -230,7 +229,7 @@ Friend Class QUAVOVEXTreeView
             Call AddNodeToTree(objChildElement, objNode)
         Next
 
-        ' bug 19: expand root nodes, and the first level of nodes of an QUAVOVEXCreate document
+        ' expand root nodes, and the first level of nodes of an QUAVOVEXCreate document
         If objParentNode Is Nothing Then
             ' The node is expanded only after its children have been added. Expanding raises
             ' AfterExpand, which swaps the icon.
@@ -247,7 +246,7 @@ Friend Class QUAVOVEXTreeView
     End Sub
 
     Private Sub QUAVOVEXTreeView_AfterCollapse(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles Me.AfterCollapse
-        ' bug 22: QUAVOVEXTreeView_AfterExpand image not changing for Scheduler and Costtracking
+        ' QUAVOVEXTreeView_AfterExpand image not changing for Scheduler and Costtracking
         '           analogous code for case statements solves the problem
         If e.Node.ImageIndex = 3 Then
             e.Node.ImageIndex = 1
@@ -274,7 +273,6 @@ Friend Class QUAVOVEXTreeView
 
 #Region " Guidance Functions "
 
-    ' bug 25
     ' returns the current selection guidance URL or the root guidance URL based on
     ' the optional flag
 
@@ -293,7 +291,7 @@ Friend Class QUAVOVEXTreeView
 
     End Function
 
-    ' bug 25 returns the manufacturer URL
+    ' returns the manufacturer URL
     Friend Function GetManufURL(Optional ByVal bForceRoot As Boolean = False) As String
 
         If m_objQUAVOVEXDoc Is Nothing Then Return ""
