@@ -263,11 +263,11 @@ Friend Class clsSpecDoc
                         d = Convert.ToDouble(objNode.GetAttribute("fractcomplete"))
                         'turn into int
                         If objNode.GetAttribute("signedoff") = "1" Then
-                            Return CType(Convert.ToInt32(ImageIndexes.Exclude), ImageIndexes) 'needs signed-off pie chart
+                            Return ImageIndexes.Exclude 'needs signed-off pie chart
                         Else
                             'gives us a range from 0 to 8, a not quite complete value stays below the full pie
                             f = CInt(d * 8)
-                            If f = 8 And d < 1 Then Return CType(Convert.ToInt32(ImageIndexes.MidPie7), ImageIndexes)
+                            If f = 8 And d < 1 Then Return ImageIndexes.MidPie7
 
                             Return CType(Convert.ToInt32(ImageIndexes.MidPie0) + f, ImageIndexes)
                         End If
@@ -285,11 +285,11 @@ Friend Class clsSpecDoc
                         d = Convert.ToDouble(objNode.GetAttribute("fractcomplete"))
                         'turn into int
                         If objNode.GetAttribute("signedoff") = "1" Then
-                            Return CType(Convert.ToInt32(ImageIndexes.SignedOffSmall), ImageIndexes)
+                            Return ImageIndexes.SignedOffSmall
                         Else
                             'gives us a range from 0 to 8, a not quite complete value stays below the full pie
                             f = CInt(d * 8)
-                            If f = 8 And d < 1 Then Return CType(Convert.ToInt32(ImageIndexes.SmPie7), ImageIndexes)
+                            If f = 8 And d < 1 Then Return ImageIndexes.SmPie7
 
                             Return CType(Convert.ToInt32(ImageIndexes.SmPie0) + f, ImageIndexes)
                         End If

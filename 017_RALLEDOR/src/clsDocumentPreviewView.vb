@@ -765,9 +765,9 @@ Public Class clsDocumentPreviewView
             If m_strWorksectionId <> "" Then
                 ' This gives, for example, "B10, page 3 of 12", or "Page 3 of 12" when no
                 ' worksection ID is set.
-                strPageText = String.Format("{0}, page {1} of {2}", m_strWorksectionId, CStr(m_objReportViewer.ReportViewer.CurrentPage.ToString), CStr(m_objReportViewer.Document.Pages.Count.ToString))
+                strPageText = String.Format("{0}, page {1} of {2}", m_strWorksectionId, m_objReportViewer.ReportViewer.CurrentPage.ToString, m_objReportViewer.Document.Pages.Count.ToString)
             Else
-                strPageText = String.Format("Page {0} of {1}", CStr(m_objReportViewer.ReportViewer.CurrentPage.ToString), CStr(m_objReportViewer.Document.Pages.Count.ToString))
+                strPageText = String.Format("Page {0} of {1}", m_objReportViewer.ReportViewer.CurrentPage.ToString, m_objReportViewer.Document.Pages.Count.ToString)
             End If
             m_objUcDocumentViewer.txtPageNum.Text = strPageText
         End If

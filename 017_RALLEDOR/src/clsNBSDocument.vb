@@ -496,7 +496,7 @@ Imports Desaware.StorageTools.dwStg
                 Return strBuffer
         End Select
 
-        svLength = CType(0, Object)
+        svLength = 0
 
         schedStm.VariantGet(0, svLength)
 

@@ -719,7 +719,7 @@ Partial Public Class ucDocumentViewer
 
     Private Sub pnlDocSummaryTitle_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pnlDocSummaryTitle.Paint
         ' A single dividing line is drawn down the panel's right edge.
-        e.Graphics.DrawLine(System.Drawing.Pens.Black, CInt(pnlDocSummaryTitle.Width - 1), CInt(0), CInt(pnlDocSummaryTitle.Width - 1), CInt(pnlDocSummaryTitle.Height))
+        e.Graphics.DrawLine(System.Drawing.Pens.Black, pnlDocSummaryTitle.Width - 1, 0, pnlDocSummaryTitle.Width - 1, pnlDocSummaryTitle.Height)
     End Sub
 
     Private Sub tsbOpenInApp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbOpenInScheduler.Click, tsbOpenInLandscape.Click, tsbOpenInEngineering.Click, tsbOpenInCA.Click, tsbOpenInBuilding.Click
