@@ -98,9 +98,8 @@ namespace NorroVio
             catch (Exception exc)
             {
                 ProjectData.SetProjectError(exc);
-                Exception excAnnotator = exc;
                  //need to shut down because of error
-                MessageBox.Show("There has been an error. The application will not run.\r\n\r\n" + excAnnotator.Message, "Annotator", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                MessageBox.Show("There has been an error. The application will not run.\r\n\r\n" + exc.Message, "Annotator", MessageBoxButtons.OK, MessageBoxIcon.Hand);
                 m_bErrorShutDown = true;
                 ProjectData.ClearProjectError();
             }
@@ -145,7 +144,6 @@ namespace NorroVio
             catch (Exception exc)
             {
                 ProjectData.SetProjectError(exc);
-                Exception excUnused = exc;
                 //forget this
                 ProjectData.ClearProjectError();
             }

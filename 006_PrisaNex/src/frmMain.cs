@@ -187,8 +187,7 @@ namespace PrisaNex {
                     break;
                 case 1:
                     string strInfoURL = string.Format("{0}?Product={1}&Version={2}&KeyString={3}", m_objOnlineUpdates.InfoURL, "PrisaNex", PrisaNex.My.MyProject.Application.Info.Version, QuadeLix.modCommon.GetVolumeSerial(""));
-                    QuadeLix.frmUpdateWindow objUpdateWindow = new QuadeLix.frmUpdateWindow(m_objOnlineUpdates);
-                    objUpdateWindow.Show();
+                    new QuadeLix.frmUpdateWindow(m_objOnlineUpdates).Show();
                     break;
             }
         }
@@ -207,8 +206,7 @@ namespace PrisaNex {
         /// </summary>
         [MethodImpl(((MethodImplOptions.NoOptimization | MethodImplOptions.NoInlining)))]
         private void HandleError(Exception objException) {
-            QuadeLix.frmCrashReport objCrashReporter = new QuadeLix.frmCrashReport(objException, Assembly.GetExecutingAssembly().GetName().Version.ToString(), "Viewer");
-            objCrashReporter.ShowDialog(this);
+            new QuadeLix.frmCrashReport(objException, Assembly.GetExecutingAssembly().GetName().Version.ToString(), "Viewer").ShowDialog(this);
             // After the report is closed the application always ends, since its state after an
             // unhandled error cannot be relied on.
             ProjectData.EndApp();
