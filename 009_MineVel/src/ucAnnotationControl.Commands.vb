@@ -299,9 +299,9 @@ Partial Public Class ucAnnotationControl
     ''' default backslash separator, "A" holding "B" gives "A", then "A\B". An empty collection
     ''' gives an empty list.
     ''' </summary>
-    Private Function PopulateList(ByVal tmp As TreeNodeCollection) As List(Of String)
+    Private Function PopulateList(ByVal colNodes As TreeNodeCollection) As List(Of String)
         Dim l As New List(Of String)
-        For Each t As TreeNode In tmp
+        For Each t As TreeNode In colNodes
             l.Add(t.FullPath)
             If t.Nodes.Count > 0 Then l.AddRange(PopulateList(t.Nodes))
         Next

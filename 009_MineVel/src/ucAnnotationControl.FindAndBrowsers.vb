@@ -434,10 +434,10 @@ Partial Public Class ucAnnotationControl
     ''' <summary>
     ''' Recursivley iterates through all child nodes and background color depending on if they are found in the list of results
     ''' </summary>
-    ''' <param name="tmp">The collection of nodes to process</param>
-    Private Sub HighlightList(ByVal tmp As TreeNodeCollection)
+    ''' <param name="colNodes">The collection of nodes to process</param>
+    Private Sub HighlightList(ByVal colNodes As TreeNodeCollection)
 
-        For Each n As TreeNode In tmp
+        For Each n As TreeNode In colNodes
 
             ' Highlights only when "all" is checked and there are results. Otherwise every node is
             ' reset to Color.Empty, so earlier highlights never linger.

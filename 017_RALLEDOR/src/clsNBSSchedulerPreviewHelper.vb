@@ -206,12 +206,12 @@ Friend Class clsQUAVOVEXSchedulerPreviewHelper
         'load the main xml document
         Dim strData As String
         strData = strBuffer.ToString
-        Dim str1 As String
+        Dim strXmlDeclaration As String
         ' Only this exact declaration text is removed. A declaration with encoding or standalone
         ' attributes stays in the data.
         If strData.Contains("<?xml version=""1.0""?>") Then
-            str1 = "<?xml version=""1.0""?>"
-            strData = strData.Replace(str1, "")
+            strXmlDeclaration = "<?xml version=""1.0""?>"
+            strData = strData.Replace(strXmlDeclaration, "")
         End If
         'Load the remaining data
         objLoadDoc.LoadXml(strData)                'Actual Data

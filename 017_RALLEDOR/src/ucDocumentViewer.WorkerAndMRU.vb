@@ -31,7 +31,7 @@ Partial Public Class ucDocumentViewer
     'that will load all of the Access tables into memory
 
     'delegate used to run worker cleanup
-    Private Delegate Sub m_objRunWorkCompleteDelegate(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
+    Private Delegate Sub RunWorkerCompletedDelegate(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
 
 #End Region
 
@@ -92,7 +92,7 @@ Partial Public Class ucDocumentViewer
         ' If that Invoke fails, the error is swallowed and the UI is not reset.
         If Me.InvokeRequired Then
             Try
-                Me.Invoke(New m_objRunWorkCompleteDelegate(AddressOf m_objWorker_RunWorkerCompleted), sender, e)
+                Me.Invoke(New RunWorkerCompletedDelegate(AddressOf m_objWorker_RunWorkerCompleted), sender, e)
             Catch ex As Exception
 
             End Try
