@@ -248,11 +248,11 @@ Friend Class QUAVOVEXTreeView
     Private Sub QUAVOVEXTreeView_AfterCollapse(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles Me.AfterCollapse
         ' QUAVOVEXTreeView_AfterExpand image not changing for Scheduler and Costtracking
         '           analogous code for case statements solves the problem
-        If e.Node.ImageIndex = 3 Then
-            e.Node.ImageIndex = 1
+        If e.Node.ImageIndex = ImageIndexes.SchedFolderOpen Then
+            e.Node.ImageIndex = ImageIndexes.SchedFolderClose
             e.Node.SelectedImageIndex = e.Node.ImageIndex
-        ElseIf e.Node.ImageIndex = 29 Then
-            e.Node.ImageIndex = 27
+        ElseIf e.Node.ImageIndex = ImageIndexes.SchedPrelimFolderOpen Then
+            e.Node.ImageIndex = ImageIndexes.SchedPrelimFolderClose
             e.Node.SelectedImageIndex = e.Node.ImageIndex
         End If
     End Sub
@@ -260,11 +260,11 @@ Friend Class QUAVOVEXTreeView
     Private Sub QUAVOVEXTreeView_AfterExpand(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles Me.AfterExpand
 
         ' change the icon (including the QUAVOVEXCreate images)
-        If e.Node.ImageIndex = 1 Then
-            e.Node.ImageIndex = 3
+        If e.Node.ImageIndex = ImageIndexes.SchedFolderClose Then
+            e.Node.ImageIndex = ImageIndexes.SchedFolderOpen
             e.Node.SelectedImageIndex = e.Node.ImageIndex
-        ElseIf e.Node.ImageIndex = 27 Then
-            e.Node.ImageIndex = 29
+        ElseIf e.Node.ImageIndex = ImageIndexes.SchedPrelimFolderClose Then
+            e.Node.ImageIndex = ImageIndexes.SchedPrelimFolderOpen
             e.Node.SelectedImageIndex = e.Node.ImageIndex
         End If
     End Sub
