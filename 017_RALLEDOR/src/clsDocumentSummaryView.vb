@@ -115,7 +115,7 @@ Option Explicit On
         ' The attribute must be exactly "1" for the title page to be shown.
         If xmlSummary.DocumentElement.GetAttribute("hasCoverSheet") = "1" Then
             tnTitle = m_objTreeView.Nodes.Add("Title Page")
-            tnTitle.ImageIndex = 29
+            tnTitle.ImageIndex = ImageIndexes.TitlePage
             tnTitle.SelectedImageIndex = tnTitle.ImageIndex
             ' An attribute that is present but empty still takes the custom-path branch.
             If xmlSummary.DocumentElement.HasAttribute("customCoverSheetPath") = False Then
@@ -148,7 +148,7 @@ Option Explicit On
             End If
             tnGroup = m_objTreeView.Nodes.Add(strGroupText)
             If xmlNode.GetAttribute("isScheduleGroup") = "1" Then
-                tnGroup.ImageIndex = 30
+                tnGroup.ImageIndex = ImageIndexes.EsQuavovexSchedOpenFolder
                 tnGroup.SelectedImageIndex = tnGroup.ImageIndex
                 tnGroup.Tag = New clsNodeTag(clsNodeTag.NodeTypes.SpecSchedGroup, , xmlNode)
             Else
@@ -167,7 +167,7 @@ Option Explicit On
                     'Excel Table
                     strWorksection = String.Format("{0}", xmlWorksection.GetAttribute("title"))
                     tnWorksection = tnGroup.Nodes.Add(strWorksection)
-                    tnWorksection.ImageIndex = 31
+                    tnWorksection.ImageIndex = ImageIndexes.EsQuavovexSchedFolder
                     tnWorksection.SelectedImageIndex = tnWorksection.ImageIndex
                     tnWorksection.Tag = New clsNodeTag(clsNodeTag.NodeTypes.SpecSched, DirectCast(tnGroup.Tag, clsNodeTag), xmlWorksection)
                 Else
@@ -179,7 +179,7 @@ Option Explicit On
                     tnWorksection.Tag = New clsNodeTag(clsNodeTag.NodeTypes.SpecWorksection, DirectCast(tnGroup.Tag, clsNodeTag), xmlWorksection, strWorksection)
                     'Add a dummy clause
                     Dim tnClause As System.Windows.Forms.TreeNode = tnWorksection.Nodes.Add("dummy")
-                    tnClause.ImageIndex = 4
+                    tnClause.ImageIndex = ImageIndexes.Blank
                     tnClause.SelectedImageIndex = tnClause.ImageIndex
                     tnClause.Tag = New clsNodeTag(clsNodeTag.NodeTypes.SpecClauseDummy, DirectCast(tnWorksection.Tag, clsNodeTag))
                 End If
@@ -330,10 +330,10 @@ Option Explicit On
         ' HasChildNodes also counts text children, so such a heading gets the expanded image even
         ' when it has no child elements.
         If objHeadingElement.HasChildNodes Then
-            tnHeading.ImageIndex = 3
+            tnHeading.ImageIndex = ImageIndexes.SchedFolderOpen
             tnHeading.SelectedImageIndex = tnHeading.ImageIndex
         Else
-            tnHeading.ImageIndex = 2
+            tnHeading.ImageIndex = ImageIndexes.SchedFolderNoChildren
             tnHeading.SelectedImageIndex = tnHeading.ImageIndex
         End If
         'Now add any sub-headings and/or constructions, sections of work, 
@@ -346,7 +346,7 @@ Option Explicit On
                     'Add the Sections of Work for the construction
                     Dim strConstnNode As String = String.Format("{0} {1}", objChildNode.GetAttribute("Number").Trim, objChildNode.GetAttribute("Title").Trim)
                     Dim tnConstn As System.Windows.Forms.TreeNode = tnHeading.Nodes.Add(strConstnNode)
-                    tnConstn.ImageIndex = 6
+                    tnConstn.ImageIndex = ImageIndexes.ConstructionSmall
                     tnConstn.SelectedImageIndex = tnConstn.ImageIndex
                     tnConstn.Tag = New clsNodeTag(clsNodeTag.NodeTypes.SchedConstruction, Nothing, objChildNode)
             End Select
@@ -367,7 +367,7 @@ Option Explicit On
             Dim tnContract As System.Windows.Forms.TreeNode = m_objTreeView.Nodes.Add(xmlSummary.DocumentElement.GetAttribute("contract"))
             ' Image 34 matches the expanded image set in AfterExpand, since ExpandAll opens this
             ' node.
-            tnContract.ImageIndex = 34
+            tnContract.ImageIndex = ImageIndexes.SchedPrelimFolderOpen
             tnContract.SelectedImageIndex = tnContract.ImageIndex
             tnContract.Tag = New clsNodeTag(clsNodeTag.NodeTypes.SchedPrelimContract, , xmlSummary.DocumentElement)
 
@@ -377,7 +377,7 @@ Option Explicit On
             For Each xmlElement In xmlSectionHeadings
                 Dim strSelcode As String = String.Format("{0} {1}", xmlElement.GetAttribute("key").Trim, xmlElement.GetAttribute("title").Trim)
                 Dim tnSection As System.Windows.Forms.TreeNode = tnContract.Nodes.Add(strSelcode)
-                tnSection.ImageIndex = 32
+                tnSection.ImageIndex = ImageIndexes.SchedPrelimFolderClose
                 tnSection.SelectedImageIndex = tnSection.ImageIndex
                 tnSection.Tag = New clsNodeTag(clsNodeTag.NodeTypes.SchedHeading, , xmlElement)
             Next
@@ -396,33 +396,33 @@ Option Explicit On
         m_strDocumentTitle = "Job Overview"
         Dim tnLink As System.Windows.Forms.TreeNode
         tnLink = m_objTreeView.Nodes.Add("Job Overview")
-        tnLink.ImageIndex = 5
+        tnLink.ImageIndex = ImageIndexes.CA_JobData
         tnLink.SelectedImageIndex = tnLink.ImageIndex
         tnLink.Tag = New clsNodeTag(clsNodeTag.NodeTypes.QUAVOVEXLink, Nothing, Nothing, "JobData")
 
         tnLink = m_objTreeView.Nodes.Add("Job Details")
-        tnLink.ImageIndex = 5
+        tnLink.ImageIndex = ImageIndexes.CA_JobData
         tnLink.SelectedImageIndex = tnLink.ImageIndex
         tnLink.Tag = New clsNodeTag(clsNodeTag.NodeTypes.QUAVOVEXLink, Nothing, Nothing, "JobDetails")
 
         tnLink = m_objTreeView.Nodes.Add("Team List")
-        tnLink.ImageIndex = 5
+        tnLink.ImageIndex = ImageIndexes.CA_JobData
         tnLink.SelectedImageIndex = tnLink.ImageIndex
         tnLink.Tag = New clsNodeTag(clsNodeTag.NodeTypes.QUAVOVEXLink, Nothing, Nothing, "TeamList")
 
         tnLink = m_objTreeView.Nodes.Add("Nominated Sub Contracts")
-        tnLink.ImageIndex = 5
+        tnLink.ImageIndex = ImageIndexes.CA_JobData
         tnLink.SelectedImageIndex = tnLink.ImageIndex
         tnLink.Tag = New clsNodeTag(clsNodeTag.NodeTypes.QUAVOVEXLink, Nothing, Nothing, "SubContracts")
 
         tnLink = m_objTreeView.Nodes.Add("Sectional Completion")
-        tnLink.ImageIndex = 5
+        tnLink.ImageIndex = ImageIndexes.CA_JobData
         tnLink.SelectedImageIndex = tnLink.ImageIndex
         tnLink.Tag = New clsNodeTag(clsNodeTag.NodeTypes.QUAVOVEXLink, Nothing, Nothing, "SecComp")
 
 
         tnLink = m_objTreeView.Nodes.Add("Forms")
-        tnLink.ImageIndex = 5
+        tnLink.ImageIndex = ImageIndexes.CA_JobData
         tnLink.SelectedImageIndex = tnLink.ImageIndex
         tnLink.Tag = New clsNodeTag(clsNodeTag.NodeTypes.QUAVOVEXLink, Nothing, Nothing, "Forms")
 
@@ -442,11 +442,11 @@ Option Explicit On
         Select Case m_objDocument.FileType
             Case clsQUAVOVEXDocument.FileTypes.SchedulerSchedule
                 'Change the image index to the 'heading' image
-                e.Node.ImageIndex = 1
+                e.Node.ImageIndex = ImageIndexes.SchedFolderClose
                 e.Node.SelectedImageIndex = e.Node.ImageIndex
                 Exit Sub
             Case clsQUAVOVEXDocument.FileTypes.SchedulerPrelims
-                e.Node.ImageIndex = 32
+                e.Node.ImageIndex = ImageIndexes.SchedPrelimFolderClose
                 e.Node.SelectedImageIndex = e.Node.ImageIndex
                 Exit Sub
         End Select
@@ -460,11 +460,11 @@ Option Explicit On
         Select Case m_objDocument.FileType
             Case clsQUAVOVEXDocument.FileTypes.SchedulerSchedule
                 'Change the image index to the 'heading' image
-                e.Node.ImageIndex = 3
+                e.Node.ImageIndex = ImageIndexes.SchedFolderOpen
                 e.Node.SelectedImageIndex = e.Node.ImageIndex
                 Exit Sub
             Case clsQUAVOVEXDocument.FileTypes.SchedulerPrelims
-                e.Node.ImageIndex = 34
+                e.Node.ImageIndex = ImageIndexes.SchedPrelimFolderOpen
                 e.Node.SelectedImageIndex = e.Node.ImageIndex
                 Exit Sub
         End Select
