@@ -303,18 +303,18 @@ Partial Public Class ucAnnotationControl
         Try
             ' Only IsMaximised is written. The last normal-state width, height and position stay
             ' stored for the next non-maximised start.
-            SetKeyValue(CONST_REG_SIZEKEY, "IsMaximised", 1, 1)
+            SetKeyValue(CONST_REG_SIZEKEY, "IsMaximised", 1, REG_SZ)
         Catch ex As Exception
 
         End Try
     End Sub
 
     Private Sub PersistWindowPosition(ByVal intWidth As Integer, ByVal intHeight As Integer, ByVal intLeft As Integer, ByVal intTop As Integer)
-        SetKeyValue(CONST_REG_SIZEKEY, "IsMaximised", 0, 1)
-        SetKeyValue(CONST_REG_SIZEKEY, "Width", intWidth, 1)
-        SetKeyValue(CONST_REG_SIZEKEY, "Height", intHeight, 1)
-        SetKeyValue(CONST_REG_SIZEKEY, "Left", intLeft, 1)
-        SetKeyValue(CONST_REG_SIZEKEY, "Top", intTop, 1)
+        SetKeyValue(CONST_REG_SIZEKEY, "IsMaximised", 0, REG_SZ)
+        SetKeyValue(CONST_REG_SIZEKEY, "Width", intWidth, REG_SZ)
+        SetKeyValue(CONST_REG_SIZEKEY, "Height", intHeight, REG_SZ)
+        SetKeyValue(CONST_REG_SIZEKEY, "Left", intLeft, REG_SZ)
+        SetKeyValue(CONST_REG_SIZEKEY, "Top", intTop, REG_SZ)
 
     End Sub
 
@@ -366,11 +366,11 @@ Partial Public Class ucAnnotationControl
                 ' A missing or non-integer value is reset to 0 in the registry, so later reads
                 ' parse cleanly, and 0 is used.
                 If Integer.TryParse(GetKeyValue("Sizes", "Left", False), intX) = False Then
-                    SetKeyValue("Sizes", "Left", 0, 1)
+                    SetKeyValue("Sizes", "Left", 0, REG_SZ)
                 End If
 
                 If Integer.TryParse(GetKeyValue("Sizes", "Top", False), intY) = False Then
-                    SetKeyValue("Sizes", "Top", 0, 1)
+                    SetKeyValue("Sizes", "Top", 0, REG_SZ)
                 End If
 
                 pt.X = intX
@@ -393,10 +393,10 @@ Partial Public Class ucAnnotationControl
                 ' A missing or unparsable value becomes 0. Either dimension at 0 makes the point
                 ' differ from (0,0) only if the other is non-zero.
                 If Integer.TryParse(GetKeyValue(CONST_REG_SIZEKEY, "Width", False), intWidth) = False Then
-                    SetKeyValue(CONST_REG_SIZEKEY, "Width", 0, 1)
+                    SetKeyValue(CONST_REG_SIZEKEY, "Width", 0, REG_SZ)
                 End If
                 If Integer.TryParse(GetKeyValue(CONST_REG_SIZEKEY, "Height", False), intHeight) = False Then
-                    SetKeyValue(CONST_REG_SIZEKEY, "Height", 0, 1)
+                    SetKeyValue(CONST_REG_SIZEKEY, "Height", 0, REG_SZ)
                 End If
 
                 pt.X = intWidth
@@ -416,7 +416,7 @@ Partial Public Class ucAnnotationControl
 
             Try
                 If Integer.TryParse(GetKeyValue(CONST_REG_SIZEKEY, "IsMaximised", False), intMax) = False Then
-                    SetKeyValue(CONST_REG_SIZEKEY, "IsMaximised", 0, 1)
+                    SetKeyValue(CONST_REG_SIZEKEY, "IsMaximised", 0, REG_SZ)
                 End If
 
                 ' Only the value 1 counts as maximised. Any other integer means normal.
@@ -508,7 +508,7 @@ Partial Public Class ucAnnotationControl
         If Integer.TryParse(strTotalMRU, sh) = False Then
             'Set the default MRU count to 5
             sh = 5
-            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", sh, 1)
+            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", sh, REG_SZ)
         End If
         modAnnot.AddItemToMRU(strFilePath, sh, CONST_REG_MRUKEY)
     End Sub
@@ -523,7 +523,7 @@ Partial Public Class ucAnnotationControl
         If Integer.TryParse(GetKeyValue(CONST_REG_MRUKEY, "MRUTotal", False), i) = False Then
             'Set the default MRU count to 5
             i = 5
-            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", i, 1)
+            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", i, REG_SZ)
         End If
         Return ReturnMRUCollection(i, CONST_REG_MRUKEY)
     End Function

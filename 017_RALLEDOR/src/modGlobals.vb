@@ -516,7 +516,7 @@ Module modGlobals
 
         'Loop through the collection of MRUs adding each one to the registry.
         For intLoop = 1 To alMRU.Count
-            Call SetKeyValue(strKeyName, intLoop.ToString, alMRU.Item(intLoop - 1), 1)
+            Call SetKeyValue(strKeyName, intLoop.ToString, alMRU.Item(intLoop - 1), REG_SZ)
         Next
 
     End Sub

@@ -325,7 +325,7 @@ Partial Public Class ucDocumentViewer
         ' so later reads find it.
         If Integer.TryParse(GetKeyValue(CONST_REG_MRUKEY, "MRUTotal", False), iMaxMRUEntries) = False Then
             iMaxMRUEntries = 5
-            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", iMaxMRUEntries, 1)
+            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", iMaxMRUEntries, REG_SZ)
         End If
 
         modGlobals.AddItemToMRU(strFilePath, iMaxMRUEntries, CONST_REG_MRUKEY)
@@ -343,7 +343,7 @@ Partial Public Class ucDocumentViewer
 
         If Integer.TryParse(GetKeyValue(CONST_REG_MRUKEY, "MRUTotal", False), iMaxMRUEntries) = False Then
             iMaxMRUEntries = 5
-            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", iMaxMRUEntries, 1)
+            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", iMaxMRUEntries, REG_SZ)
         End If
 
         objMRUList = ReturnMRUCollection(iMaxMRUEntries, CONST_REG_MRUKEY)
