@@ -237,13 +237,13 @@ Partial Public Class ucAnnotationControl
 
                 Select Case m_objOnlineUpdates.SoftwareUpdateAvailable
                     ' States -1 and 0 carry plain text, so InnerText is enough.
-                    Case -1 'Unknown (no connectin, firewall issue, problem on the pages)
+                    Case enUpdate.Unknown 'Unknown (no connectin, firewall issue, problem on the pages)
                         he.InnerText = m_strUpdateMessage
-                    Case 0 'No
+                    Case enUpdate.None 'No
                         he.InnerText = m_strUpdateMessage
                     ' State 1 carries an anchor tag, so it must go through InnerHtml. InnerText
                     ' would show the markup as literal text.
-                    Case 1 'Yes
+                    Case enUpdate.Available 'Yes
                         he.InnerHtml = m_strUpdateMessage
                 End Select
             End If
@@ -264,11 +264,11 @@ Partial Public Class ucAnnotationControl
         Dim strInfoURL As String = ""
 
         Select Case m_objOnlineUpdates.SoftwareUpdateAvailable
-            Case -1 'Unknown (no connectin, firewall issue, problem on the pages)
+            Case enUpdate.Unknown 'Unknown (no connectin, firewall issue, problem on the pages)
                 m_strUpdateMessage = "Update information not available"
-            Case 0 'No
+            Case enUpdate.None 'No
                 m_strUpdateMessage = "Your software is currently up to date"
-            Case 1 'Yes
+            Case enUpdate.Available 'Yes
                 strInfoURL = String.Format("{0}?Product={1}&Version={2}&KeyString={3}", m_objOnlineUpdates.InfoURL, "NorroVio", Reflection.Assembly.GetExecutingAssembly.GetName.Version, GetVolumeSerial(""))
                 m_strUpdateMessage = "An update is available"
                 m_strUpdateMessage = "<a href =" & strInfoURL & _

@@ -242,11 +242,11 @@ Partial Public Class ucDocumentViewer
 
                     Select Case iUpdate
 
-                        Case -1
+                        Case clsQUAVOVEXOnlineUpdates.enUpdate.Unknown
                             divUpdates.InnerText = "Update information not available"
-                        Case 0
+                        Case clsQUAVOVEXOnlineUpdates.enUpdate.None
                             divUpdates.InnerText = "Your software is currently up to date."
-                        Case 1
+                        Case clsQUAVOVEXOnlineUpdates.enUpdate.Available
 
                             Dim key As String = modGlobals.GetVolumeSerial("")
 
