@@ -238,9 +238,7 @@ Partial Public Class ucDocumentViewer
 
                 If Not divUpdates Is Nothing AndAlso Not divUpdates.DomElement Is Nothing Then
 
-                    Dim iUpdate As Integer = m_objOnlineUpdates.SoftwareUpdateAvailable
-
-                    Select Case iUpdate
+                    Select Case m_objOnlineUpdates.SoftwareUpdateAvailable
 
                         Case clsQUAVOVEXOnlineUpdates.enUpdate.Unknown
                             divUpdates.InnerText = "Update information not available"
