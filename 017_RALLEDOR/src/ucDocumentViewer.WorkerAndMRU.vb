@@ -31,7 +31,7 @@ Partial Public Class ucDocumentViewer
     'that will load all of the Access tables into memory
 
     'delegate used to run worker cleanup
-    Private Delegate Sub m_objRunWorkCompleteDelegate(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
+    Private Delegate Sub RunWorkerCompletedDelegate(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
 
 #End Region
 
@@ -92,7 +92,7 @@ Partial Public Class ucDocumentViewer
         ' If that Invoke fails, the error is swallowed and the UI is not reset.
         If Me.InvokeRequired Then
             Try
-                Me.Invoke(New m_objRunWorkCompleteDelegate(AddressOf m_objWorker_RunWorkerCompleted), sender, e)
+                Me.Invoke(New RunWorkerCompletedDelegate(AddressOf m_objWorker_RunWorkerCompleted), sender, e)
             Catch ex As Exception
 
             End Try
@@ -238,15 +238,13 @@ Partial Public Class ucDocumentViewer
 
                 If Not divUpdates Is Nothing AndAlso Not divUpdates.DomElement Is Nothing Then
 
-                    Dim iUpdate As Integer = m_objOnlineUpdates.SoftwareUpdateAvailable
+                    Select Case m_objOnlineUpdates.SoftwareUpdateAvailable
 
-                    Select Case iUpdate
-
-                        Case -1
+                        Case clsQUAVOVEXOnlineUpdates.enUpdate.Unknown
                             divUpdates.InnerText = "Update information not available"
-                        Case 0
+                        Case clsQUAVOVEXOnlineUpdates.enUpdate.None
                             divUpdates.InnerText = "Your software is currently up to date."
-                        Case 1
+                        Case clsQUAVOVEXOnlineUpdates.enUpdate.Available
 
                             Dim key As String = modGlobals.GetVolumeSerial("")
 
@@ -325,7 +323,7 @@ Partial Public Class ucDocumentViewer
         ' so later reads find it.
         If Integer.TryParse(GetKeyValue(CONST_REG_MRUKEY, "MRUTotal", False), iMaxMRUEntries) = False Then
             iMaxMRUEntries = 5
-            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", iMaxMRUEntries, 1)
+            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", iMaxMRUEntries, REG_SZ)
         End If
 
         modGlobals.AddItemToMRU(strFilePath, iMaxMRUEntries, CONST_REG_MRUKEY)
@@ -343,7 +341,7 @@ Partial Public Class ucDocumentViewer
 
         If Integer.TryParse(GetKeyValue(CONST_REG_MRUKEY, "MRUTotal", False), iMaxMRUEntries) = False Then
             iMaxMRUEntries = 5
-            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", iMaxMRUEntries, 1)
+            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", iMaxMRUEntries, REG_SZ)
         End If
 
         objMRUList = ReturnMRUCollection(iMaxMRUEntries, CONST_REG_MRUKEY)
