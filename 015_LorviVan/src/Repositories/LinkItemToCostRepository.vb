@@ -12,21 +12,21 @@ Public MustInherit Class LinkItemToCostRepository
 
     Public Shared Sub AddLinkItemToCostForSpace(ByVal strConnectionUrl As String, ByVal objSpaceID As Guid, ByVal objCostID As Guid, ByVal objLinkItemToCost As LinkItemToCost)
         Try
-            Using authors = GetObjectContext(strConnectionUrl)
+            Using objContext = GetObjectContext(strConnectionUrl)
 
                 ' First throws when no space or cost has the given ID. That failure is logged and
                 ' rethrown as LorviVanException, and nothing is saved.
-                Dim sp As Space = authors.Spaces.Where("it.SpaceID = @id", New ObjectParameter("id", objSpaceID)).First()
-                Dim cost As Cost = authors.Costs.Where("it.CostID = @id", New ObjectParameter("id", objCostID)).First()
+                Dim objSpace As Space = objContext.Spaces.Where("it.SpaceID = @id", New ObjectParameter("id", objSpaceID)).First()
+                Dim cost As Cost = objContext.Costs.Where("it.CostID = @id", New ObjectParameter("id", objCostID)).First()
                 ' The cost comes from this same context, so the link points at a tracked row.
                 ' Adding the link to the space's collection stages it as a new row.
                 objLinkItemToCost.Cost = cost
-                sp.LinkItemToCosts.Add(objLinkItemToCost)
+                objSpace.LinkItemToCosts.Add(objLinkItemToCost)
 
                 ' The write lock is taken only after the lookups and staged changes. The reads
                 ' therefore run outside it.
                 GetWriteLock(strConnectionUrl)
-                authors.SaveChanges()
+                objContext.SaveChanges()
                 CloseLockFile()
             End Using
         Catch ex As Exception
@@ -38,16 +38,16 @@ Public MustInherit Class LinkItemToCostRepository
 
     Public Shared Sub AddLinkItemToCostForEntity(ByVal strConnectionUrl As String, ByVal objEntityID As Guid, ByVal objCostID As Guid, ByVal objLinkItemToCost As LinkItemToCost)
         Try
-            Using authors = GetObjectContext(strConnectionUrl)
+            Using objContext = GetObjectContext(strConnectionUrl)
 
                 ' First throws when no entity or cost has the given ID, so nothing is saved.
-                Dim en As Entity = authors.Entities.Where("it.EntityID = @id", New ObjectParameter("id", objEntityID)).First()
-                Dim cost As Cost = authors.Costs.Where("it.CostID = @id", New ObjectParameter("id", objCostID)).First()
+                Dim objEntity As Entity = objContext.Entities.Where("it.EntityID = @id", New ObjectParameter("id", objEntityID)).First()
+                Dim cost As Cost = objContext.Costs.Where("it.CostID = @id", New ObjectParameter("id", objCostID)).First()
                 objLinkItemToCost.Cost = cost
-                en.LinkItemToCosts.Add(objLinkItemToCost)
+                objEntity.LinkItemToCosts.Add(objLinkItemToCost)
 
                 GetWriteLock(strConnectionUrl)
-                authors.SaveChanges()
+                objContext.SaveChanges()
                 CloseLockFile()
             End Using
         Catch ex As Exception
@@ -58,16 +58,16 @@ Public MustInherit Class LinkItemToCostRepository
 
     Public Shared Sub RemoveLinkItemToCost(ByVal strConnectionUrl As String, ByVal objLinkItemToCost As LinkItemToCost)
         Try
-            Using authors = GetObjectContext(strConnectionUrl)
+            Using objContext = GetObjectContext(strConnectionUrl)
                 ' Both key parts must match. A missing link makes First throw, so removing an
                 ' absent link is an error.
-                Dim link As LinkItemToCost = authors.LinkItemToCosts.Where("it.LinkItemToCostID = @linkItemToCostID AND it.CostID = @costID", New ObjectParameter("linkItemToCostID", objLinkItemToCost.LinkItemToCostID),
+                Dim link As LinkItemToCost = objContext.LinkItemToCosts.Where("it.LinkItemToCostID = @linkItemToCostID AND it.CostID = @costID", New ObjectParameter("linkItemToCostID", objLinkItemToCost.LinkItemToCostID),
                                    New ObjectParameter("CostID", objLinkItemToCost.CostID)).First()
 
 
-                authors.DeleteObject(link)
+                objContext.DeleteObject(link)
                 GetWriteLock(strConnectionUrl)
-                authors.SaveChanges()
+                objContext.SaveChanges()
                 CloseLockFile()
             End Using
         Catch ex As Exception
@@ -78,15 +78,15 @@ Public MustInherit Class LinkItemToCostRepository
 
     Public Shared Sub UpdateLinkItemToCost(ByVal strConnectionUrl As String, ByVal objLinkItemToCost As LinkItemToCost)
         Try
-            Using authors = GetObjectContext(strConnectionUrl)
+            Using objContext = GetObjectContext(strConnectionUrl)
                 ' Loading the stored link first attaches it. ApplyCurrentValues needs a tracked
                 ' entity with the same key, and copies the passed object's scalar values onto it.
-                Dim link As LinkItemToCost = authors.LinkItemToCosts.Where("it.LinkItemToCostID = @linkItemToCostID AND it.CostID = @costID", New ObjectParameter("linkItemToCostID", objLinkItemToCost.LinkItemToCostID),
+                Dim link As LinkItemToCost = objContext.LinkItemToCosts.Where("it.LinkItemToCostID = @linkItemToCostID AND it.CostID = @costID", New ObjectParameter("linkItemToCostID", objLinkItemToCost.LinkItemToCostID),
                                    New ObjectParameter("CostID", objLinkItemToCost.CostID)).First()
 
-                authors.ApplyCurrentValues("LinkItemToCosts", objLinkItemToCost)
+                objContext.ApplyCurrentValues("LinkItemToCosts", objLinkItemToCost)
                 GetWriteLock(strConnectionUrl)
-                authors.SaveChanges()
+                objContext.SaveChanges()
                 CloseLockFile()
             End Using
         Catch ex As Exception
@@ -101,8 +101,8 @@ Public MustInherit Class LinkItemToCostRepository
     Public Shared Function GetLinkItemToCostByID(ByVal strConnectionUrl As String, ByVal objLinkItemToCostID As Guid, ByVal objCostID As Guid) As LinkItemToCost
         Try
             Dim linkitem As LinkItemToCost
-            Using authors = GetObjectContext(strConnectionUrl)
-                linkitem = authors.LinkItemToCosts.Where("it.LinkItemToCostID = @linkItemToCostID AND it.CostID = @costID", New ObjectParameter("linkItemToCostID", objLinkItemToCostID),
+            Using objContext = GetObjectContext(strConnectionUrl)
+                linkitem = objContext.LinkItemToCosts.Where("it.LinkItemToCostID = @linkItemToCostID AND it.CostID = @costID", New ObjectParameter("linkItemToCostID", objLinkItemToCostID),
                                    New ObjectParameter("costID", objCostID)).First()
             End Using
             Return linkitem

@@ -20,16 +20,16 @@ Public MustInherit Class LinkKeywordToEntityRepository
     Public Shared Sub RemoveLinkKeywordToEntity(ByVal strConnectionUrl As String, ByVal objParentKeywordID As Guid, ByVal objChildEntityID As Guid, ByRef objChildEntities() As Guid)
         Try
 
-            Using authors = GetObjectContext(strConnectionUrl)
+            Using objContext = GetObjectContext(strConnectionUrl)
                 ' FirstOrDefault makes a missing link no error. The method still fills
                 ' objChildEntities and then saves nothing.
-                Dim link As LinkKeywordToEntity = authors.LinkKeywordToEntities.Where("it.ParentKeywordID = @keywordID AND it.ChildEntityID = @entityID", New ObjectParameter("keywordID", objParentKeywordID),
+                Dim link As LinkKeywordToEntity = objContext.LinkKeywordToEntities.Where("it.ParentKeywordID = @keywordID AND it.ChildEntityID = @entityID", New ObjectParameter("keywordID", objParentKeywordID),
                                    New ObjectParameter("entityID", objChildEntityID)).FirstOrDefault()
 
                 Dim entsDetail As New Dictionary(Of Guid, Entity)
                 Dim entsNamedHierarchical As New Dictionary(Of Guid, Entity)
                 Dim entsIgnored As New SortedList(Of String, Entity)(New StringComparer)
-                EntityRepository.SpiderEntity(authors, objChildEntityID, entsIgnored, entsDetail, entsNamedHierarchical, 0, "", 0, True)
+                EntityRepository.SpiderEntity(objContext, objChildEntityID, entsIgnored, entsDetail, entsNamedHierarchical, 0, "", 0, True)
                 ' objChildEntities receives every ID gathered into entsDetail while walking from
                 ' the child entity. This happens whether or not the link exists.
                 objChildEntities = entsDetail.Keys.ToArray()
@@ -37,9 +37,9 @@ Public MustInherit Class LinkKeywordToEntityRepository
                 If link IsNot Nothing Then
 
 
-                    authors.DeleteObject(link)
+                    objContext.DeleteObject(link)
                     GetWriteLock(strConnectionUrl)
-                    authors.SaveChanges()
+                    objContext.SaveChanges()
                     CloseLockFile()
                 End If
             End Using
@@ -54,20 +54,20 @@ Public MustInherit Class LinkKeywordToEntityRepository
     ''' </summary>
     Public Shared Sub RemoveRangeOfLinkKeywordToEntity(ByVal strConnectionUrl As String, ByRef objLinks As KeyValuePair(Of Guid, Guid)())
         Try
-            Using authors = GetObjectContext(strConnectionUrl)
+            Using objContext = GetObjectContext(strConnectionUrl)
                 ' Deletes are only staged here, and the single SaveChanges below writes them
                 ' together. If any pair has no link, First throws before saving, so none are
                 ' removed.
                 For Each link As KeyValuePair(Of Guid, Guid) In objLinks
-                    Dim io As LinkKeywordToEntity = authors.LinkKeywordToEntities.Where("it.ParentKeywordID = @keywordID AND it.ChildEntityID = @entityID", New ObjectParameter("keywordID", link.Key),
+                    Dim objLink As LinkKeywordToEntity = objContext.LinkKeywordToEntities.Where("it.ParentKeywordID = @keywordID AND it.ChildEntityID = @entityID", New ObjectParameter("keywordID", link.Key),
                                        New ObjectParameter("entityID", link.Value)).First()
 
-                    authors.DeleteObject(io)
+                    objContext.DeleteObject(objLink)
                 Next
 
                 ' An empty array still takes the lock and calls SaveChanges with nothing to write.
                 GetWriteLock(strConnectionUrl)
-                authors.SaveChanges()
+                objContext.SaveChanges()
                 CloseLockFile()
             End Using
         Catch ex As Exception
@@ -78,15 +78,15 @@ Public MustInherit Class LinkKeywordToEntityRepository
 
     Public Shared Sub UpdateLinkKeywordToEntity(ByVal strConnectionUrl As String, ByVal objLinkKeywordToEntity As LinkKeywordToEntity)
         Try
-            Using authors = GetObjectContext(strConnectionUrl)
+            Using objContext = GetObjectContext(strConnectionUrl)
                 ' The lookup uses the keys of the passed link and attaches the stored row for
                 ' ApplyCurrentValues to update. Only non-key values can change this way.
-                Dim link As LinkKeywordToEntity = authors.LinkKeywordToEntities.Where("it.ParentKeywordID = @keywordID AND it.ChildEntityID = @entityID", New ObjectParameter("keywordID", objLinkKeywordToEntity.ParentKeywordID),
+                Dim link As LinkKeywordToEntity = objContext.LinkKeywordToEntities.Where("it.ParentKeywordID = @keywordID AND it.ChildEntityID = @entityID", New ObjectParameter("keywordID", objLinkKeywordToEntity.ParentKeywordID),
                                    New ObjectParameter("entityID", objLinkKeywordToEntity.ChildEntityID)).First()
 
-                authors.ApplyCurrentValues("LinkKeywordToEntities", objLinkKeywordToEntity)
+                objContext.ApplyCurrentValues("LinkKeywordToEntities", objLinkKeywordToEntity)
                 GetWriteLock(strConnectionUrl)
-                authors.SaveChanges()
+                objContext.SaveChanges()
                 CloseLockFile()
             End Using
         Catch ex As Exception
@@ -98,8 +98,8 @@ Public MustInherit Class LinkKeywordToEntityRepository
     Public Shared Function GetLinkKeywordToEntityByID(ByVal strConnectionUrl As String, ByVal objParentKeywordID As Guid, ByVal objChildEntityID As Guid) As LinkKeywordToEntity
         Try
             Dim entity As LinkKeywordToEntity
-            Using authors = GetObjectContext(strConnectionUrl)
-                entity = authors.LinkKeywordToEntities.Where("it.ParentKeywordID = @keywordID AND it.ChildEntityID = @entityID", New ObjectParameter("keywordID", objParentKeywordID),
+            Using objContext = GetObjectContext(strConnectionUrl)
+                entity = objContext.LinkKeywordToEntities.Where("it.ParentKeywordID = @keywordID AND it.ChildEntityID = @entityID", New ObjectParameter("keywordID", objParentKeywordID),
                                    New ObjectParameter("entityID", objChildEntityID)).First()
             End Using
             Return entity
@@ -118,18 +118,18 @@ Public MustInherit Class LinkKeywordToEntityRepository
         Try
             Dim keywordLinks As List(Of LinkKeywordToEntity)
             Dim keywordID = objChildKeywordID
-            Using authors = GetObjectContext(strConnectionUrl)
+            Using objContext = GetObjectContext(strConnectionUrl)
 
                 ' NoTracking leaves the returned links and loaded items unattached. Changes made
                 ' to them are not saved through this context.
-                authors.LinkKeywordToEntities.MergeOption = MergeOption.NoTracking
-                authors.ClassificationItems.MergeOption = MergeOption.NoTracking
-                authors.Classifications.MergeOption = MergeOption.NoTracking
+                objContext.LinkKeywordToEntities.MergeOption = MergeOption.NoTracking
+                objContext.ClassificationItems.MergeOption = MergeOption.NoTracking
+                objContext.Classifications.MergeOption = MergeOption.NoTracking
 
                 ' The Include paths load Keyword, Entity and the entity's
                 ' PrimaryClassificationItem in the same query. They stay filled after the context
                 ' is disposed.
-                Dim query As ObjectQuery(Of LinkKeywordToEntity) = authors.LinkKeywordToEntities.Include("Keyword").Include("Entity").Include("Entity.PrimaryClassificationItem")
+                Dim query As ObjectQuery(Of LinkKeywordToEntity) = objContext.LinkKeywordToEntities.Include("Keyword").Include("Entity").Include("Entity.PrimaryClassificationItem")
                 keywordLinks = query.Where(Function(sel As LinkKeywordToEntity) sel.ParentKeywordID = keywordID).OrderBy(Function(sel) sel.SortOrder).ToList
 
             End Using
@@ -145,10 +145,10 @@ Public MustInherit Class LinkKeywordToEntityRepository
     Public Shared Function GetKeywordLinksForEntityID(ByVal strConnectionUrl As String, ByVal objEntityID As Guid) As List(Of LinkKeywordToEntity)
         Try
             Dim keywordLinks As List(Of LinkKeywordToEntity)
-            Using authors = GetObjectContext(strConnectionUrl)
+            Using objContext = GetObjectContext(strConnectionUrl)
                 ' Excluded links are returned too, unlike in CountKeywordLinksForEntityID. With
                 ' three links, one of them Excluded, this list holds 3 while the count is 2.
-                keywordLinks = authors.LinkKeywordToEntities.Where("it.ChildEntityID = @id", New ObjectParameter("id", objEntityID)).Include("Keyword").Include("Entity").Execute(MergeOption.NoTracking).ToList
+                keywordLinks = objContext.LinkKeywordToEntities.Where("it.ChildEntityID = @id", New ObjectParameter("id", objEntityID)).Include("Keyword").Include("Entity").Execute(MergeOption.NoTracking).ToList
             End Using
             Return keywordLinks
 
@@ -161,10 +161,10 @@ Public MustInherit Class LinkKeywordToEntityRepository
     Public Shared Function CountKeywordLinksForEntityID(ByVal strConnectionUrl As String, ByVal objEntityID As Guid) As Integer
         Try
             Dim KeywordLinksCount As Integer
-            Using authors = GetObjectContext(strConnectionUrl)
+            Using objContext = GetObjectContext(strConnectionUrl)
                 ' Counts only links whose Excluded is False. The count runs in the database, so no
                 ' rows are loaded.
-                KeywordLinksCount = authors.LinkKeywordToEntities.Where("it.ChildEntityID = @id and it.Excluded = @bExcluded", New ObjectParameter("id", objEntityID), New ObjectParameter("bExcluded", False)).Count
+                KeywordLinksCount = objContext.LinkKeywordToEntities.Where("it.ChildEntityID = @id and it.Excluded = @bExcluded", New ObjectParameter("id", objEntityID), New ObjectParameter("bExcluded", False)).Count
             End Using
             Return KeywordLinksCount
 
