@@ -97,12 +97,12 @@ Public MustInherit Class LinkKeywordToEntityRepository
 
     Public Shared Function GetLinkKeywordToEntityByID(ByVal strConnectionUrl As String, ByVal objParentKeywordID As Guid, ByVal objChildEntityID As Guid) As LinkKeywordToEntity
         Try
-            Dim entity As LinkKeywordToEntity
+            Dim link As LinkKeywordToEntity
             Using objContext = GetObjectContext(strConnectionUrl)
-                entity = objContext.LinkKeywordToEntities.Where("it.ParentKeywordID = @keywordID AND it.ChildEntityID = @entityID", New ObjectParameter("keywordID", objParentKeywordID),
+                link = objContext.LinkKeywordToEntities.Where("it.ParentKeywordID = @keywordID AND it.ChildEntityID = @entityID", New ObjectParameter("keywordID", objParentKeywordID),
                                    New ObjectParameter("entityID", objChildEntityID)).First()
             End Using
-            Return entity
+            Return link
 
         Catch ex As Exception
             Call Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -111,13 +111,12 @@ Public MustInherit Class LinkKeywordToEntityRepository
     End Function
 
     ''' <summary>
-    ''' Filters on ParentKeywordID even though the parameter is named objChildKeywordID. Results are
-    ''' ordered by SortOrder.
+    ''' Filters on ParentKeywordID. Results are ordered by SortOrder.
     ''' </summary>
-    Public Shared Function GetKeywordLinksForKeywordID(ByVal strConnectionUrl As String, ByVal objChildKeywordID As Guid) As List(Of LinkKeywordToEntity)
+    Public Shared Function GetKeywordLinksForKeywordID(ByVal strConnectionUrl As String, ByVal objParentKeywordID As Guid) As List(Of LinkKeywordToEntity)
         Try
             Dim keywordLinks As List(Of LinkKeywordToEntity)
-            Dim keywordID = objChildKeywordID
+            Dim keywordID = objParentKeywordID
             Using objContext = GetObjectContext(strConnectionUrl)
 
                 ' NoTracking leaves the returned links and loaded items unattached. Changes made
