@@ -1079,7 +1079,7 @@ Namespace Repositories
 
                 ' get entity tree maps
                 Dim objAllEntities As New Dictionary(Of Guid, Entity)
-                Dim objSpidery As New SortedList(Of String, Entity)(New StringComparer())
+                Dim objSpideredEntities As New SortedList(Of String, Entity)(New StringComparer())
                 ' The prefetch set is empty, so every entity is read from the context during the
                 ' walk.
                 Dim objAllPreFetched As New Dictionary(Of Guid, Entity) 'pass empty list in next
@@ -1088,10 +1088,10 @@ Namespace Repositories
                 intApproxNumEntities = objAllPreFetched.Count
 
                 'spider entity
-                EntityRepository.SpiderEntity(objContext, objEntityID, objSpidery, objAllEntities, objAllPreFetched, 0, "", 0, bSpiderChildren)
+                EntityRepository.SpiderEntity(objContext, objEntityID, objSpideredEntities, objAllEntities, objAllPreFetched, 0, "", 0, bSpiderChildren)
 
                 'return entirely sorted entity tree
-                objSortedEntities = objSpidery
+                objSortedEntities = objSpideredEntities
                 ' The starting entity is always recorded at depth 0, so this lookup finds it.
                 Return objAllEntities(objEntityID)
 
@@ -1736,12 +1736,12 @@ Namespace Repositories
         Public Shared Function GetSortKeyForEntity(ByVal objContext As emSpecification, ByVal objParentSystem As Guid, ByVal objEntity As Guid) As String
             ' The pair keeps its default Nothing key unless the search fills it in, and then
             ' String.Empty is returned.
-            Dim lookingfor As New KeyValuePair(Of String, Entity)
-            Dim allprefetches As New Dictionary(Of Guid, Entity)
+            Dim objFound As New KeyValuePair(Of String, Entity)
+            Dim objVisited As New Dictionary(Of Guid, Entity)
 
-            SpiderForEntitySortKey(objContext, objParentSystem, objEntity, lookingfor, allprefetches, "", 1)
-            If lookingfor.Key IsNot Nothing Then
-                Return lookingfor.Key
+            SpiderForEntitySortKey(objContext, objParentSystem, objEntity, objFound, objVisited, "", 1)
+            If objFound.Key IsNot Nothing Then
+                Return objFound.Key
             End If
             Return String.Empty
         End Function
@@ -1860,11 +1860,11 @@ Namespace Repositories
                         .PrimaryClassificationItem = objOldEntity.PrimaryClassificationItem
                         .ClassificationItems.Add(.PrimaryClassificationItem)
                     Else
-                        Dim objOldParenItem As ClassificationItem
+                        Dim objOldParentItem As ClassificationItem
                         Dim objNewChildClassificationItem As ClassificationItem
                         'find the duplicates parent
                         If objOldEntity.PrimaryClassificationItem.ParentClassificationItemReference.IsLoaded = False Then objOldEntity.PrimaryClassificationItem.ParentClassificationItemReference.Load()
-                        objOldParenItem = objOldEntity.PrimaryClassificationItem.ParentClassificationItem
+                        objOldParentItem = objOldEntity.PrimaryClassificationItem.ParentClassificationItem
 
                         'Create a new child classification item, and add to DB
                         objNewChildClassificationItem = ClassificationItem.CreateClassificationItem(Guid.NewGuid)
@@ -1877,10 +1877,10 @@ Namespace Repositories
                             ' For example, parent F10 and clause 120 give F10_120, which is used
                             ' as both Notation and GuidanceID. The checkout fields are copied from
                             ' the original item.
-                            Dim strNotation = (objOldParenItem.Notation & "_" & strNewClauseNumber)
+                            Dim strNotation = (objOldParentItem.Notation & "_" & strNewClauseNumber)
                             .GuidanceID = strNotation
                             .Notation = strNotation
-                            .ParentClassificationItem = objOldParenItem
+                            .ParentClassificationItem = objOldParentItem
                         End With
 
                         'link system the new entity to CI & save

@@ -151,7 +151,7 @@ Namespace Repositories
                     For Each objKeyword In objKeywords
 
                         Dim objEntity As Entity = Nothing
-                        Dim objKeyWord2 As Keyword = Nothing
+                        Dim objAttachedParentKeyword As Keyword = Nothing
 
                         ' Get parent Entity and attach to empty Keyword
                         If objKeyword.Entity IsNot Nothing Then
@@ -181,11 +181,11 @@ Namespace Repositories
                             ' only added earlier in this same array is not found by this query and
                             ' First throws. Only the last fetched parent keyword is reused.
                             If objParentKeyword IsNot Nothing AndAlso objKeyword.ParentKeyword.KeywordID = objParentKeyword.KeywordID Then
-                                objKeyWord2 = objParentKeyword
+                                objAttachedParentKeyword = objParentKeyword
                             Else
-                                objKeyWord2 = objContext.Keywords.Where("it.KeywordID = @id", New ObjectParameter("id", objKeyword.ParentKeyword.KeywordID)).First()
+                                objAttachedParentKeyword = objContext.Keywords.Where("it.KeywordID = @id", New ObjectParameter("id", objKeyword.ParentKeyword.KeywordID)).First()
 
-                                objParentKeyword = objKeyWord2
+                                objParentKeyword = objAttachedParentKeyword
                             End If
 
                             ' Parent Keyword is attached to this instance of the DC
@@ -201,7 +201,7 @@ Namespace Repositories
                         ' Re-attach the parent Entity to the child Keyword in DC
                         objKeyword.Entity = objEntity
 
-                        objKeyword.ParentKeyword = objKeyWord2
+                        objKeyword.ParentKeyword = objAttachedParentKeyword
 
                         ' Updates the external documents references
                         UpdatedExternalDocuments(objContext, objKeyword)
@@ -1916,9 +1916,9 @@ Namespace Repositories
                         If child.ChildKeywords.IsLoaded = False Then
                             child.ChildKeywords.Load(MergeOption.NoTracking)
                         End If
-                        For Each child2 As Keyword In child.ChildKeywords
-                            If child2.ChildKeywords.IsLoaded = False Then
-                                child2.ChildKeywords.Load(MergeOption.NoTracking)
+                        For Each grandchild As Keyword In child.ChildKeywords
+                            If grandchild.ChildKeywords.IsLoaded = False Then
+                                grandchild.ChildKeywords.Load(MergeOption.NoTracking)
                             End If
                         Next
                     Next
