@@ -538,8 +538,7 @@ Namespace Repositories
                     ' Nothing when the item has none.
                     Dim objClassificationItem As Domain.ClassificationItem = objContext.ClassificationItems.Where("it.ClassificationItemID = @id", _
                         New ObjectParameter("id", objClassificationItemID)).Include("Classification").First()
-                    Dim objClassification As Domain.Classification = objClassificationItem.Classification
-                    Return objClassification
+                    Return objClassificationItem.Classification
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -742,8 +741,7 @@ Namespace Repositories
                     ' Nothing when the entity has no primary item.
                     Dim objEntity As Domain.Entity = objContext.Entities.Where("it.EntityID = @id", _
                         New ObjectParameter("id", objEntityID)).Include("PrimaryClassificationItem.Classification").First()
-                    Dim objClassificationItem As Domain.ClassificationItem = objEntity.PrimaryClassificationItem
-                    Return objClassificationItem
+                    Return objEntity.PrimaryClassificationItem
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -797,8 +795,7 @@ Namespace Repositories
                     ' item.
                     Dim objClassificationItem As Domain.ClassificationItem = objContext.ClassificationItems.Where("it.ClassificationItemID = @id", _
                         New ObjectParameter("id", objClassificationItemID)).Include("ParentClassificationItem").First()
-                    Dim objParentClassificationItem As Domain.ClassificationItem = objClassificationItem.ParentClassificationItem
-                    Return objParentClassificationItem
+                    Return objClassificationItem.ParentClassificationItem
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)

@@ -50,9 +50,7 @@ Namespace Repositories
 				objConnection = New EntityConnection(strConnectionString)
 			End If
 
-			Dim objEnpontext = New emSpecification(objConnection)
-
-			Return objEnpontext
+			Return New emSpecification(objConnection)
 		End Function
 
 		''' <summary>

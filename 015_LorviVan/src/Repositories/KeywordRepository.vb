@@ -2014,9 +2014,7 @@ Namespace Repositories
                                                         Execute(MergeOption.NoTracking).
                                                         First
 
-                    Dim lstKeyword = objDocument.Keywords.ToList()
-
-                    Return lstKeyword
+                    Return objDocument.Keywords.ToList()
 
                 End Using
 
@@ -2060,9 +2058,7 @@ Namespace Repositories
                                                                Include("Keywords").
                                                                First
 
-                    Dim lstKeyword = objProvisionalSum.Keywords.ToList()
-
-                    Return lstKeyword
+                    Return objProvisionalSum.Keywords.ToList()
 
                 End Using
 

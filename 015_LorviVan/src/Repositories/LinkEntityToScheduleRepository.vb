@@ -164,8 +164,7 @@ Namespace Repositories
                     ' ToList runs the query before the Using block disposes the context, because a
                     ' query enumerated after disposal would throw. A schedule with no links gives
                     ' an empty list.
-                    Dim objLabToEntities = Context.LinkEntityToSchedules.Where("it.ScheduleID = @id", New ObjectParameter("id", objScheduleID)).ToList()
-                    Return objLabToEntities
+                    Return Context.LinkEntityToSchedules.Where("it.ScheduleID = @id", New ObjectParameter("id", objScheduleID)).ToList()
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)
@@ -209,8 +208,7 @@ Namespace Repositories
                 Using Context As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' ToList loads the links while the context is still open, and an entity with
                     ' no links gives an empty list.
-                    Dim objLabToEntities = Context.LinkEntityToSchedules.Where("it.EntityID = @id", New ObjectParameter("id", objEntityID)).ToList()
-                    Return objLabToEntities
+                    Return Context.LinkEntityToSchedules.Where("it.EntityID = @id", New ObjectParameter("id", objEntityID)).ToList()
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)

@@ -85,8 +85,7 @@ Namespace Repositories
                 Using Context As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' ToList loads the links before the context is disposed, and an entity with no
                     ' links gives an empty list.
-                    Dim objLabToEntities = Context.LinkEntityToSelectionModes.Where("it.EntityID = @id", New ObjectParameter("id", objEntityID)).ToList()
-                    Return objLabToEntities
+                    Return Context.LinkEntityToSelectionModes.Where("it.EntityID = @id", New ObjectParameter("id", objEntityID)).ToList()
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)
@@ -103,8 +102,7 @@ Namespace Repositories
                 Using Context As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' ToList loads the results while the context is open, and a selection mode ID
                     ' with no links gives an empty list.
-                    Dim objLabToEntities = Context.LinkEntityToSelectionModes.Where("it.SelectionModeID = @id", New ObjectParameter("id", objSelectionModeID)).ToList()
-                    Return objLabToEntities
+                    Return Context.LinkEntityToSelectionModes.Where("it.SelectionModeID = @id", New ObjectParameter("id", objSelectionModeID)).ToList()
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)

@@ -191,8 +191,7 @@ Namespace Repositories
         Public Shared Function GetValidatePollingByID(ByVal strConnectionUrl As String, ByVal objID As Guid) As ValidatePolling
             Try
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
-                    Dim objValidatePolling As ValidatePolling = (From objVp In objContext.ValidatePollings.Where("it.ValidatePollingID = @id", New ObjectParameter("id", objID))).First()
-                    Return objValidatePolling
+                    Return (From objVp In objContext.ValidatePollings.Where("it.ValidatePollingID = @id", New ObjectParameter("id", objID))).First()
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
