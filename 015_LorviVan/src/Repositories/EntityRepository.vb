@@ -1341,7 +1341,7 @@ Namespace Repositories
                             ' Each child is walked one level deeper. The visited state lives in
                             ' the shared dictionaries, so it spans the whole walk, not just this
                             ' branch.
-                            SpiderEntity(objContext, objLink.ChildEntityID, objEntities, objAllEntities, objPreFetched, intRecursionNumber + 1, strNewSortKey, CInt(intLLevel + 1), bSpiderChildren)
+                            SpiderEntity(objContext, objLink.ChildEntityID, objEntities, objAllEntities, objPreFetched, intRecursionNumber + 1, strNewSortKey, intLLevel + 1, bSpiderChildren)
 
                         Next
                     End If
