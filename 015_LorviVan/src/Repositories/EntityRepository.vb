@@ -335,7 +335,6 @@ Namespace Repositories
                     objKeyword.ParentKeyword = Nothing
                     If objKeyword.EntityState <> EntityState.Detached Then ' Need to do this check. We have context.
 
-                        ' as NBSP-1396 fix:
                         ' entity is somehow already deleted
                         ' since it is parent-child, we maybe invoke DeleteObject twice, then it cause error "EF did not delete some or all of the objects because they have already been marked for deletion"
                         ' this check we need to add in some similar logic, not only the removing entity (cut/delete)
@@ -1535,7 +1534,7 @@ Namespace Repositories
                             ' classification load.
                             If objLinkToChildEntity.Keyword.EntityReference.IsLoaded = False Then objLinkToChildEntity.Keyword.EntityReference.Load()
 
-                            'NBSP-1267-Enforce client crashed when delete section
+                            'Enforce client crashed when delete section
                             If objLinkToChildEntity.Keyword.Entity IsNot Nothing Then
                                 If objLinkToChildEntity.Keyword.Entity.PrimaryClassificationItemReference.IsLoaded = False Then
                                     objLinkToChildEntity.Keyword.Entity.PrimaryClassificationItemReference.Load()
@@ -1917,7 +1916,7 @@ Namespace Repositories
                 Next
 
                 'if we are cloning a system then we need to update the LinkEntityToParentSystems with
-                'any new system we want to deploy to (NBSP-2589 is needed when we add an entity from another system)
+                'any new system we want to deploy to (needed when we add an entity from another system)
                 If objNewEntity.Type = 0 Then
                     ' For a system clone, every entity linked to the old system is also linked to
                     ' the new one. IsExcluded is set to False even where the original link was
