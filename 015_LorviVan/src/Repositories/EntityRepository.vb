@@ -301,7 +301,7 @@ Namespace Repositories
                     ' Type 0 entities, which CloneEntity treats as systems, are never cascaded
                     ' into. A new list stands in for the parent-linked results, so nested removals
                     ' do not add to them.
-                    If Not objLinkEntity.Type = 0 Then
+                    If Not objLinkEntity.Type = Entity.TYPE_SYSTEM Then
                         'NOTE LOGIC CHANGED to ensure suggestions are caught in the new world order
                         EntityRepository.RemoveEntityAndChildren(objContext, objLinkEntity.EntityID, objEntity.EntityID,
                                                                  objUniqueKeywords, objEntitiesRemoved, objLinkedEntitiesToRemove,
@@ -1888,7 +1888,7 @@ Namespace Repositories
                     End If
 
                     'if we are cloning a system then its keywords belong to the new system
-                    If .Type = 0 Then
+                    If .Type = Entity.TYPE_SYSTEM Then
                         objParentSystemID = .EntityID
                     End If
 
@@ -1917,7 +1917,7 @@ Namespace Repositories
 
                 'if we are cloning a system then we need to update the LinkEntityToParentSystems with
                 'any new system we want to deploy to (needed when we add an entity from another system)
-                If objNewEntity.Type = 0 Then
+                If objNewEntity.Type = Entity.TYPE_SYSTEM Then
                     ' For a system clone, every entity linked to the old system is also linked to
                     ' the new one. IsExcluded is set to False even where the original link was
                     ' excluded.
