@@ -19,7 +19,7 @@ namespace IxroTec
 
         private string m_strFilePath = string.Empty;
         private SQLiteConnection m_sqlConn = null;
-        private XElement m_xElem = null;
+        private XElement m_xUpdateActions = null;
 
         private const string UPDATE_INFO_XML_FILE_NOT_LOADED = "XML file not loaded";
         private const string UPDATE_INFO_SPEC_FILE_NOT_LOADED = "Specification file not loaded";
@@ -188,7 +188,7 @@ namespace IxroTec
                 {
                     try
                     {
-                        m_xElem = XElement.Load(strAltUpdateActionsFile);
+                        m_xUpdateActions = XElement.Load(strAltUpdateActionsFile);
 
                         Logging.WriteLogEntry(Logging.enumItemSeverity.ACTION,
                             "Loaded alternative update actions file at " + strAltUpdateActionsFile);
@@ -231,7 +231,7 @@ namespace IxroTec
             {
                 try
                 {
-                    m_xElem = XElement.Parse(Resources.xmlUpdateActions);
+                    m_xUpdateActions = XElement.Parse(Resources.xmlUpdateActions);
                     
                     Logging.WriteLogEntry(Logging.enumItemSeverity.ACTION,
                         "Loaded embedded update actions file");
@@ -304,7 +304,7 @@ namespace IxroTec
             Version objSpecVersion = null;
 
             #region Validate
-            if (m_xElem == null)
+            if (m_xUpdateActions == null)
             {
                 Logging.WriteLogEntry(Logging.enumItemSeverity.ERROR,
                     UPDATE_INFO_XML_FILE_NOT_LOADED);
@@ -357,7 +357,7 @@ namespace IxroTec
                     // Get ordered list of updates that fit between objSpecVersion and objUpdateVersion
                     IEnumerable<XElement> xNewActions =
                         from elmActions in
-                            m_xElem.Elements(XML_ELEMENT_TEXT_ACTION).OrderBy(
+                            m_xUpdateActions.Elements(XML_ELEMENT_TEXT_ACTION).OrderBy(
                             (elmActions) => Version.Parse(elmActions.Attribute(XML_ELEMENT_TEXT_VERSION).Value))
 
                         where Version.Parse(elmActions.Attribute(XML_ELEMENT_TEXT_VERSION).Value) > objSpecVersion &&
@@ -384,11 +384,11 @@ namespace IxroTec
 
                         // Nothing here writes the new version back to the file; callers that rely
                         // on FileVersion after an update must set it themselves.
-                        foreach (XElement xElem in xNewActions)
+                        foreach (XElement xAction in xNewActions)
                         {
-                            IEnumerable<XElement> xTransactions = from elmTemps in
-                                                                      xElem.Elements(XML_ELEMENT_TEXT_TRANSACTION)
-                                                                  select elmTemps;
+                            IEnumerable<XElement> xTransactions = from elmTransaction in
+                                                                      xAction.Elements(XML_ELEMENT_TEXT_TRANSACTION)
+                                                                  select elmTransaction;
 
                             #region Process Transactions
                             if (xTransactions.Any())
