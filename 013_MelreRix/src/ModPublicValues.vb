@@ -1770,10 +1770,10 @@ Public Module modPublicValues
                             Optional ByVal centerAlign As Boolean = False _
                         )
         Dim lngScreenPointer As IntPtr = IntPtr.Zero
-        Dim lngStyle As IntPtr
+        Dim ptrItem As IntPtr
         Dim lngStyleHold As Integer
         Dim lngStyleNew As IntPtr
-        Dim lngOutS As IntPtr
+        Dim ptrItemIndex As IntPtr
         Dim WParam As IntPtr = IntPtr.Zero
         Dim LVI As LVITEM
         ' Used to zero These variables
@@ -1807,16 +1807,16 @@ Public Module modPublicValues
             LVI.iSubItem = Column 'this is the number of the corresponding item that the image will display in.
             LVI.iItem = lvIndex
             LVI.iImage = Image
-            lngOutS = New IntPtr(lvIndex)
+            ptrItemIndex = New IntPtr(lvIndex)
             ' The structure is copied to unmanaged memory because the message needs a pointer. It
             ' can be freed straight after, because SendMessage returns only once the list has
             ' handled the message.
-            lngStyle = Runtime.InteropServices.Marshal.AllocCoTaskMem(Runtime.InteropServices.Marshal.SizeOf(LVI))
+            ptrItem = Runtime.InteropServices.Marshal.AllocCoTaskMem(Runtime.InteropServices.Marshal.SizeOf(LVI))
 
-            Runtime.InteropServices.Marshal.StructureToPtr(LVI, lngStyle, False)
-            lngScreenPointer = SendMessage(LV.Handle.ToInt32, LVM_SETITEM, lngOutS, lngStyle)
+            Runtime.InteropServices.Marshal.StructureToPtr(LVI, ptrItem, False)
+            lngScreenPointer = SendMessage(LV.Handle.ToInt32, LVM_SETITEM, ptrItemIndex, ptrItem)
 
-            Runtime.InteropServices.Marshal.FreeCoTaskMem(lngStyle)
+            Runtime.InteropServices.Marshal.FreeCoTaskMem(ptrItem)
         End If
 
 
