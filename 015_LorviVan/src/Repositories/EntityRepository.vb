@@ -301,7 +301,7 @@ Namespace Repositories
                     ' Type 0 entities, which CloneEntity treats as systems, are never cascaded
                     ' into. A new list stands in for the parent-linked results, so nested removals
                     ' do not add to them.
-                    If Not objLinkEntity.Type = 0 Then
+                    If Not objLinkEntity.Type = Entity.TYPE_SYSTEM Then
                         'NOTE LOGIC CHANGED to ensure suggestions are caught in the new world order
                         EntityRepository.RemoveEntityAndChildren(objContext, objLinkEntity.EntityID, objEntity.EntityID,
                                                                  objUniqueKeywords, objEntitiesRemoved, objLinkedEntitiesToRemove,
@@ -335,7 +335,6 @@ Namespace Repositories
                     objKeyword.ParentKeyword = Nothing
                     If objKeyword.EntityState <> EntityState.Detached Then ' Need to do this check. We have context.
 
-                        ' as NBSP-1396 fix:
                         ' entity is somehow already deleted
                         ' since it is parent-child, we maybe invoke DeleteObject twice, then it cause error "EF did not delete some or all of the objects because they have already been marked for deletion"
                         ' this check we need to add in some similar logic, not only the removing entity (cut/delete)
@@ -1079,7 +1078,7 @@ Namespace Repositories
 
                 ' get entity tree maps
                 Dim objAllEntities As New Dictionary(Of Guid, Entity)
-                Dim objSpidery As New SortedList(Of String, Entity)(New StringComparer())
+                Dim objSpideredEntities As New SortedList(Of String, Entity)(New StringComparer())
                 ' The prefetch set is empty, so every entity is read from the context during the
                 ' walk.
                 Dim objAllPreFetched As New Dictionary(Of Guid, Entity) 'pass empty list in next
@@ -1088,10 +1087,10 @@ Namespace Repositories
                 intApproxNumEntities = objAllPreFetched.Count
 
                 'spider entity
-                EntityRepository.SpiderEntity(objContext, objEntityID, objSpidery, objAllEntities, objAllPreFetched, 0, "", 0, bSpiderChildren)
+                EntityRepository.SpiderEntity(objContext, objEntityID, objSpideredEntities, objAllEntities, objAllPreFetched, 0, "", 0, bSpiderChildren)
 
                 'return entirely sorted entity tree
-                objSortedEntities = objSpidery
+                objSortedEntities = objSpideredEntities
                 ' The starting entity is always recorded at depth 0, so this lookup finds it.
                 Return objAllEntities(objEntityID)
 
@@ -1341,7 +1340,7 @@ Namespace Repositories
                             ' Each child is walked one level deeper. The visited state lives in
                             ' the shared dictionaries, so it spans the whole walk, not just this
                             ' branch.
-                            SpiderEntity(objContext, objLink.ChildEntityID, objEntities, objAllEntities, objPreFetched, intRecursionNumber + 1, strNewSortKey, CInt(intLLevel + 1), bSpiderChildren)
+                            SpiderEntity(objContext, objLink.ChildEntityID, objEntities, objAllEntities, objPreFetched, intRecursionNumber + 1, strNewSortKey, intLLevel + 1, bSpiderChildren)
 
                         Next
                     End If
@@ -1535,7 +1534,7 @@ Namespace Repositories
                             ' classification load.
                             If objLinkToChildEntity.Keyword.EntityReference.IsLoaded = False Then objLinkToChildEntity.Keyword.EntityReference.Load()
 
-                            'NBSP-1267-Enforce client crashed when delete section
+                            'Enforce client crashed when delete section
                             If objLinkToChildEntity.Keyword.Entity IsNot Nothing Then
                                 If objLinkToChildEntity.Keyword.Entity.PrimaryClassificationItemReference.IsLoaded = False Then
                                     objLinkToChildEntity.Keyword.Entity.PrimaryClassificationItemReference.Load()
@@ -1736,12 +1735,12 @@ Namespace Repositories
         Public Shared Function GetSortKeyForEntity(ByVal objContext As emSpecification, ByVal objParentSystem As Guid, ByVal objEntity As Guid) As String
             ' The pair keeps its default Nothing key unless the search fills it in, and then
             ' String.Empty is returned.
-            Dim lookingfor As New KeyValuePair(Of String, Entity)
-            Dim allprefetches As New Dictionary(Of Guid, Entity)
+            Dim objFound As New KeyValuePair(Of String, Entity)
+            Dim objVisited As New Dictionary(Of Guid, Entity)
 
-            SpiderForEntitySortKey(objContext, objParentSystem, objEntity, lookingfor, allprefetches, "", 1)
-            If lookingfor.Key IsNot Nothing Then
-                Return lookingfor.Key
+            SpiderForEntitySortKey(objContext, objParentSystem, objEntity, objFound, objVisited, "", 1)
+            If objFound.Key IsNot Nothing Then
+                Return objFound.Key
             End If
             Return String.Empty
         End Function
@@ -1860,11 +1859,11 @@ Namespace Repositories
                         .PrimaryClassificationItem = objOldEntity.PrimaryClassificationItem
                         .ClassificationItems.Add(.PrimaryClassificationItem)
                     Else
-                        Dim objOldParenItem As ClassificationItem
+                        Dim objOldParentItem As ClassificationItem
                         Dim objNewChildClassificationItem As ClassificationItem
                         'find the duplicates parent
                         If objOldEntity.PrimaryClassificationItem.ParentClassificationItemReference.IsLoaded = False Then objOldEntity.PrimaryClassificationItem.ParentClassificationItemReference.Load()
-                        objOldParenItem = objOldEntity.PrimaryClassificationItem.ParentClassificationItem
+                        objOldParentItem = objOldEntity.PrimaryClassificationItem.ParentClassificationItem
 
                         'Create a new child classification item, and add to DB
                         objNewChildClassificationItem = ClassificationItem.CreateClassificationItem(Guid.NewGuid)
@@ -1877,10 +1876,10 @@ Namespace Repositories
                             ' For example, parent F10 and clause 120 give F10_120, which is used
                             ' as both Notation and GuidanceID. The checkout fields are copied from
                             ' the original item.
-                            Dim strNotation = (objOldParenItem.Notation & "_" & strNewClauseNumber)
+                            Dim strNotation = (objOldParentItem.Notation & "_" & strNewClauseNumber)
                             .GuidanceID = strNotation
                             .Notation = strNotation
-                            .ParentClassificationItem = objOldParenItem
+                            .ParentClassificationItem = objOldParentItem
                         End With
 
                         'link system the new entity to CI & save
@@ -1889,7 +1888,7 @@ Namespace Repositories
                     End If
 
                     'if we are cloning a system then its keywords belong to the new system
-                    If .Type = 0 Then
+                    If .Type = Entity.TYPE_SYSTEM Then
                         objParentSystemID = .EntityID
                     End If
 
@@ -1917,8 +1916,8 @@ Namespace Repositories
                 Next
 
                 'if we are cloning a system then we need to update the LinkEntityToParentSystems with
-                'any new system we want to deploy to (NBSP-2589 is needed when we add an entity from another system)
-                If objNewEntity.Type = 0 Then
+                'any new system we want to deploy to (needed when we add an entity from another system)
+                If objNewEntity.Type = Entity.TYPE_SYSTEM Then
                     ' For a system clone, every entity linked to the old system is also linked to
                     ' the new one. IsExcluded is set to False even where the original link was
                     ' excluded.
