@@ -13,7 +13,7 @@ Public Class clsPrintManager
   Private m_objParentWindow As System.Windows.Forms.IWin32Window
 
 
-  Private m_dirtyBooleanIsComparisons As Boolean '09 75488 #1461
+  Private m_dirtyBooleanIsComparisons As Boolean
   Private m_objCompareXML As XmlDocument
   Private m_boolSuppressPageSizes As Boolean
 
@@ -86,7 +86,6 @@ Public Class clsPrintManager
 
       m_report = arCT.Document
     Else
-      '09 75488 #1461
         Dim arCompareCT As New arCompare(m_objCompareXML, m_PrintSettings, _
                                     m_boolSuppressPageSizes)
         arCompareCT.SetLicense(GetArWebKey())
@@ -97,7 +96,6 @@ Public Class clsPrintManager
   End Sub
 
     Public Sub CompareTenderPrintWizard(ByVal objXML As XmlDocument)
-        '09 75488 #1461
         m_dirtyBooleanIsComparisons = True
 
         'a bogus report
