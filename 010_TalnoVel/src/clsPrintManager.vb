@@ -13,7 +13,7 @@ Public Class clsPrintManager
   Private m_objParentWindow As System.Windows.Forms.IWin32Window
 
 
-  Private m_dirtyBooleanIsComparisons As Boolean
+  Private m_boolIsComparison As Boolean
   Private m_objCompareXML As XmlDocument
   Private m_boolSuppressPageSizes As Boolean
 
@@ -77,7 +77,7 @@ Public Class clsPrintManager
   End Sub
 
   Private Sub GenerateMainReport()
-    If (m_dirtyBooleanIsComparisons = False) Then
+    If (m_boolIsComparison = False) Then
 
       Dim arCT As New arCostTrackMain(m_objPrintSpreadSheet, m_PrintSettings, _
                                   m_boolSuppressPageSizes)
@@ -96,7 +96,7 @@ Public Class clsPrintManager
   End Sub
 
     Public Sub CompareTenderPrintWizard(ByVal objXML As XmlDocument)
-        m_dirtyBooleanIsComparisons = True
+        m_boolIsComparison = True
 
         'a bogus report
         'Access for attachment sizing
