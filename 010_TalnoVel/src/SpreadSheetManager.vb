@@ -1591,19 +1591,19 @@ Public Class SpreadSheetManager
                     If strItemKey.StartsWith("pay") Then
                         ' Format with "0" rounds to a whole percent, for example 66.6 is shown
                         ' as "67".
-                        elm.SetAttribute("value", Format(m_objSchedule.ReturnItemPercentageComplete(2, strItemKey, strProgPeriod), "0"))
+                        elm.SetAttribute("value", Format(m_objSchedule.ReturnItemPercentageComplete(SchedulerPriceableItemType.AdditionalPayment, strItemKey, strProgPeriod), "0"))
                     Else
                         ' For an unpriced construction a typed 100 is kept as shown, because
                         ' its completion is held as a flag rather than derived from a cost.
                         If m_objSchedule.Constructions.Item(strItemKey).AgreedCost = 0 AndAlso elm.GetAttribute("value") = "100" Then
                             elm.SetAttribute("value", Format(100, "0"))
                         Else
-                            elm.SetAttribute("value", Format(m_objSchedule.ReturnItemPercentageComplete(0, strItemKey, strProgPeriod), "0"))
+                            elm.SetAttribute("value", Format(m_objSchedule.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, strItemKey, strProgPeriod), "0"))
                         End If
                     End If
 
                 Else
-                    elm.SetAttribute("value", Format(m_objSchedule.ReturnItemPercentageComplete(1, strItemKey, strProgPeriod), "0"))
+                    elm.SetAttribute("value", Format(m_objSchedule.ReturnItemPercentageComplete(SchedulerPriceableItemType.Variation, strItemKey, strProgPeriod), "0"))
                 End If
                 m_strSelectedItemId = ""
                 m_boolIsDirty = True

@@ -242,14 +242,14 @@ Public Class arCostTrackMain
                     PD = m_printSSheet.ProgressDetails(CC.Index & "_" & PP.Index)
                     If Not PD Is Nothing Then
                         CType(Detail.Controls("dtPP" & PP.Index), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfReportString(m_printSSheet.ReturnFormatedNumberForPrinting(PD.CostToDate))
-                        CType(Detail.Controls("dtPPpcent" & PP.Index), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(0, CC.Index, PP.Index, False, False))
+                        CType(Detail.Controls("dtPPpcent" & PP.Index), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, CC.Index, PP.Index, False, False))
                     End If
                 Next
             Else
                 PD = m_printSSheet.ProgressDetails(CC.Index & "_" & My.Settings.Print_SelectedPP)
                 If Not PD Is Nothing Then
                     CType(Detail.Controls("dtPP" & My.Settings.Print_SelectedPP), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfReportString(m_printSSheet.ReturnFormatedNumberForPrinting(PD.CostToDate))
-                    CType(Detail.Controls("dtPPpcent" & My.Settings.Print_SelectedPP), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(0, CC.Index, My.Settings.Print_SelectedPP, False, False))
+                    CType(Detail.Controls("dtPPpcent" & My.Settings.Print_SelectedPP), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, CC.Index, My.Settings.Print_SelectedPP, False, False))
                 End If
             End If
         End If
@@ -347,7 +347,7 @@ Public Class arCostTrackMain
                 ' prelim %
                 rtbPP = New DataDynamics.ActiveReports.RichTextBox
                 rtbPP.Name = "dtPPplmsPcent" & PP.Index
-                rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(0, "00", PP.Index, False, False))
+                rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, "00", PP.Index, False, False))
                 rtbPP.Location = New PointF(dblLeft + 1, 0.438)
                 rtbPP.Width = 0.45
                 rtbPP.Height = 0.2
@@ -374,7 +374,7 @@ Public Class arCostTrackMain
                 ' prov sum %
                 rtbPP = New DataDynamics.ActiveReports.RichTextBox
                 rtbPP.Name = "dtPPpsPcent" & PP.Index
-                rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(0, "PS", PP.Index, False, False))
+                rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, "PS", PP.Index, False, False))
                 rtbPP.Location = New PointF(dblLeft + 1, 0.688)
                 rtbPP.Width = 0.45
                 rtbPP.Height = 0.2
@@ -521,7 +521,7 @@ Public Class arCostTrackMain
             ' prelim %
             rtbPP = New DataDynamics.ActiveReports.RichTextBox
             rtbPP.Name = "dtPPplmsPcent" & PP.Index
-            rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(0, "00", PP.Index, False, False))
+            rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, "00", PP.Index, False, False))
             rtbPP.Location = New PointF(dblLeft + 1, 0.438)
             rtbPP.Width = 0.45
             rtbPP.Height = 0.2
@@ -548,7 +548,7 @@ Public Class arCostTrackMain
             ' prov sum %
             rtbPP = New DataDynamics.ActiveReports.RichTextBox
             rtbPP.Name = "dtPPpsPcent" & PP.Index
-            rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(0, "PS", PP.Index, False, False))
+            rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, "PS", PP.Index, False, False))
             rtbPP.Location = New PointF(dblLeft + 1, 0.688)
             rtbPP.Width = 0.45
             rtbPP.Height = 0.2
