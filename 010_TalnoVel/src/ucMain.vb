@@ -173,7 +173,7 @@ Public Class ucMain
                     sFileName = sFileName & "." & My.Settings.NBSCT_FILE_EXTENSION
                 End If
                 NBSCTShared.StartUpFilePath = New FileInfo(sFileName).Directory.FullName
-                m_strSpreadSheetManager.SaveOpenSpreadSheetToDisk(sFileName)
+                m_objSpreadSheetManager.SaveOpenSpreadSheetToDisk(sFileName)
                 AddItemToMRU(sFileName)
                 RaiseEvent ChangeTitleBar(New System.IO.FileInfo(sFileName).Name & " - " & My.Settings.NBSCT_APPLICATION_TITLE)
             End If
@@ -194,9 +194,9 @@ Public Class ucMain
 
 
     Private Sub tsm_Recently_Used_Item_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If m_strSpreadSheetManager Is Nothing Then
+        If m_objSpreadSheetManager Is Nothing Then
             ' do nothing
-        ElseIf m_strSpreadSheetManager.CloseSpreadSheet(False) = False Then
+        ElseIf m_objSpreadSheetManager.CloseSpreadSheet(False) = False Then
             ' user cancelled after save dialog, do nothing
             Exit Sub
         End If
@@ -223,35 +223,35 @@ Public Class ucMain
 
 #Region "Right click menu"
     Private Sub tsm_Edit_Cut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsm_Edit_Cut.Click
-        Me.m_strSpreadSheetManager.CutText()
+        Me.m_objSpreadSheetManager.CutText()
     End Sub
 
     Private Sub tsm_Edit_Copy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsm_Edit_Copy.Click
-        Me.m_strSpreadSheetManager.CopyText()
+        Me.m_objSpreadSheetManager.CopyText()
     End Sub
 
     Private Sub tsm_Edit_Paste_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsm_Edit_Paste.Click
-        Me.m_strSpreadSheetManager.PasteText()
+        Me.m_objSpreadSheetManager.PasteText()
     End Sub
 
     Private Sub tsm_Edit_RemoveItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsm_Edit_RemoveItem.Click
-        Me.m_strSpreadSheetManager.RemoveItem(PublicModule.SchedulerPriceableItemType.Construction, Nothing)
+        Me.m_objSpreadSheetManager.RemoveItem(PublicModule.SchedulerPriceableItemType.Construction, Nothing)
     End Sub
 
     Private Sub tsm_Edit_RemovePP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsm_Edit_RemovePP.Click
-        Me.m_strSpreadSheetManager.RemoveCurrentProgressPeriod()
+        Me.m_objSpreadSheetManager.RemoveCurrentProgressPeriod()
     End Sub
 
     Private Sub tsm_Edit_InsInstrItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsm_Edit_InsInstrItem.Click
-        Me.m_strSpreadSheetManager.OFS_AddVariation()
+        Me.m_objSpreadSheetManager.OFS_AddVariation()
     End Sub
 
     Private Sub tsm_Edit_InsertProgPer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsm_Edit_InsertProgPer.Click
-        Me.m_strSpreadSheetManager.OFS_AddProgressPeriod()
+        Me.m_objSpreadSheetManager.OFS_AddProgressPeriod()
     End Sub
 
     Private Sub tsm_Edit_InsertAddPay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsm_Edit_InsertAddPay.Click
-        Me.m_strSpreadSheetManager.OFS_AddAdditionalPayment()
+        Me.m_objSpreadSheetManager.OFS_AddAdditionalPayment()
     End Sub
 #End Region
 
@@ -260,17 +260,17 @@ Public Class ucMain
 #Region "Tools"
 
     Private Sub tsm_Tools_ViewSched_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsm_Tools_ViewSched.Click
-        If m_strSpreadSheetManager.isSpecifierSpreadSheet Then
-            Select Case modCommon.GetSpecType(m_strSpreadSheetManager.OriginalScheduleLocation)
+        If m_objSpreadSheetManager.isSpecifierSpreadSheet Then
+            Select Case modCommon.GetSpecType(m_objSpreadSheetManager.OriginalScheduleLocation)
                 Case modCommon.SpecFileTypes.BUILDING_SPEC
-                    LaunchExternalApp(QUAVOVEXExternalApps.QUAVOVEXBuilding, m_strSpreadSheetManager.OriginalScheduleLocation)
+                    LaunchExternalApp(QUAVOVEXExternalApps.QUAVOVEXBuilding, m_objSpreadSheetManager.OriginalScheduleLocation)
                 Case modCommon.SpecFileTypes.ES_SPEC
-                    LaunchExternalApp(QUAVOVEXExternalApps.QUAVOVEXEngServices, m_strSpreadSheetManager.OriginalScheduleLocation)
+                    LaunchExternalApp(QUAVOVEXExternalApps.QUAVOVEXEngServices, m_objSpreadSheetManager.OriginalScheduleLocation)
                 Case modCommon.SpecFileTypes.LAND_SPEC
-                    LaunchExternalApp(QUAVOVEXExternalApps.QUAVOVEXLandscape, m_strSpreadSheetManager.OriginalScheduleLocation)
+                    LaunchExternalApp(QUAVOVEXExternalApps.QUAVOVEXLandscape, m_objSpreadSheetManager.OriginalScheduleLocation)
             End Select
         Else
-            LaunchExternalApp(QUAVOVEXExternalApps.QUAVOVEXScheduler, m_strSpreadSheetManager.OriginalScheduleLocation)
+            LaunchExternalApp(QUAVOVEXExternalApps.QUAVOVEXScheduler, m_objSpreadSheetManager.OriginalScheduleLocation)
         End If
 
     End Sub
@@ -343,24 +343,24 @@ Public Class ucMain
 #Region "ContextMenuStrip"
 
     Private Sub cms_Cut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cms_Cut.Click
-        Me.m_strSpreadSheetManager.CutText()
+        Me.m_objSpreadSheetManager.CutText()
     End Sub
 
     Private Sub cms_Copy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cms_Copy.Click
-        Me.m_strSpreadSheetManager.CopyText()
+        Me.m_objSpreadSheetManager.CopyText()
     End Sub
 
     Private Sub cms_Paste_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cms_Paste.Click
-        Me.m_strSpreadSheetManager.PasteText()
+        Me.m_objSpreadSheetManager.PasteText()
     End Sub
 
     Private Sub cms_Remove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cms_Remove.Click
-        Me.m_strSpreadSheetManager.RemoveItem(m_enmContextItemType, m_strContextItemId)
+        Me.m_objSpreadSheetManager.RemoveItem(m_enmContextItemType, m_strContextItemId)
         m_strContextItemId = Nothing
     End Sub
 
     Private Sub cms_RemovePP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cms_RemovePP.Click
-        Me.m_strSpreadSheetManager.RemoveCurrentProgressPeriod()
+        Me.m_objSpreadSheetManager.RemoveCurrentProgressPeriod()
     End Sub
 
     Private Sub ContextMenuStrip1_Closed(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripDropDownClosedEventArgs) Handles cmsSched.Closed
@@ -387,10 +387,10 @@ Public Class ucMain
     End Sub
 
 #Region "Interface Helpers"
-    Private WithEvents m_strStartUpManager As StartUpManager
-    Private WithEvents m_strSpreadSheetManager As SpreadSheetManager
+    Private WithEvents m_objStartUpManager As StartUpManager
+    Private WithEvents m_objSpreadSheetManager As SpreadSheetManager
     Private WithEvents m_objOnlineUpdates As clsQUAVOVEXOnlineUpdates
-    Private Sub m_strStartUpManager_DocumentComplete() Handles m_strStartUpManager.DocumentComplete
+    Private Sub m_objStartUpManager_DocumentComplete() Handles m_objStartUpManager.DocumentComplete
         Dim objMRU As ArrayList
         Dim objItem As String
         Dim strItem As String
@@ -399,14 +399,14 @@ Public Class ucMain
         EnableApplicationSpecificButtons()
         Select Case Me.RunMode
             Case NBSCTShared.CTRunMode.QUAVOVEXPerspective
-                m_strStartUpManager.SetPerspectiveStartPage()
+                m_objStartUpManager.SetPerspectiveStartPage()
             Case NBSCTShared.CTRunMode.CostTracking
                 ' do nothing, startup page fine
         End Select
 
         ' populate MRU
         objMRU = GetMRU()
-        m_strStartUpManager.PopulateMRUList(objMRU)
+        m_objStartUpManager.PopulateMRUList(objMRU)
         'check MRU has something in it, if so -> enable the mnu
         If objMRU.Count > 0 Then
             tsm_File_RecentFiles.Enabled = True
@@ -426,11 +426,11 @@ Public Class ucMain
 
     End Sub
 
-    Private Sub m_strStartUpManager_NewSpreadSheet() Handles m_strStartUpManager.NewSpreadSheet
+    Private Sub m_objStartUpManager_NewSpreadSheet() Handles m_objStartUpManager.NewSpreadSheet
         Me.NewSpreadSheet()
     End Sub
 
-    Private Sub m_strStartUpManager_OpenSpreadSheet(ByVal strFileName As String) Handles m_strStartUpManager.OpenSpreadSheet
+    Private Sub m_objStartUpManager_OpenSpreadSheet(ByVal strFileName As String) Handles m_objStartUpManager.OpenSpreadSheet
         If String.IsNullOrEmpty(strFileName) Then
             Me.OpenSpreadSheet()
         Else
@@ -438,7 +438,7 @@ Public Class ucMain
         End If
     End Sub
 
-    Private Sub m_strSpreadSheetManager_EnableCutCopyPasteMenuItem(ByVal boolEnableCut As Boolean, ByVal boolEnableCopy As Boolean, ByVal boolEnablePaste As Boolean) Handles m_strSpreadSheetManager.EnableCutCopyPasteMenuItem
+    Private Sub m_objSpreadSheetManager_EnableCutCopyPasteMenuItem(ByVal boolEnableCut As Boolean, ByVal boolEnableCopy As Boolean, ByVal boolEnablePaste As Boolean) Handles m_objSpreadSheetManager.EnableCutCopyPasteMenuItem
         tsm_Edit_Cut.Enabled = boolEnableCut
         tsm_Edit_Copy.Enabled = boolEnableCopy
         tsm_Edit_Paste.Enabled = boolEnablePaste
@@ -447,7 +447,7 @@ Public Class ucMain
         cms_Paste.Enabled = boolEnablePaste
     End Sub
 
-    Private Sub m_strSpreadSheetManager_EnableRemoveMenuItem(ByVal strItemTitle As String) Handles m_strSpreadSheetManager.EnableRemoveMenuItem
+    Private Sub m_objSpreadSheetManager_EnableRemoveMenuItem(ByVal strItemTitle As String) Handles m_objSpreadSheetManager.EnableRemoveMenuItem
         With tsm_Edit_RemoveItem
             If String.IsNullOrEmpty(strItemTitle) Then
                 .Enabled = False
@@ -459,7 +459,7 @@ Public Class ucMain
         End With
     End Sub
 
-    Private Sub m_strSpreadSheetManager_EnableRemovePPMenu(ByVal strPPTitle As String) Handles m_strSpreadSheetManager.EnableRemovePPMenu
+    Private Sub m_objSpreadSheetManager_EnableRemovePPMenu(ByVal strPPTitle As String) Handles m_objSpreadSheetManager.EnableRemovePPMenu
         With tsm_Edit_RemovePP
             If String.IsNullOrEmpty(strPPTitle) Then
                 .Enabled = False
@@ -471,8 +471,8 @@ Public Class ucMain
         End With
     End Sub
 
-    Private Sub m_strSpreadSheetManager_EnableViewScheduleMenuItem(ByVal boolEnable As Boolean) Handles m_strSpreadSheetManager.EnableViewScheduleMenuItem
-        If m_strSpreadSheetManager.isSpecifierSpreadSheet Then
+    Private Sub m_objSpreadSheetManager_EnableViewScheduleMenuItem(ByVal boolEnable As Boolean) Handles m_objSpreadSheetManager.EnableViewScheduleMenuItem
+        If m_objSpreadSheetManager.isSpecifierSpreadSheet Then
             tsm_Tools_ViewSched.Text = "Launch Specification"
         Else
             tsm_Tools_ViewSched.Text = "Launch Schedule Of Work"
@@ -480,7 +480,7 @@ Public Class ucMain
         tsm_Tools_ViewSched.Enabled = boolEnable
     End Sub
 
-    Private Sub m_strSpreadSheetManager_HandleRightMouseClick(ByVal enmItemType As PublicModule.SchedulerPriceableItemType, ByVal strId As String, ByVal strTitle As String, ByVal strPPTitle As String, ByVal location As System.Drawing.Point, ByVal bIsSpecificationSpreadsheet As Boolean) Handles m_strSpreadSheetManager.HandleRightMouseClick
+    Private Sub m_objSpreadSheetManager_HandleRightMouseClick(ByVal enmItemType As PublicModule.SchedulerPriceableItemType, ByVal strId As String, ByVal strTitle As String, ByVal strPPTitle As String, ByVal location As System.Drawing.Point, ByVal bIsSpecificationSpreadsheet As Boolean) Handles m_objSpreadSheetManager.HandleRightMouseClick
         ' Set the values of local variables and show the context menu
 
         'increment position slightly so that the cursos is not *direct* in the way of selection of the first item.
@@ -497,13 +497,13 @@ Public Class ucMain
                 .Enabled = False
                 .Visible = False
 
-                Select Case m_strSpreadSheetManager.PPCount
+                Select Case m_objSpreadSheetManager.PPCount
 
                     Case -1
                         Exit Sub
 
                     Case Else
-                        If bIsSpecificationSpreadsheet And m_strSpreadSheetManager.PPCount = 0 Then
+                        If bIsSpecificationSpreadsheet And m_objSpreadSheetManager.PPCount = 0 Then
                             cmsSpec.Show(wbSpreadSheet.PointToScreen(location))
                             Exit Sub
                             ' leave this as is until CA can expose a few more things for this feature.
@@ -516,7 +516,7 @@ Public Class ucMain
                 Select Case enmItemType
                     Case PublicModule.SchedulerPriceableItemType.Construction
                         'through spec changes this will be possible, for now leave as is.
-                        If bIsSpecificationSpreadsheet And m_strSpreadSheetManager.PPCount = 0 Then
+                        If bIsSpecificationSpreadsheet And m_objSpreadSheetManager.PPCount = 0 Then
                             cmsSpec.Show(wbSpreadSheet.PointToScreen(location))
                             Exit Sub
                         End If
@@ -557,25 +557,25 @@ Public Class ucMain
 #Region "Specification Only Code"
 
     Private Sub MoveContractItemUp(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiMoveUp.Click
-        m_strSpreadSheetManager.OFS_MoveContractItemUp(Me.m_strContextItemId)
+        m_objSpreadSheetManager.OFS_MoveContractItemUp(Me.m_strContextItemId)
     End Sub
     Private Sub MoveContractItemDown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiMoveDown.Click
-        m_strSpreadSheetManager.OFS_MoveContractItemDown(Me.m_strContextItemId)
+        m_objSpreadSheetManager.OFS_MoveContractItemDown(Me.m_strContextItemId)
     End Sub
     Private Sub RemoveContractItem(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiDelete.Click
-        m_strSpreadSheetManager.OFS_DeleteContractItem(Me.m_strContextItemId)
+        m_objSpreadSheetManager.OFS_DeleteContractItem(Me.m_strContextItemId)
     End Sub
     Private Sub AddContractItem(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiAddContractItem.Click
-        m_strSpreadSheetManager.OFS_AddContractItem()
+        m_objSpreadSheetManager.OFS_AddContractItem()
     End Sub
 
     Private Sub EditContractItem(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiEditItem.Click
-        m_strSpreadSheetManager.OFS_RenameConstructionItem(Me.m_strContextItemId)
+        m_objSpreadSheetManager.OFS_RenameConstructionItem(Me.m_strContextItemId)
     End Sub
 #End Region
 
 
-    Private Sub m_strSpreadSheetManager_ViewScheduleOfWork(ByVal strFileLocation As String) Handles m_strSpreadSheetManager.ViewScheduleOfWork
+    Private Sub m_objSpreadSheetManager_ViewScheduleOfWork(ByVal strFileLocation As String) Handles m_objSpreadSheetManager.ViewScheduleOfWork
         Try
             LaunchExternalApp(QUAVOVEXExternalApps.QUAVOVEXScheduler, strFileLocation)
         Catch ex As Exception
@@ -583,7 +583,7 @@ Public Class ucMain
         End Try
     End Sub
 
-    Private Sub m_strSpreadSheetManager_EnableInsertMenuItems(ByVal boolEnable As Boolean) Handles m_strSpreadSheetManager.EnableInsertMenuItems
+    Private Sub m_objSpreadSheetManager_EnableInsertMenuItems(ByVal boolEnable As Boolean) Handles m_objSpreadSheetManager.EnableInsertMenuItems
         tsm_Edit_InsertProgPer.Enabled = True
         If boolEnable Then
             tsm_Edit_InsertAddPay.Enabled = True
@@ -594,7 +594,7 @@ Public Class ucMain
         End If
     End Sub
 
-    Private Sub m_strSpreadSheetManager_EnableSaveItems(ByVal boolEnable As Boolean) Handles m_strSpreadSheetManager.EnableSaveItems
+    Private Sub m_objSpreadSheetManager_EnableSaveItems(ByVal boolEnable As Boolean) Handles m_objSpreadSheetManager.EnableSaveItems
         Me.EnableSaveItems(boolEnable)
     End Sub
 
@@ -623,7 +623,7 @@ Public Class ucMain
 
     End Sub
     Private Sub InitUIManagerClasses()
-        m_strStartUpManager = New StartUpManager(wbStartUp)
+        m_objStartUpManager = New StartUpManager(wbStartUp)
 
         'Init resources now if not already done
         Dim boolInitialized As Boolean = False
@@ -634,12 +634,12 @@ Public Class ucMain
             boolInitialized = True
         End If
         If boolInitialized Then
-            m_strStartUpManager.Init()
+            m_objStartUpManager.Init()
         End If
         ' get user preferences
         ' display inline toolbar ?
         mnuEditInlineToolbar.Checked = My.Settings.DISPLAY_INLINE_TOOLBAR
-        m_strSpreadSheetManager = New SpreadSheetManager(wbSpreadSheet)
+        m_objSpreadSheetManager = New SpreadSheetManager(wbSpreadSheet)
     End Sub
 
 #End Region
@@ -707,7 +707,7 @@ Public Class ucMain
             If Not objSpreadSheet Is Nothing Then
                 Try
 
-                    m_strSpreadSheetManager.InitFromObject(objSpreadSheet)
+                    m_objSpreadSheetManager.InitFromObject(objSpreadSheet)
                     RaiseEvent ChangeTitleBar("New Spreadsheet" & " - " & My.Settings.NBSCT_APPLICATION_TITLE)
                     EnableDocumentDependantButtons(True)
                     ' enable save button
@@ -1095,9 +1095,9 @@ Public Class ucMain
 
     Private Sub OpenSpreadSheet()
         'check current document is saved
-        If m_strSpreadSheetManager Is Nothing Then
+        If m_objSpreadSheetManager Is Nothing Then
             ' do nothing
-        ElseIf m_strSpreadSheetManager.CloseSpreadSheet(False) = False Then
+        ElseIf m_objSpreadSheetManager.CloseSpreadSheet(False) = False Then
             Exit Sub
         End If
         With OpenFileDialog1
@@ -1122,7 +1122,7 @@ Public Class ucMain
     End Sub
 
     Public Sub HideWelcomeScreen()
-        m_strStartUpManager.WBStartUp.Visible = False
+        m_objStartUpManager.WBStartUp.Visible = False
     End Sub
 
     Public Sub OpenSpreadSheet(ByVal filename As String)
@@ -1143,7 +1143,7 @@ Public Class ucMain
             Try
                 Dim strTitle As String
                 'Init spreadsheetmanager
-                m_strSpreadSheetManager.Init(filename, "<insert filename here>", Me.RunMode, Me.ParentWindow)
+                m_objSpreadSheetManager.Init(filename, "<insert filename here>", Me.RunMode, Me.ParentWindow)
                 strTitle = New FileInfo(filename).Name
                 If New FileInfo(filename).IsReadOnly = True Then
                     strTitle = strTitle & " (Read-Only)"
@@ -1185,7 +1185,7 @@ Public Class ucMain
 
     Public Sub SaveSpreadSheet()
         'get spreadsheet location
-        Dim strFileName As String = m_strSpreadSheetManager.SpreadSheetLocation
+        Dim strFileName As String = m_objSpreadSheetManager.SpreadSheetLocation
         If String.IsNullOrEmpty(strFileName) Then
             ' spreadsheet never saved, do saveas
             Me.DoSaveAs()
@@ -1194,19 +1194,19 @@ Public Class ucMain
         ElseIf New FileInfo(strFileName).IsReadOnly Then
             DoSaveAs()
         Else
-            m_strSpreadSheetManager.SaveOpenSpreadSheetToDisk(Nothing)
+            m_objSpreadSheetManager.SaveOpenSpreadSheetToDisk(Nothing)
         End If
     End Sub
 
     Public Sub PrintSpreadSheet()
-        m_strSpreadSheetManager.PrintSpreadsheet()
+        m_objSpreadSheetManager.PrintSpreadsheet()
     End Sub
 
     Public Sub ExportSpreadSheet()
 
         With SaveFileDialog1
             .DefaultExt = ".csv"
-            .FileName = m_strSpreadSheetManager.SpreadSheetName & ".csv"
+            .FileName = m_objSpreadSheetManager.SpreadSheetName & ".csv"
             .Filter = "CSV (Comma delimited) (*.csv)|*.csv"
             .InitialDirectory = NBSCTShared.StartUpFilePath
             If .ShowDialog(Me.ParentWindow) = Windows.Forms.DialogResult.OK Then
@@ -1220,7 +1220,7 @@ Public Class ucMain
                 objFileInfo = New FileInfo(filename)
 
                 'Export to location here
-                m_strSpreadSheetManager.ExportSpreadSheet(filename)
+                m_objSpreadSheetManager.ExportSpreadSheet(filename)
 
                 Dim strResult As MsgBoxResult
                 Const strStart As String = "Data successfully exported." & ControlChars.CrLf & ControlChars.CrLf
@@ -1244,7 +1244,7 @@ Public Class ucMain
     End Sub
 
     Public Sub SendSpreadsheet()
-        m_strSpreadSheetManager.SendSpreadSheet()
+        m_objSpreadSheetManager.SendSpreadSheet()
     End Sub
 
     Public Sub EnableDocumentDependantButtons(ByVal boolStatus As Boolean)
@@ -1263,7 +1263,7 @@ Public Class ucMain
         End If
 
         If boolStatus Then
-            If m_strSpreadSheetManager.isSpecifierSpreadSheet Then
+            If m_objSpreadSheetManager.isSpecifierSpreadSheet Then
                 mnuEditInlineToolbar.Enabled = True
             Else
                 mnuEditInlineToolbar.Enabled = False
@@ -1313,19 +1313,19 @@ Public Class ucMain
 
     Public Function CloseSpreadSheet(Optional ByVal doNotAllowCancel As Boolean = False) As Boolean
         Dim boolResult As Object
-        boolResult = m_strSpreadSheetManager.CloseSpreadSheet(doNotAllowCancel)
+        boolResult = m_objSpreadSheetManager.CloseSpreadSheet(doNotAllowCancel)
         If boolResult Then
             If m_boolExiting Then
                 Return True
             Else
                 'set
-                m_strSpreadSheetManager.SetAllObjectsToNothing()
+                m_objSpreadSheetManager.SetAllObjectsToNothing()
                 InitUIManagerClasses()
                 EnableDocumentDependantButtons(False)
                 'reset window name
                 RaiseEvent ChangeTitleBar(My.Settings.NBSCT_APPLICATION_TITLE)
                 'show startup page if needed
-                m_strStartUpManager.WBStartUp.Visible = True
+                m_objStartUpManager.WBStartUp.Visible = True
                 'reset screensettings for all forms = to default
                 My.Settings.Print_SelectedPP = 0
                 My.Settings.Save()
@@ -1518,7 +1518,7 @@ Public Class ucMain
         Try
 
 
-            hDoc = m_strStartUpManager.WBStartUp.Document
+            hDoc = m_objStartUpManager.WBStartUp.Document
 
             ' Stop if doc not available
             If hDoc Is Nothing Then GoTo SkipMDC

@@ -88,7 +88,7 @@ Friend Class Program
 
     ReadOnly Property Manager As SpreadSheetManager
         Get
-            Return CType(Member(Main, "m_strSpreadSheetManager"), SpreadSheetManager)
+            Return CType(Member(Main, "m_objSpreadSheetManager"), SpreadSheetManager)
         End Get
     End Property
 
