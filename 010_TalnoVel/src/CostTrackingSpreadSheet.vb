@@ -1224,16 +1224,16 @@ Imports System.Text
     ''' periods are not reused.
     ''' </summary>
     Public Function ReturnNextPPId() As String
-        Dim nextDay As Integer = 0
-        Dim day As Integer
+        Dim highestId As Integer = 0
+        Dim id As Integer
         For Each progressPeriod As ProgressPeriod In m_colProgressPeriods
             ' Each period index must convert to an integer or this throws.
-            day = CType(progressPeriod.Index, Integer)
-            If day > nextDay Then
-                nextDay = day
+            id = CType(progressPeriod.Index, Integer)
+            If id > highestId Then
+                highestId = id
             End If
         Next
-        Return (nextDay + 1).ToString
+        Return (highestId + 1).ToString
     End Function
 
     ''' <summary>
@@ -1242,42 +1242,42 @@ Imports System.Text
     ''' </summary>
     Public Function ReturnNextVarId() As String
         Dim prefix As String = "var"
-        Dim nextDay As Integer = 0
-        Dim day As Integer
+        Dim highestId As Integer = 0
+        Dim id As Integer
         For Each v As iQUAVOVEXListable In m_colVariations
-            day = CType(v.Index.Replace(prefix, ""), Integer)
-            If day > nextDay Then
-                nextDay = day
+            id = CType(v.Index.Replace(prefix, ""), Integer)
+            If id > highestId Then
+                highestId = id
             End If
         Next
-        Return prefix & (nextDay + 1).ToString("00000")
+        Return prefix & (highestId + 1).ToString("00000")
     End Function
     ''' <summary>
     ''' Same scheme as variations with the prefix "pay". An empty list gives "pay00001".
     ''' </summary>
     Public Function ReturnNextAddPaymentId() As String
         Dim prefix As String = "pay"
-        Dim nextDay As Integer = 0
-        Dim day As Integer
+        Dim highestId As Integer = 0
+        Dim id As Integer
         For Each p As Construction In m_colAdditionalPayments
-            day = CType(p.Index.Replace(prefix, ""), Integer)
-            If day > nextDay Then
-                nextDay = day
+            id = CType(p.Index.Replace(prefix, ""), Integer)
+            If id > highestId Then
+                highestId = id
             End If
         Next
-        Return prefix & (nextDay + 1).ToString("00000")
+        Return prefix & (highestId + 1).ToString("00000")
     End Function
     ''' <summary>
     ''' Highest period index, or "0" when there are no periods.
     ''' </summary>
     Public Function CurrentPPKey() As String
         Dim maxValue As Integer = 0
-        Dim intDay As Integer
+        Dim intId As Integer
         If m_colProgressPeriods.Count > 0 Then
             For Each v As ProgressPeriod In m_colProgressPeriods
-                intDay = CType(v.Index, Integer)
-                If intDay > maxValue Then
-                    maxValue = intDay
+                intId = CType(v.Index, Integer)
+                If intId > maxValue Then
+                    maxValue = intId
                 End If
             Next
         End If

@@ -2375,8 +2375,8 @@ Public Class SpreadSheetManager
                     ' The value text is converted to Double implicitly. A missing or
                     ' non-numeric box throws and ends the whole read at that point, so items
                     ' after it keep their model values.
-                    Dim strVal As Double = elm.GetAttribute("value")
-                    con.AgreedCost = strVal
+                    Dim dblVal As Double = elm.GetAttribute("value")
+                    con.AgreedCost = dblVal
 
                 End If
 
@@ -2400,8 +2400,8 @@ Public Class SpreadSheetManager
             If intPPCount = 0 Then
                 ' The provisional sums box is only read at the tender stage.
                 elm = doc.GetElementById("con_PS")
-                Dim strVal As Double = elm.GetAttribute("value")
-                m_objSchedule.ProvisionalSumsContractCost = strVal
+                Dim dblVal As Double = elm.GetAttribute("value")
+                m_objSchedule.ProvisionalSumsContractCost = dblVal
 
             End If
 
@@ -2756,9 +2756,9 @@ Public Class SpreadSheetManager
         ' and gives an empty string.
         If Not strKey.Equals("PS") Then
 
-            Dim _int = Convert.ToInt32(strKey)
-            _int = _int + 1
-            Return _int.ToString("D2")
+            Dim intKey = Convert.ToInt32(strKey)
+            intKey = intKey + 1
+            Return intKey.ToString("D2")
 
         Else
             Return String.Empty
@@ -2775,9 +2775,9 @@ Public Class SpreadSheetManager
         ' Worked examples: "10" gives "09", and "00" gives "-01". "PS" gives an empty string.
         If Not strKey.Equals("PS") Then
 
-            Dim _int = Convert.ToInt32(strKey)
-            _int = _int - 1
-            Return _int.ToString("D2")
+            Dim intKey = Convert.ToInt32(strKey)
+            intKey = intKey - 1
+            Return intKey.ToString("D2")
 
         Else
             Return String.Empty

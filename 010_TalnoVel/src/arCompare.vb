@@ -337,14 +337,14 @@ Public Class arCompare
         Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
             If TypeOf obj Is compConstruction Then
 
-                Dim s2 As compConstruction
-                s2 = CType(obj, compConstruction)
+                Dim objOther As compConstruction
+                objOther = CType(obj, compConstruction)
 
                 If m_strKey = "PS" Then
-                    If s2.Key = "PS" Then
+                    If objOther.Key = "PS" Then
                         Return 0
 
-                    ElseIf s2.Key = "00" Then
+                    ElseIf objOther.Key = "00" Then
                         Return 1
 
                     Else
@@ -353,7 +353,7 @@ Public Class arCompare
 
                 Else
 
-                    If s2.Key = "PS" Then
+                    If objOther.Key = "PS" Then
                         If m_strKey = "00" Then
                             Return -1
                         Else
@@ -363,7 +363,7 @@ Public Class arCompare
                     Else
                         'Key must be convertible to integers 
                         'CInt(for construction) otherwise error will be thrown
-                        Return CInt(m_strKey).CompareTo(CInt(s2.Key))
+                        Return CInt(m_strKey).CompareTo(CInt(objOther.Key))
 
                     End If
                 End If
@@ -439,7 +439,7 @@ Public Class arCompare
     Private Sub arCompare_ReportStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ReportStart
         ' This matches the first entry of m_points. Each spreadsheet takes a 1.5in column: a 0.8in
         ' value box, then a 0.65in percent box.
-        Dim intStart As Double = 3
+        Dim dblStart As Double = 3
 
         Dim rtbCurrentST As DataDynamics.ActiveReports.RichTextBox
         Dim strNum As String
@@ -452,13 +452,13 @@ Public Class arCompare
             rtbCurrentST.Name = "sST" & strNum
             rtbCurrentST.Width = 1.5
             rtbCurrentST.RTF = m_printSettings.rtfReportString(xmlElement.GetAttribute("title"), FontStyle.Bold, clsPrintSettings.FontAlign.Centre)
-            rtbCurrentST.Location = New PointF(CSng(intStart), 0.063F)
+            rtbCurrentST.Location = New PointF(CSng(dblStart), 0.063F)
             rtbCurrentST.Height = 0.2
             Me.GroupHeader1.Controls.Add(rtbCurrentST)
 
             'Add Construction value RTF
             rtbCurrentST = New DataDynamics.ActiveReports.RichTextBox
-            rtbCurrentST.Location = New PointF(CSng(intStart), 0.063F)
+            rtbCurrentST.Location = New PointF(CSng(dblStart), 0.063F)
             rtbCurrentST.Width = 0.8
             ' The value box widens to 1.45in only for key "0" titled exactly "Pre-tender
             ' estimate". In that case its percent box gets zero width.
@@ -476,7 +476,7 @@ Public Class arCompare
             If strNum = "0" AndAlso xmlElement.GetAttribute("title") = "Pre-tender estimate" Then
                 rtbCurrentST.Width = 0.0
             End If
-            rtbCurrentST.Location = New PointF(CSng(intStart + 0.8), 0.063F)
+            rtbCurrentST.Location = New PointF(CSng(dblStart + 0.8), 0.063F)
             rtbCurrentST.Text = ""
             rtbCurrentST.Name = "consPercent_" & strNum
             Detail.Controls.Add(rtbCurrentST)
@@ -485,7 +485,7 @@ Public Class arCompare
             rtbCurrentST = New DataDynamics.ActiveReports.RichTextBox
             rtbCurrentST.Name = "sSTtotal_" & strNum
             rtbCurrentST.RTF = m_printSettings.rtfReportString(m_strCurrencySymbol & xmlElement.GetAttribute("contractSum"), FontStyle.Bold, clsPrintSettings.FontAlign.Right)
-            rtbCurrentST.Location = New PointF(CSng(intStart), 0.063F)
+            rtbCurrentST.Location = New PointF(CSng(dblStart), 0.063F)
             rtbCurrentST.Height = 0.2
 
 
@@ -516,29 +516,29 @@ Public Class arCompare
                 End If
 
                 rtbCurrentST.RTF = m_printSettings.rtfReportString("(" & xmlElement.GetAttribute("per") & "%)", FontStyle.Bold, clsPrintSettings.FontAlign.Right, oMColour)
-                rtbCurrentST.Location = New PointF(CSng(intStart + 0.8), 0.063F)
+                rtbCurrentST.Location = New PointF(CSng(dblStart + 0.8), 0.063F)
                 rtbCurrentST.Height = 0.2
                 rtbCurrentST.Width = 0.65
                 Me.ReportFooter.Controls.Add(rtbCurrentST)
             End If
 
-            intStart += 1.5
+            dblStart += 1.5
             m_intNumOfSpreadSheets += 1
             ' The right edge of the column is recorded before any extra gap is added below.
-            m_points.Add(intStart)
+            m_points.Add(dblStart)
 
             ' On A4, an extra inch is added after key 2 in portrait or key 3 in landscape. CDbl
             ' needs every spreadsheet key to be numeric.
             If m_printSettings.PaperIsPortrait Then
                 If m_printSettings.PapeName = "A4" Then
                     If CDbl(strNum) = 2 Then
-                        intStart += 1
+                        dblStart += 1
                     End If
                 End If
             Else
                 If m_printSettings.PapeName = "A4" Then
                     If CDbl(strNum) = 3 Then
-                        intStart += 1
+                        dblStart += 1
                     End If
                 End If
             End If
@@ -546,7 +546,7 @@ Public Class arCompare
         Next
 
         ' Example: portrait A4 with keys 0, 1 and 2 gives 3 + 3 × 1.5 + 1 = 8.5in.
-        Me.PrintWidth = CSng(intStart)
+        Me.PrintWidth = CSng(dblStart)
         lnFoot.Width = CSng(Me.PrintWidth - 0.063 + 0.025)
 
     End Sub

@@ -24,17 +24,17 @@ Public Class frmCreateNewSpreadsheet
     ''' <returns>String</returns>
     Friend ReadOnly Property NewSpreadSheetName() As String
         Get
-            Dim Location As String
+            Dim strName As String
             ' The extension test is case-sensitive, so a name ending in an upper-case form of the
             ' extension gets the extension added again.
             If txtFileName.Text.EndsWith("." & My.Settings.NBSCT_FILE_EXTENSION) Then
-                Location = txtFileName.Text.Trim
+                strName = txtFileName.Text.Trim
             Else
                 ' With "Job1" typed, this gives "Job1." followed by the configured extension; Trim
                 ' removes only leading and trailing spaces of the whole name.
-                Location = (txtFileName.Text & "." & My.Settings.NBSCT_FILE_EXTENSION).Trim
+                strName = (txtFileName.Text & "." & My.Settings.NBSCT_FILE_EXTENSION).Trim
             End If
-            Return Location
+            Return strName
         End Get
     End Property
     ''' <summary>

@@ -811,7 +811,7 @@ Public Class ucMain
         End Try
     End Function
 
-    Private Function CreateSpreadSheet(ByVal strSpreadSheetTitle As String, ByVal strSpreadSheetFileName As String, ByVal sSelectedQUAVOVEXFileName As NBSCTShared.QUAVOVEXFileType, _
+    Private Function CreateSpreadSheet(ByVal strSpreadSheetTitle As String, ByVal strSpreadSheetFileName As String, ByVal sSelectedQUAVOVEXFileType As NBSCTShared.QUAVOVEXFileType, _
                                         Optional ByVal strOriginalSchedule As String = "", _
                                         Optional ByVal strCAJobLoc As String = "", _
                                         Optional ByVal strCurrency As String = "GPB") As Boolean
@@ -825,7 +825,7 @@ Public Class ucMain
 
             If (File.GetAttributes(strOriginalSchedule) And FileAttributes.ReadOnly) = FileAttributes.ReadOnly Then
                 sExtension = String.Empty
-                Select Case sSelectedQUAVOVEXFileName
+                Select Case sSelectedQUAVOVEXFileType
                     Case NBSCTShared.QUAVOVEXFileType.QUAVOVEXBuildingSpecification, NBSCTShared.QUAVOVEXFileType.QUAVOVEXEngServicesSpecification, NBSCTShared.QUAVOVEXFileType.QUAVOVEXLandscapeSpecification
                         sExtension = "specification"
                     Case NBSCTShared.QUAVOVEXFileType.QUAVOVEXBuildingPreliminaries, NBSCTShared.QUAVOVEXFileType.QUAVOVEXEngServicesPreliminaries, NBSCTShared.QUAVOVEXFileType.QUAVOVEXLandscapePreliminaries
@@ -837,7 +837,7 @@ Public Class ucMain
                 Return False
             End If
 
-            Select Case sSelectedQUAVOVEXFileName
+            Select Case sSelectedQUAVOVEXFileType
 
                 Case NBSCTShared.QUAVOVEXFileType.QUAVOVEXScheduler
 
@@ -925,7 +925,7 @@ Public Class ucMain
                         Dim objSpecDataObj2 As QuavovexPerspective = New QuavovexPerspective
 
                         ' assign appropriate product ID value
-                        Select Case sSelectedQUAVOVEXFileName
+                        Select Case sSelectedQUAVOVEXFileType
                             Case NBSCTShared.QUAVOVEXFileType.QUAVOVEXBuildingPreliminaries, NBSCTShared.QUAVOVEXFileType.QUAVOVEXBuildingSpecification
                                 objSpecDataObj2.ProductId = smProductID.Building
                             Case NBSCTShared.QUAVOVEXFileType.QUAVOVEXEngServicesPreliminaries, NBSCTShared.QUAVOVEXFileType.QUAVOVEXEngServicesSpecification
