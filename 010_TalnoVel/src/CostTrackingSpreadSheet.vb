@@ -1212,8 +1212,7 @@ Imports System.Text
         Dim prev As Double = 0
         Dim current As Double = ReturnTotalCostForWorkCompleted(key)
         If key <> "1" Then
-            Dim previous As String = CStr(CInt(key) - 1)
-            prev = ReturnTotalCostForWorkCompleted(previous)
+            prev = ReturnTotalCostForWorkCompleted(CStr(CInt(key) - 1))
         End If
 
         Return (current - prev)

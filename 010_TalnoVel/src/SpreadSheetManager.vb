@@ -460,8 +460,7 @@ Public Class SpreadSheetManager
                     'new
                     .PPName = m_objSchedule.ReturnThisProgressPeriodTitle(strFilter)
                     .AmountDue = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(m_objSchedule.ReturnAmountToPayThisProgressPeriod(strFilter))
-                    Dim dblVal = m_objSchedule.ReturnCertifiedCostToDate(strFilter)
-                    .AmountToDate = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(dblVal)
+                    .AmountToDate = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(m_objSchedule.ReturnCertifiedCostToDate(strFilter))
                 Catch ex As Exception
 
                 End Try
@@ -470,8 +469,7 @@ Public Class SpreadSheetManager
                 ' With no filter the current period drives the figures.
                 .PPName = m_objSchedule.ReturnThisProgressPeriodTitle(m_objSchedule.CurrentPPKey)
                 .AmountDue = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(m_objSchedule.ReturnAmountToPayThisProgressPeriod(m_objSchedule.CurrentPPKey))
-                Dim dblVal = m_objSchedule.ReturnCertifiedCostToDate()
-                .AmountToDate = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(dblVal)
+                .AmountToDate = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(m_objSchedule.ReturnCertifiedCostToDate())
             End If
             ' The revised contract sum ignores the filter.
             .RevisedContractSum = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(m_objSchedule.ReturnContractSum)
@@ -1384,8 +1382,7 @@ Public Class SpreadSheetManager
         Dim writer As IO.StringWriter = New IO.StringWriter
         xmlDoc.DocumentElement.SetAttribute("resourcePath", MakeResource(enResType.enrtDataWithPath, ""))
         xTran.Transform(xmlDoc, Nothing, writer)
-        Dim _ret = writer.ToString
-        Return _ret
+        Return writer.ToString
     End Function
 
 #End Region

@@ -22,8 +22,7 @@ Public Class arAdditionalItems
         ' requested.
         If bDisplayTotal Then
             Me.GroupFooter1.Visible = True
-            Dim strFormatedNumber As String = m_printSSheet.ReturnFormatedNumberForPrinting(m_printSSheet.ReturnContractSum())
-            rtbTenderTotalRECS.RTF = m_printSettings.rtfReportString(strFormatedNumber, Drawing.FontStyle.Bold, clsPrintSettings.FontAlign.Left)
+            rtbTenderTotalRECS.RTF = m_printSettings.rtfReportString(m_printSSheet.ReturnFormatedNumberForPrinting(m_printSSheet.ReturnContractSum()), Drawing.FontStyle.Bold, clsPrintSettings.FontAlign.Left)
             rtbTenderTotalRECS.SelectionAlignment = DataDynamics.ActiveReports.TextAlignment.Right
 
             rtbREConSumLabel.RTF = m_printSettings.rtfReportString("Revised estimate contract sum", Drawing.FontStyle.Bold, clsPrintSettings.FontAlign.Left, Drawing.Color.Black)
@@ -35,13 +34,11 @@ Public Class arAdditionalItems
             m_boolIsVariations = True
             ' The bound list sets how many detail rows are printed. Detail_Format fills each row
             ' from the same list by m_intCurrent.
-            Dim dsSource As New DataDynamics.ActiveReports.DataSources.ListDataSource(m_printSSheet.Variations)
-            Me.DataSource = dsSource
+            Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_printSSheet.Variations)
         Else
             rtbSectionTitle.RTF = m_printSettings.rtfReportString("Addional payments (%1)".Replace("%1", m_printSSheet.AdditionalPayments.Count), Drawing.FontStyle.Bold, clsPrintSettings.FontAlign.Left)
             m_boolIsVariations = False
-            Dim dsSource As New DataDynamics.ActiveReports.DataSources.ListDataSource(m_printSSheet.AdditionalPayments)
-            Me.DataSource = dsSource
+            Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_printSSheet.AdditionalPayments)
         End If
     End Sub
 

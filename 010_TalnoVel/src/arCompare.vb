@@ -108,10 +108,7 @@ Public Class arCompare
         ' before it is bound.
         m_lstCons.Sort()
 
-        Dim dataSource As DataDynamics.ActiveReports.DataSources.ListDataSource
-        dataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstCons)
-
-        Me.DataSource = dataSource
+        Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstCons)
 
     End Sub
 

@@ -78,12 +78,9 @@ Public Class arCostTrackMain
         rtbTenderTotalOCS.RTF = m_printSettings.rtfReportString(m_printSSheet.ReturnFormatedNumberForPrinting(m_printSSheet.ReturnTenderSum()), Drawing.FontStyle.Bold, clsPrintSettings.FontAlign.Right)
         rtbOCSTitle.RTF = m_printSettings.rtfReportString("Original contract sum", Drawing.FontStyle.Bold, clsPrintSettings.FontAlign.Left, Color.Black)
 
-        Dim DS As DataDynamics.ActiveReports.DataSources.ListDataSource
-
         ' The data source drives how many times Detail_Format fires. Detail_Format reads the same
         ' m_Cons by position, so both must see the same list in the same order.
-        DS = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_Cons)
-        Me.DataSource = DS
+        Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_Cons)
 
         rtbTitle.RTF = m_printSettings.rtfReportString(objPrintSpreadSheet.Title, 12, Drawing.FontStyle.Bold, clsPrintSettings.FontAlign.Left, Color.Black)
         rtbItem.RTF = m_printSettings.rtfReportString("Item", Drawing.FontStyle.Bold, clsPrintSettings.FontAlign.Left)

@@ -176,8 +176,7 @@ Public Class frmCostTrackingCompare
                 xmlItem.SetAttribute("key", CStr(i))
                 xmlItem.SetAttribute("price", CostTrackingSpreadSheet.ReturnFormatedNumberAsString(dblPrice))
                 If i > 0 Then
-                    Dim strPer As String = PercentDifference(dblBase, dblPrice)
-                    xmlItem.SetAttribute("per", strPer)
+                    xmlItem.SetAttribute("per", PercentDifference(dblBase, dblPrice))
                     xmlItem.SetAttribute("color", CStr(Math.Sign(dblPrice - dblBase)))
                 End If
                 xmlCon.AppendChild(xmlItem)
