@@ -1409,7 +1409,7 @@ Imports System.Text
     Public Sub WriteXml(ByVal writer As System.Xml.XmlWriter) Implements System.Xml.Serialization.IXmlSerializable.WriteXml
         ' Raw output goes inside the serializer's root element unchanged, so the file nests
         ' Schedule within that root.
-        writer.WriteRaw(ReturnXML.OuterXml.ToString)
+        writer.WriteRaw(ReturnXML.OuterXml)
     End Sub
 #End Region
 

@@ -343,7 +343,7 @@ Public Class SpreadSheetManager
                         hasPPs = True
                     End If
                     m_SSViewTop.Init(wDocumentTop, _
-                                    xmlRoot.GetAttribute("title").ToString, _
+                                    xmlRoot.GetAttribute("title"), _
                                     m_objSchedule.isSpecifierSpreadSheet, _
                                     hasPPs)
 
