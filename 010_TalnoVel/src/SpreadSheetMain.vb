@@ -48,7 +48,7 @@ Public Class SpreadSheetMain
 
 
 
-    Friend Sub Rezize()
+    Friend Sub Resize()
 
  
     End Sub

@@ -2442,7 +2442,7 @@ Public Class SpreadSheetManager
                 Dim frmUnpriced As New frmUnpricedConstructions
                 '--Can a message appear greyed out on the screen to prevent an overwhelming list ??
                 If m_objSchedule.isSpecifierSpreadSheet Then
-                    frmUnpriced.NotCostructions = True
+                    frmUnpriced.NotConstructions = True
                 End If
                 frmUnpriced.SetUnpricedConstructions(oList)
 
@@ -2555,7 +2555,7 @@ Public Class SpreadSheetManager
                 RaiseEvent EnableSaveItems(True)
                 LoadAndDisplayModelFromObject()
                 ' Called after the reload has rendered the new period column.
-                m_SSViewMain.Rezize()
+                m_SSViewMain.Resize()
             End If
         End If
 

@@ -14,7 +14,7 @@ Public Class frmUnpricedConstructions
             + "You will still be able to mark them as complete, but you will not be able to" + vbNewLine _
             + "track their cost."
 
-        ' Load reads this flag, so NotCostructions must be set before the form is shown; the
+        ' Load reads this flag, so NotConstructions must be set before the form is shown; the
         ' replace is case-sensitive and only changes lowercase "constructions".
         If m_boolNotConstructions Then
             lblText1.Text = lblText1.Text.Replace("constructions", "contract items")
@@ -23,7 +23,7 @@ Public Class frmUnpricedConstructions
         End If
     End Sub
 
-    WriteOnly Property NotCostructions() As Boolean
+    WriteOnly Property NotConstructions() As Boolean
         Set(ByVal value As Boolean)
             m_boolNotConstructions = value
         End Set
