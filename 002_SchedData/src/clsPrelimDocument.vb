@@ -392,7 +392,7 @@ Public Class clsPrelimDocument
     Public Function GetSectionsForTextExport(Optional ByVal idList As List(Of String) = Nothing) As XmlDocument
         Dim secCurrent As clsPrelimSection
         Dim secList As List(Of clsPrelimSection)
-        Dim strHeading As XmlElement
+        Dim xeHeading As XmlElement
         Dim doc As New XmlDocument
         Dim ele As XmlElement
         doc.LoadXml("<TextExport/>")
@@ -405,17 +405,17 @@ Public Class clsPrelimDocument
         End If
 
         For Each secCurrent In secList
-            strHeading = CType(doc.ImportNode(secCurrent.SectionXML.SelectSingleNode("//SectionHeading"), True), XmlElement)
+            xeHeading = CType(doc.ImportNode(secCurrent.SectionXML.SelectSingleNode("//SectionHeading"), True), XmlElement)
 
-            For Each clause As XmlElement In strHeading.SelectNodes("//Clause")
+            For Each clause As XmlElement In xeHeading.SelectNodes("//Clause")
                 If clause.GetAttribute("chk") <> "1" Then
                     ' RemoveChild only removes direct children, so clauses must sit directly under
                     ' SectionHeading.
-                    strHeading.RemoveChild(clause)
+                    xeHeading.RemoveChild(clause)
                 End If
             Next
 
-            ele.AppendChild(strHeading)
+            ele.AppendChild(xeHeading)
         Next
 
         Return doc

@@ -175,18 +175,18 @@ Public Class clsPrelimSection
 
 
     ''' <summary>
-    ''' Same lookup as GetNamedClause, but by id. The parameter holds the id.
+    ''' Same lookup as GetNamedClause, but by id.
     ''' </summary>
-    Public Function GetNamedClauseFromID(ByVal strClauseTitle As String) As XmlDocument
+    Public Function GetNamedClauseFromID(ByVal strClauseID As String) As XmlDocument
         Dim clauseXML As New XmlDocument
         Dim strStylesheet As String
         Dim strClausePath As String = "//Clause[@id='%1'][@chk='1'][@disabled='0']"
-        strClausePath = strClausePath.Replace("%1", strClauseTitle)
+        strClausePath = strClausePath.Replace("%1", strClauseID)
         strStylesheet = m_xmlDoc.SelectSingleNode("//StyleSheet").OuterXml
 
         If m_xmlDoc.SelectSingleNode(strClausePath) Is Nothing Then
             strClausePath = "//Clause[@id='%1'][@heading='1'][@disabled='0']"
-            strClausePath = strClausePath.Replace("%1", strClauseTitle)
+            strClausePath = strClausePath.Replace("%1", strClauseID)
         End If
 
         clauseXML.LoadXml("<Fragment>" & strStylesheet & m_xmlDoc.SelectSingleNode(strClausePath).OuterXml & "</Fragment>")

@@ -48,13 +48,13 @@ Public Class clsPrintStyleElement
         If Not xmlFont Is Nothing Then '  Load up the settings
             ' When a Font element is present it must hold FontFamily, PointSize and FontStyle
             ' children.
-            Dim strTemp As String = xmlFont.SelectSingleNode("FontFamily").InnerText
+            Dim strFontFamily As String = xmlFont.SelectSingleNode("FontFamily").InnerText
             m_FontFamily = Nothing
             ' Only a family installed on this machine is used, matched by exact name. Anything
             ' else falls back to Arial.
             For Each mFam As FontFamily In FontFamily.Families()
-                If mFam.Name = strTemp Then
-                    m_FontFamily = New FontFamily(strTemp)
+                If mFam.Name = strFontFamily Then
+                    m_FontFamily = New FontFamily(strFontFamily)
                     Exit For
                 End If
             Next

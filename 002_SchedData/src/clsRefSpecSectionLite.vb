@@ -137,8 +137,8 @@ Public Class clsRefSpecSectionLite
     ''' </summary>
     Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
         If TypeOf obj Is clsRefSpecSectionLite Then
-            Dim s2 As clsRefSpecSectionLite = obj
-            Return m_strSectionKey.CompareTo(s2.SectionKey)
+            Dim objOther As clsRefSpecSectionLite = obj
+            Return m_strSectionKey.CompareTo(objOther.SectionKey)
         Else
             Throw New ArgumentException("object is not a clsSectionLite construct")
         End If

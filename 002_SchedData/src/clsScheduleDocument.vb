@@ -227,7 +227,7 @@ Public Class clsScheduleDocument
         m_objFileAccessor.CleanUp()
 
         Dim sSchedOfWorkSheet, sRefSpecStyleSheet As clsPrintStyleSheet
-        Dim strSchedule As String
+        Dim strVersion As String
 
         Dim xmlDoc As New XmlDocument
         ' By this point both streams exist, but each must hold well-formed XML or LoadXml throws.
@@ -235,7 +235,7 @@ Public Class clsScheduleDocument
         m_objFileAccessor.CleanUp()
 
         sSchedOfWorkSheet = New clsPrintStyleSheet(xmlDoc, "ScheduleOfWork")
-        strSchedule = ""
+        strVersion = ""
 
         '********************************************
         'This is the new print style sheet for QUAVOVEX 2.0, used to update existing projects
@@ -245,13 +245,13 @@ Public Class clsScheduleDocument
         xmlMasterDoc.LoadXml(My.Resources.MasterDoc)
         Dim xmlMasterRefSpec, xmlMasterOfWork, xmlMasterRefSpecLine, xmlMasterOfWorkLine As XmlElement
         Dim masterOfWorkStyle, masterRefSpecStyle As clsPrintStyleElement
-        strSchedule = xmlDoc.DocumentElement.GetAttribute("version")
+        strVersion = xmlDoc.DocumentElement.GetAttribute("version")
 
 
         xmlMasterOfWork = xmlMasterDoc.SelectSingleNode("//StyleSheet[@id='ScheduleOfWork']")
 
         ' Migration
-        If strSchedule = "" OrElse strSchedule > xmlMasterOfWork.GetAttribute("version") Then
+        If strVersion = "" OrElse strVersion > xmlMasterOfWork.GetAttribute("version") Then
             ' add any new styles
             For Each xmlMasterOfWorkLine In xmlMasterDoc.SelectNodes("//StyleSheet[@id='ScheduleOfWork']/Styles/StyleElement")
                 ' Styles already in the file are never overwritten. Only master ids the sheet
@@ -274,12 +274,12 @@ Public Class clsScheduleDocument
 
         sRefSpecStyleSheet = New clsPrintStyleSheet(xmlDoc, "RefSpec")
 
-        strSchedule = xmlDoc.DocumentElement.GetAttribute("version")
+        strVersion = xmlDoc.DocumentElement.GetAttribute("version")
 
         xmlMasterRefSpec = xmlMasterDoc.SelectSingleNode("//StyleSheet[@id='RefSpec']")
 
         ' Migration
-        If strSchedule = "" OrElse strSchedule > xmlMasterRefSpec.GetAttribute("version") Then
+        If strVersion = "" OrElse strVersion > xmlMasterRefSpec.GetAttribute("version") Then
             ' add any new styles
             For Each xmlMasterRefSpecLine In xmlMasterRefSpec.SelectNodes("//StyleSheet[@id='RefSpec']/Styles/StyleElement")
                 If sRefSpecStyleSheet.GetSelectedStyle(xmlMasterRefSpecLine.GetAttribute("id")) Is Nothing Then
