@@ -302,7 +302,7 @@ Public Class clsPrelimDocument
     Public Function GetNamedPrintStyleSheet(ByVal strName As String) As clsPrintStyleSheet Implements iQUAVOVEXDocument.GetNamedPrintStyleSheet
         If m_objPrintStyleSheets IsNot Nothing Then
             ' Item throws KeyNotFoundException for any name other than those loaded.
-            Return CType(m_objPrintStyleSheets.Item(strName), clsPrintStyleSheet)
+            Return m_objPrintStyleSheets.Item(strName)
         Else
             Return Nothing
         End If
@@ -344,7 +344,7 @@ Public Class clsPrelimDocument
         Dim sectionCurrent As clsPrelimSection
         Dim id As String
         For Each id In idList
-            sectionCurrent = CType(m_objSections.Item(id), clsPrelimSection)
+            sectionCurrent = m_objSections.Item(id)
             If sectionCurrent IsNot Nothing Then
                 lsSections.Add(sectionCurrent)
             End If
