@@ -126,9 +126,8 @@ Public Class clsFileAccessor
         Try
             Dim objStore As dStorage = StoreGet(strPath)
             If Not objStore Is Nothing Then
-                Dim objStream As dStream = objStore.OpenStream(strStreamName, STGM.STGM_READWRITE _
+                Return objStore.OpenStream(strStreamName, STGM.STGM_READWRITE _
                     Or STGM.STGM_SHARE_EXCLUSIVE)
-                Return objStream
             Else
                 Return Nothing
             End If
@@ -141,9 +140,8 @@ Public Class clsFileAccessor
     Friend Function StreamGet(ByVal objStore As dStorage, ByVal strStreamName As String) As dStream
         Try
             If Not objStore Is Nothing Then
-                Dim objStream As dStream = objStore.OpenStream(strStreamName, STGM.STGM_READWRITE _
+                Return objStore.OpenStream(strStreamName, STGM.STGM_READWRITE _
                     Or STGM.STGM_SHARE_EXCLUSIVE)
-                Return objStream
             Else
                 Return Nothing
             End If

@@ -233,11 +233,9 @@ Public Class clsPrelimDocument
 
                 If xmlStyleSheetsTemp.SelectSingleNode("//StyleSheet[@id='Prelims']") Is Nothing Then
 
-                    Dim strNodePath As String
                     Dim xeTemp As XmlElement
-                    strNodePath = "//StyleSheet[@id='Prelims']"
 
-                    xeTemp = CType(xmlStyleSheetsTemp.ImportNode(xmlMaster.SelectSingleNode(strNodePath), True), XmlElement)
+                    xeTemp = CType(xmlStyleSheetsTemp.ImportNode(xmlMaster.SelectSingleNode("//StyleSheet[@id='Prelims']"), True), XmlElement)
                     xmlStyleSheetsTemp.SelectSingleNode("//PrintSettings").AppendChild(xeTemp)
 
                 End If

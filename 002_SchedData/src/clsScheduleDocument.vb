@@ -355,9 +355,7 @@ Public Class clsScheduleDocument
 
                 'Check that the user settings is not empty of style sheets, if it is then copy in the default new ones
                 If xmlUserSettings.SelectSingleNode("//StyleSheet[@id='RefSpec']") Is Nothing Then
-                    Dim XPATH1 As String = "//StyleSheet[@id='RefSpec']"
-
-                    Dim xmlRefSpec As XmlElement = xmlUserSettings.ImportNode(xmlNewPrintDoc.SelectSingleNode(XPATH1), True)
+                    Dim xmlRefSpec As XmlElement = xmlUserSettings.ImportNode(xmlNewPrintDoc.SelectSingleNode("//StyleSheet[@id='RefSpec']"), True)
 
                     ' The user file must have a PrintSettings element. Otherwise AppendChild
                     ' throws and the catch returns the defaults, discarding the user file.
@@ -365,9 +363,7 @@ Public Class clsScheduleDocument
                 End If
 
                 If xmlUserSettings.SelectSingleNode("//StyleSheet[@id='ScheduleOfWork']") Is Nothing Then
-                    Dim XPATH2 As String = "//StyleSheet[@id='ScheduleOfWork']"
-
-                    Dim xmlSOW As XmlElement = xmlUserSettings.ImportNode(xmlNewPrintDoc.SelectSingleNode(XPATH2), True)
+                    Dim xmlSOW As XmlElement = xmlUserSettings.ImportNode(xmlNewPrintDoc.SelectSingleNode("//StyleSheet[@id='ScheduleOfWork']"), True)
 
                     xmlUserSettings.SelectSingleNode("//PrintSettings").AppendChild(xmlSOW)
                 End If
