@@ -12,10 +12,10 @@ Public Class clsPrintStyleSheet
     Private m_Styles As Dictionary(Of String, clsPrintStyleElement) 'List of styles the saved document can use
     Private m_HFStyles As Dictionary(Of String, clsPrintStyleElement) 'List of H/F styles the saved document can use
 
-    Private m_intTopMargin As Single = 2
-    Private m_intLeftMargin As Single = 3
-    Private m_intRightMargin As Single = 2
-    Private m_intBottomMargin As Single = 2
+    Private m_singTopMargin As Single = 2
+    Private m_singLeftMargin As Single = 3
+    Private m_singRightMargin As Single = 2
+    Private m_singBottomMargin As Single = 2
     Private m_singPaperWidth As Single
     Private m_strHeaderLeft As String
     Private m_strHeaderCentre As String
@@ -94,10 +94,10 @@ Public Class clsPrintStyleSheet
                     ' assigned again afterwards. For example, "abc" gives 2, not 0. Parsing uses
                     ' the current culture, the same culture the saving code uses to write these
                     ' numbers.
-                    If Single.TryParse(elementDocSettings.SelectSingleNode("Top").InnerText, m_intTopMargin) = False Then m_intTopMargin = 2
-                    If Single.TryParse(elementDocSettings.SelectSingleNode("Left").InnerText, m_intLeftMargin) = False Then m_intLeftMargin = 3
-                    If Single.TryParse(elementDocSettings.SelectSingleNode("Right").InnerText, m_intRightMargin) = False Then m_intRightMargin = 2
-                    If Single.TryParse(elementDocSettings.SelectSingleNode("Bottom").InnerText, m_intBottomMargin) = False Then m_intBottomMargin = 2
+                    If Single.TryParse(elementDocSettings.SelectSingleNode("Top").InnerText, m_singTopMargin) = False Then m_singTopMargin = 2
+                    If Single.TryParse(elementDocSettings.SelectSingleNode("Left").InnerText, m_singLeftMargin) = False Then m_singLeftMargin = 3
+                    If Single.TryParse(elementDocSettings.SelectSingleNode("Right").InnerText, m_singRightMargin) = False Then m_singRightMargin = 2
+                    If Single.TryParse(elementDocSettings.SelectSingleNode("Bottom").InnerText, m_singBottomMargin) = False Then m_singBottomMargin = 2
                 Case "Headers"
                     m_strHeaderLeft = elementDocSettings.SelectSingleNode("Left").InnerText
                     m_strHeaderCentre = elementDocSettings.SelectSingleNode("Center").InnerText
@@ -255,34 +255,34 @@ Public Class clsPrintStyleSheet
     End Property
     Public Property MarginTop() As Single
         Get
-            Return m_intTopMargin
+            Return m_singTopMargin
         End Get
         Set(ByVal value As Single)
-            m_intTopMargin = value
+            m_singTopMargin = value
         End Set
     End Property
     Public Property MarginLeft() As Single
         Get
-            Return m_intLeftMargin
+            Return m_singLeftMargin
         End Get
         Set(ByVal value As Single)
-            m_intLeftMargin = value
+            m_singLeftMargin = value
         End Set
     End Property
     Public Property MarginRight() As Single
         Get
-            Return m_intRightMargin
+            Return m_singRightMargin
         End Get
         Set(ByVal value As Single)
-            m_intRightMargin = value
+            m_singRightMargin = value
         End Set
     End Property
     Public Property MarginBottom() As Single
         Get
-            Return m_intBottomMargin
+            Return m_singBottomMargin
         End Get
         Set(ByVal value As Single)
-            m_intBottomMargin = value
+            m_singBottomMargin = value
         End Set
     End Property
     ''' <summary>
@@ -618,16 +618,16 @@ Public Class clsPrintStyleSheet
         'Margins
         elementSubB = xmlDoc.CreateElement("Margins")
         elementSubC = xmlDoc.CreateElement("Top")
-        elementSubC.InnerText = m_intTopMargin
+        elementSubC.InnerText = m_singTopMargin
         elementSubB.AppendChild(elementSubC)
         elementSubC = xmlDoc.CreateElement("Left")
-        elementSubC.InnerText = m_intLeftMargin
+        elementSubC.InnerText = m_singLeftMargin
         elementSubB.AppendChild(elementSubC)
         elementSubC = xmlDoc.CreateElement("Right")
-        elementSubC.InnerText = m_intRightMargin
+        elementSubC.InnerText = m_singRightMargin
         elementSubB.AppendChild(elementSubC)
         elementSubC = xmlDoc.CreateElement("Bottom")
-        elementSubC.InnerText = m_intBottomMargin
+        elementSubC.InnerText = m_singBottomMargin
         elementSubB.AppendChild(elementSubC)
         elementSubA.AppendChild(elementSubB)
         'Headers
