@@ -66,11 +66,11 @@ Public Class ucProxySettings
             ' test.
             srv.clsSoapHeaderAuthValue = authHeader
 
-            Dim json As GetVersionsResultProduct() = srv.GetVersions()
+            Dim objResult As GetVersionsResultProduct() = srv.GetVersions()
 
             Cursor = Cursors.Default
             ' A Nothing result without an exception is reported as unverified, not as a failure.
-            If Not json Is Nothing Then
+            If Not objResult Is Nothing Then
                 MessageBox.Show("Connection test succeeded", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Else
                 MessageBox.Show("Unable to verify test connection.", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -78,17 +78,17 @@ Public Class ucProxySettings
 
         Catch ex As Exception
             Cursor = Cursors.Default
-            Dim s As String = "Unable to connect to remote server."
+            Dim strMessage As String = "Unable to connect to remote server."
             If My.Computer.Network.IsAvailable = False Then
-                s = "Unable to detect network connection"
+                strMessage = "Unable to detect network connection"
             End If
             ' 407 is the HTTP proxy-authentication-required status. It is matched by message text
             ' and checked last, so it overrides the network message.
             If ex.Message.StartsWith("The request failed with HTTP status 407") Then
-                s = "Authentication has failed"
+                strMessage = "Authentication has failed"
             End If
 
-            MessageBox.Show(s, "QUAVOVEX Perspective", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(strMessage, "QUAVOVEX Perspective", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Finally
             If Not srv Is Nothing Then
                 srv.Dispose()
@@ -168,14 +168,14 @@ Public Class ucProxySettings
 
     Private Sub rbBasicAuth_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles rbBasicAuth.CheckedChanged
 
-        Dim b As Boolean = Me.rbBasicAuth.Checked
-        Me.lblUsername.Enabled = b
-        Me.txtUsername.Enabled = b
-        Me.lblPassword.Enabled = b
-        Me.txtPassword.Enabled = b
-        Me.lblPassword2.Enabled = b
-        Me.txtPassword2.Enabled = b
-        If b = True Then
+        Dim boolBasicAuth As Boolean = Me.rbBasicAuth.Checked
+        Me.lblUsername.Enabled = boolBasicAuth
+        Me.txtUsername.Enabled = boolBasicAuth
+        Me.lblPassword.Enabled = boolBasicAuth
+        Me.txtPassword.Enabled = boolBasicAuth
+        Me.lblPassword2.Enabled = boolBasicAuth
+        Me.txtPassword2.Enabled = boolBasicAuth
+        If boolBasicAuth = True Then
             Me.txtUsername.SelectAll()
             Me.txtUsername.Focus()
         End If
