@@ -233,11 +233,9 @@ Public Class clsPrelimDocument
 
                 If xmlStyleSheetsTemp.SelectSingleNode("//StyleSheet[@id='Prelims']") Is Nothing Then
 
-                    Dim strNodePath As String
                     Dim xeTemp As XmlElement
-                    strNodePath = "//StyleSheet[@id='Prelims']"
 
-                    xeTemp = CType(xmlStyleSheetsTemp.ImportNode(xmlMaster.SelectSingleNode(strNodePath), True), XmlElement)
+                    xeTemp = CType(xmlStyleSheetsTemp.ImportNode(xmlMaster.SelectSingleNode("//StyleSheet[@id='Prelims']"), True), XmlElement)
                     xmlStyleSheetsTemp.SelectSingleNode("//PrintSettings").AppendChild(xeTemp)
 
                 End If
@@ -302,7 +300,7 @@ Public Class clsPrelimDocument
     Public Function GetNamedPrintStyleSheet(ByVal strName As String) As clsPrintStyleSheet Implements iQUAVOVEXDocument.GetNamedPrintStyleSheet
         If m_objPrintStyleSheets IsNot Nothing Then
             ' Item throws KeyNotFoundException for any name other than those loaded.
-            Return CType(m_objPrintStyleSheets.Item(strName), clsPrintStyleSheet)
+            Return m_objPrintStyleSheets.Item(strName)
         Else
             Return Nothing
         End If
@@ -344,7 +342,7 @@ Public Class clsPrelimDocument
         Dim sectionCurrent As clsPrelimSection
         Dim id As String
         For Each id In idList
-            sectionCurrent = CType(m_objSections.Item(id), clsPrelimSection)
+            sectionCurrent = m_objSections.Item(id)
             If sectionCurrent IsNot Nothing Then
                 lsSections.Add(sectionCurrent)
             End If
@@ -392,7 +390,7 @@ Public Class clsPrelimDocument
     Public Function GetSectionsForTextExport(Optional ByVal idList As List(Of String) = Nothing) As XmlDocument
         Dim secCurrent As clsPrelimSection
         Dim secList As List(Of clsPrelimSection)
-        Dim strHeading As XmlElement
+        Dim xeHeading As XmlElement
         Dim doc As New XmlDocument
         Dim ele As XmlElement
         doc.LoadXml("<TextExport/>")
@@ -405,17 +403,17 @@ Public Class clsPrelimDocument
         End If
 
         For Each secCurrent In secList
-            strHeading = CType(doc.ImportNode(secCurrent.SectionXML.SelectSingleNode("//SectionHeading"), True), XmlElement)
+            xeHeading = CType(doc.ImportNode(secCurrent.SectionXML.SelectSingleNode("//SectionHeading"), True), XmlElement)
 
-            For Each clause As XmlElement In strHeading.SelectNodes("//Clause")
+            For Each clause As XmlElement In xeHeading.SelectNodes("//Clause")
                 If clause.GetAttribute("chk") <> "1" Then
                     ' RemoveChild only removes direct children, so clauses must sit directly under
                     ' SectionHeading.
-                    strHeading.RemoveChild(clause)
+                    xeHeading.RemoveChild(clause)
                 End If
             Next
 
-            ele.AppendChild(strHeading)
+            ele.AppendChild(xeHeading)
         Next
 
         Return doc

@@ -227,7 +227,7 @@ Public Class clsScheduleDocument
         m_objFileAccessor.CleanUp()
 
         Dim sSchedOfWorkSheet, sRefSpecStyleSheet As clsPrintStyleSheet
-        Dim strSchedule As String
+        Dim strVersion As String
 
         Dim xmlDoc As New XmlDocument
         ' By this point both streams exist, but each must hold well-formed XML or LoadXml throws.
@@ -235,7 +235,7 @@ Public Class clsScheduleDocument
         m_objFileAccessor.CleanUp()
 
         sSchedOfWorkSheet = New clsPrintStyleSheet(xmlDoc, "ScheduleOfWork")
-        strSchedule = ""
+        strVersion = ""
 
         '********************************************
         'This is the new print style sheet for QUAVOVEX 2.0, used to update existing projects
@@ -245,13 +245,13 @@ Public Class clsScheduleDocument
         xmlMasterDoc.LoadXml(My.Resources.MasterDoc)
         Dim xmlMasterRefSpec, xmlMasterOfWork, xmlMasterRefSpecLine, xmlMasterOfWorkLine As XmlElement
         Dim masterOfWorkStyle, masterRefSpecStyle As clsPrintStyleElement
-        strSchedule = xmlDoc.DocumentElement.GetAttribute("version")
+        strVersion = xmlDoc.DocumentElement.GetAttribute("version")
 
 
         xmlMasterOfWork = xmlMasterDoc.SelectSingleNode("//StyleSheet[@id='ScheduleOfWork']")
 
         ' Migration
-        If strSchedule = "" OrElse strSchedule > xmlMasterOfWork.GetAttribute("version") Then
+        If strVersion = "" OrElse strVersion > xmlMasterOfWork.GetAttribute("version") Then
             ' add any new styles
             For Each xmlMasterOfWorkLine In xmlMasterDoc.SelectNodes("//StyleSheet[@id='ScheduleOfWork']/Styles/StyleElement")
                 ' Styles already in the file are never overwritten. Only master ids the sheet
@@ -274,12 +274,12 @@ Public Class clsScheduleDocument
 
         sRefSpecStyleSheet = New clsPrintStyleSheet(xmlDoc, "RefSpec")
 
-        strSchedule = xmlDoc.DocumentElement.GetAttribute("version")
+        strVersion = xmlDoc.DocumentElement.GetAttribute("version")
 
         xmlMasterRefSpec = xmlMasterDoc.SelectSingleNode("//StyleSheet[@id='RefSpec']")
 
         ' Migration
-        If strSchedule = "" OrElse strSchedule > xmlMasterRefSpec.GetAttribute("version") Then
+        If strVersion = "" OrElse strVersion > xmlMasterRefSpec.GetAttribute("version") Then
             ' add any new styles
             For Each xmlMasterRefSpecLine In xmlMasterRefSpec.SelectNodes("//StyleSheet[@id='RefSpec']/Styles/StyleElement")
                 If sRefSpecStyleSheet.GetSelectedStyle(xmlMasterRefSpecLine.GetAttribute("id")) Is Nothing Then
@@ -355,9 +355,7 @@ Public Class clsScheduleDocument
 
                 'Check that the user settings is not empty of style sheets, if it is then copy in the default new ones
                 If xmlUserSettings.SelectSingleNode("//StyleSheet[@id='RefSpec']") Is Nothing Then
-                    Dim XPATH1 As String = "//StyleSheet[@id='RefSpec']"
-
-                    Dim xmlRefSpec As XmlElement = xmlUserSettings.ImportNode(xmlNewPrintDoc.SelectSingleNode(XPATH1), True)
+                    Dim xmlRefSpec As XmlElement = xmlUserSettings.ImportNode(xmlNewPrintDoc.SelectSingleNode("//StyleSheet[@id='RefSpec']"), True)
 
                     ' The user file must have a PrintSettings element. Otherwise AppendChild
                     ' throws and the catch returns the defaults, discarding the user file.
@@ -365,9 +363,7 @@ Public Class clsScheduleDocument
                 End If
 
                 If xmlUserSettings.SelectSingleNode("//StyleSheet[@id='ScheduleOfWork']") Is Nothing Then
-                    Dim XPATH2 As String = "//StyleSheet[@id='ScheduleOfWork']"
-
-                    Dim xmlSOW As XmlElement = xmlUserSettings.ImportNode(xmlNewPrintDoc.SelectSingleNode(XPATH2), True)
+                    Dim xmlSOW As XmlElement = xmlUserSettings.ImportNode(xmlNewPrintDoc.SelectSingleNode("//StyleSheet[@id='ScheduleOfWork']"), True)
 
                     xmlUserSettings.SelectSingleNode("//PrintSettings").AppendChild(xmlSOW)
                 End If

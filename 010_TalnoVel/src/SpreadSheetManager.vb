@@ -343,7 +343,7 @@ Public Class SpreadSheetManager
                         hasPPs = True
                     End If
                     m_SSViewTop.Init(wDocumentTop, _
-                                    xmlRoot.GetAttribute("title").ToString, _
+                                    xmlRoot.GetAttribute("title"), _
                                     m_objSchedule.isSpecifierSpreadSheet, _
                                     hasPPs)
 
@@ -460,8 +460,7 @@ Public Class SpreadSheetManager
                     'new
                     .PPName = m_objSchedule.ReturnThisProgressPeriodTitle(strFilter)
                     .AmountDue = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(m_objSchedule.ReturnAmountToPayThisProgressPeriod(strFilter))
-                    Dim dblVal = m_objSchedule.ReturnCertifiedCostToDate(strFilter)
-                    .AmountToDate = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(dblVal)
+                    .AmountToDate = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(m_objSchedule.ReturnCertifiedCostToDate(strFilter))
                 Catch ex As Exception
 
                 End Try
@@ -470,8 +469,7 @@ Public Class SpreadSheetManager
                 ' With no filter the current period drives the figures.
                 .PPName = m_objSchedule.ReturnThisProgressPeriodTitle(m_objSchedule.CurrentPPKey)
                 .AmountDue = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(m_objSchedule.ReturnAmountToPayThisProgressPeriod(m_objSchedule.CurrentPPKey))
-                Dim dblVal = m_objSchedule.ReturnCertifiedCostToDate()
-                .AmountToDate = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(dblVal)
+                .AmountToDate = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(m_objSchedule.ReturnCertifiedCostToDate())
             End If
             ' The revised contract sum ignores the filter.
             .RevisedContractSum = m_objSchedule.NBSCurrencyString & CostTrackingSpreadSheet.ReturnFormatedNumberAsString(m_objSchedule.ReturnContractSum)
@@ -1384,8 +1382,7 @@ Public Class SpreadSheetManager
         Dim writer As IO.StringWriter = New IO.StringWriter
         xmlDoc.DocumentElement.SetAttribute("resourcePath", MakeResource(enResType.enrtDataWithPath, ""))
         xTran.Transform(xmlDoc, Nothing, writer)
-        Dim _ret = writer.ToString
-        Return _ret
+        Return writer.ToString
     End Function
 
 #End Region
@@ -1591,19 +1588,19 @@ Public Class SpreadSheetManager
                     If strItemKey.StartsWith("pay") Then
                         ' Format with "0" rounds to a whole percent, for example 66.6 is shown
                         ' as "67".
-                        elm.SetAttribute("value", Format(m_objSchedule.ReturnItemPercentageComplete(2, strItemKey, strProgPeriod), "0"))
+                        elm.SetAttribute("value", Format(m_objSchedule.ReturnItemPercentageComplete(SchedulerPriceableItemType.AdditionalPayment, strItemKey, strProgPeriod), "0"))
                     Else
                         ' For an unpriced construction a typed 100 is kept as shown, because
                         ' its completion is held as a flag rather than derived from a cost.
                         If m_objSchedule.Constructions.Item(strItemKey).AgreedCost = 0 AndAlso elm.GetAttribute("value") = "100" Then
                             elm.SetAttribute("value", Format(100, "0"))
                         Else
-                            elm.SetAttribute("value", Format(m_objSchedule.ReturnItemPercentageComplete(0, strItemKey, strProgPeriod), "0"))
+                            elm.SetAttribute("value", Format(m_objSchedule.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, strItemKey, strProgPeriod), "0"))
                         End If
                     End If
 
                 Else
-                    elm.SetAttribute("value", Format(m_objSchedule.ReturnItemPercentageComplete(1, strItemKey, strProgPeriod), "0"))
+                    elm.SetAttribute("value", Format(m_objSchedule.ReturnItemPercentageComplete(SchedulerPriceableItemType.Variation, strItemKey, strProgPeriod), "0"))
                 End If
                 m_strSelectedItemId = ""
                 m_boolIsDirty = True
@@ -2375,8 +2372,8 @@ Public Class SpreadSheetManager
                     ' The value text is converted to Double implicitly. A missing or
                     ' non-numeric box throws and ends the whole read at that point, so items
                     ' after it keep their model values.
-                    Dim strVal As Double = elm.GetAttribute("value")
-                    con.AgreedCost = strVal
+                    Dim dblVal As Double = elm.GetAttribute("value")
+                    con.AgreedCost = dblVal
 
                 End If
 
@@ -2400,8 +2397,8 @@ Public Class SpreadSheetManager
             If intPPCount = 0 Then
                 ' The provisional sums box is only read at the tender stage.
                 elm = doc.GetElementById("con_PS")
-                Dim strVal As Double = elm.GetAttribute("value")
-                m_objSchedule.ProvisionalSumsContractCost = strVal
+                Dim dblVal As Double = elm.GetAttribute("value")
+                m_objSchedule.ProvisionalSumsContractCost = dblVal
 
             End If
 
@@ -2445,7 +2442,7 @@ Public Class SpreadSheetManager
                 Dim frmUnpriced As New frmUnpricedConstructions
                 '--Can a message appear greyed out on the screen to prevent an overwhelming list ??
                 If m_objSchedule.isSpecifierSpreadSheet Then
-                    frmUnpriced.NotCostructions = True
+                    frmUnpriced.NotConstructions = True
                 End If
                 frmUnpriced.SetUnpricedConstructions(oList)
 
@@ -2558,7 +2555,7 @@ Public Class SpreadSheetManager
                 RaiseEvent EnableSaveItems(True)
                 LoadAndDisplayModelFromObject()
                 ' Called after the reload has rendered the new period column.
-                m_SSViewMain.Rezize()
+                m_SSViewMain.Resize()
             End If
         End If
 
@@ -2756,9 +2753,9 @@ Public Class SpreadSheetManager
         ' and gives an empty string.
         If Not strKey.Equals("PS") Then
 
-            Dim _int = Convert.ToInt32(strKey)
-            _int = _int + 1
-            Return _int.ToString("D2")
+            Dim intKey = Convert.ToInt32(strKey)
+            intKey = intKey + 1
+            Return intKey.ToString("D2")
 
         Else
             Return String.Empty
@@ -2775,9 +2772,9 @@ Public Class SpreadSheetManager
         ' Worked examples: "10" gives "09", and "00" gives "-01". "PS" gives an empty string.
         If Not strKey.Equals("PS") Then
 
-            Dim _int = Convert.ToInt32(strKey)
-            _int = _int - 1
-            Return _int.ToString("D2")
+            Dim intKey = Convert.ToInt32(strKey)
+            intKey = intKey - 1
+            Return intKey.ToString("D2")
 
         Else
             Return String.Empty

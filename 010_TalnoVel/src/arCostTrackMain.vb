@@ -78,12 +78,9 @@ Public Class arCostTrackMain
         rtbTenderTotalOCS.RTF = m_printSettings.rtfReportString(m_printSSheet.ReturnFormatedNumberForPrinting(m_printSSheet.ReturnTenderSum()), Drawing.FontStyle.Bold, clsPrintSettings.FontAlign.Right)
         rtbOCSTitle.RTF = m_printSettings.rtfReportString("Original contract sum", Drawing.FontStyle.Bold, clsPrintSettings.FontAlign.Left, Color.Black)
 
-        Dim DS As DataDynamics.ActiveReports.DataSources.ListDataSource
-
         ' The data source drives how many times Detail_Format fires. Detail_Format reads the same
         ' m_Cons by position, so both must see the same list in the same order.
-        DS = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_Cons)
-        Me.DataSource = DS
+        Me.DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_Cons)
 
         rtbTitle.RTF = m_printSettings.rtfReportString(objPrintSpreadSheet.Title, 12, Drawing.FontStyle.Bold, clsPrintSettings.FontAlign.Left, Color.Black)
         rtbItem.RTF = m_printSettings.rtfReportString("Item", Drawing.FontStyle.Bold, clsPrintSettings.FontAlign.Left)
@@ -242,14 +239,14 @@ Public Class arCostTrackMain
                     PD = m_printSSheet.ProgressDetails(CC.Index & "_" & PP.Index)
                     If Not PD Is Nothing Then
                         CType(Detail.Controls("dtPP" & PP.Index), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfReportString(m_printSSheet.ReturnFormatedNumberForPrinting(PD.CostToDate))
-                        CType(Detail.Controls("dtPPpcent" & PP.Index), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(0, CC.Index, PP.Index, False, False))
+                        CType(Detail.Controls("dtPPpcent" & PP.Index), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, CC.Index, PP.Index, False, False))
                     End If
                 Next
             Else
                 PD = m_printSSheet.ProgressDetails(CC.Index & "_" & My.Settings.Print_SelectedPP)
                 If Not PD Is Nothing Then
                     CType(Detail.Controls("dtPP" & My.Settings.Print_SelectedPP), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfReportString(m_printSSheet.ReturnFormatedNumberForPrinting(PD.CostToDate))
-                    CType(Detail.Controls("dtPPpcent" & My.Settings.Print_SelectedPP), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(0, CC.Index, My.Settings.Print_SelectedPP, False, False))
+                    CType(Detail.Controls("dtPPpcent" & My.Settings.Print_SelectedPP), DataDynamics.ActiveReports.RichTextBox).RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, CC.Index, My.Settings.Print_SelectedPP, False, False))
                 End If
             End If
         End If
@@ -347,7 +344,7 @@ Public Class arCostTrackMain
                 ' prelim %
                 rtbPP = New DataDynamics.ActiveReports.RichTextBox
                 rtbPP.Name = "dtPPplmsPcent" & PP.Index
-                rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(0, "00", PP.Index, False, False))
+                rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, "00", PP.Index, False, False))
                 rtbPP.Location = New PointF(dblLeft + 1, 0.438)
                 rtbPP.Width = 0.45
                 rtbPP.Height = 0.2
@@ -374,7 +371,7 @@ Public Class arCostTrackMain
                 ' prov sum %
                 rtbPP = New DataDynamics.ActiveReports.RichTextBox
                 rtbPP.Name = "dtPPpsPcent" & PP.Index
-                rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(0, "PS", PP.Index, False, False))
+                rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, "PS", PP.Index, False, False))
                 rtbPP.Location = New PointF(dblLeft + 1, 0.688)
                 rtbPP.Width = 0.45
                 rtbPP.Height = 0.2
@@ -521,7 +518,7 @@ Public Class arCostTrackMain
             ' prelim %
             rtbPP = New DataDynamics.ActiveReports.RichTextBox
             rtbPP.Name = "dtPPplmsPcent" & PP.Index
-            rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(0, "00", PP.Index, False, False))
+            rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, "00", PP.Index, False, False))
             rtbPP.Location = New PointF(dblLeft + 1, 0.438)
             rtbPP.Width = 0.45
             rtbPP.Height = 0.2
@@ -548,7 +545,7 @@ Public Class arCostTrackMain
             ' prov sum %
             rtbPP = New DataDynamics.ActiveReports.RichTextBox
             rtbPP.Name = "dtPPpsPcent" & PP.Index
-            rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(0, "PS", PP.Index, False, False))
+            rtbPP.RTF = m_printSettings.rtfPercentageString(m_printSSheet.ReturnItemPercentageComplete(SchedulerPriceableItemType.Construction, "PS", PP.Index, False, False))
             rtbPP.Location = New PointF(dblLeft + 1, 0.688)
             rtbPP.Width = 0.45
             rtbPP.Height = 0.2
