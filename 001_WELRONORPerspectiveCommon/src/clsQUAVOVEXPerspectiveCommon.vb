@@ -197,9 +197,7 @@ Public Class clsQUAVOVEXPerspectiveCommon
 
     Public Shared ReadOnly Property PerspectiveApplicationFolder As String
         Get
-            Dim objExecutingAssembly As Assembly = Assembly.GetExecutingAssembly()
-
-            Dim strPath As String = Path.GetDirectoryName(objExecutingAssembly.Location)
+            Dim strPath As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
 
             ' An empty result makes the paths built from it relative, so they resolve against the
             ' current directory.

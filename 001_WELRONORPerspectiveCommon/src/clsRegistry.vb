@@ -226,14 +226,12 @@ Public Class clsRegistry
 
         Dim myBaseKey As RegistryKey
         Dim mySubKey As RegistryKey
-        Dim myKeyValue As String
 
         Try
             myBaseKey = Registry.ClassesRoot.OpenSubKey(strAssembly, False)
             mySubKey = myBaseKey.OpenSubKey("CLSID")
-            myKeyValue = mySubKey.GetValue("").ToString
 
-            Return myKeyValue.Trim("{"c, "}"c)
+            Return mySubKey.GetValue("").ToString.Trim("{"c, "}"c)
 
         Catch Ex As Exception
 

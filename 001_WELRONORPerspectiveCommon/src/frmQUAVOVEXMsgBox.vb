@@ -292,7 +292,6 @@ Public Class frmQUAVOVEXMsgBox
     Private Function GetStandardMessageHeight(ByVal objLabel As Label, ByVal strText As String, Optional ByVal valAdjust As Integer = 0) As Integer
 
         Dim intCharacters As Integer
-        Dim intLines As Integer
         Dim lineFilled As Integer
 
         Dim objFont As Font
@@ -318,9 +317,7 @@ Public Class frmQUAVOVEXMsgBox
             objLayoutArea, mySF, intCharacters, lineFilled)
 
         ' This is the pixel height of the wrapped text, rounded by CInt, not a line count.
-        intLines = CInt(objMsgBufferSreenSpace.Height)
-
-        Return intLines
+        Return CInt(objMsgBufferSreenSpace.Height)
 
     End Function
 
@@ -328,13 +325,10 @@ Public Class frmQUAVOVEXMsgBox
 
         Dim intMsgSpaceIncrement As Integer
         Dim nMsgSpacePadding As Integer = txtMessage.Height
-        Dim objFont As Font
 
         ' Done before measuring, since bold text is wider and may wrap into more lines.
         If bBold = True Then
-            objFont = New Font(txtMessage.Font, FontStyle.Bold)
-            txtMessage.Font = objFont
-            objFont = Nothing
+            txtMessage.Font = New Font(txtMessage.Font, FontStyle.Bold)
         End If
 
         txtMessage.Text = strStandardMessage
@@ -638,15 +632,12 @@ Public Class frmQUAVOVEXMsgBox
 
     Private Sub ShowHelp(ByVal strHelpLink As String)
 
-        Dim objException As Exception
-
         Try
             ' A failure to open help is shown to the user in a message box instead of being
             ' thrown.
             Help.ShowHelp(Me, clsQUAVOVEXPerspectiveCommon.HelpFileLocation, strHelpLink)
         Catch eLaunchHelp As Exception
-            objException = eLaunchHelp
-            MsgBox("It was not possible to launch the help." & vbCrLf & vbCrLf & objException.Message, MsgBoxStyle.Information Or MsgBoxStyle.OkOnly, Application.ProductName)
+            MsgBox("It was not possible to launch the help." & vbCrLf & vbCrLf & eLaunchHelp.Message, MsgBoxStyle.Information Or MsgBoxStyle.OkOnly, Application.ProductName)
         End Try
 
     End Sub

@@ -138,9 +138,7 @@ Public Class clsXMLResult
     Private Sub CreateSignalFile()
         Dim fi As New IO.FileInfo(g_strResultsFileLocation)
 
-        Dim strFilePath As String = fi.DirectoryName
-
-        SaveTextToFile("Complete", strFilePath & "\NBSFlag.txt")
+        SaveTextToFile("Complete", fi.DirectoryName & "\NBSFlag.txt")
     End Sub
 
     ''' <summary>
