@@ -598,7 +598,6 @@ Public Class frmQUAVOVEXMsgBox
         Dim objLink As LinkLabel = CType(sender, LinkLabel)
 
         If objLink.GetType() Is GetType(LinkLabel) Then
-            objLink = CType(sender, LinkLabel)
             If Not objLink.Tag Is Nothing Then objLinkInfo = CType(objLink.Tag, sttLinkInfo)
         End If
 

@@ -229,7 +229,7 @@ Public Class clsXMLResult
     End Sub
 
     Private Function ReturnApplicationName() As String
-        Return System.Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString()
+        Return System.Reflection.Assembly.GetExecutingAssembly().GetName().Name
     End Function
 
     Private Function ReturnApplicationVersion() As String
