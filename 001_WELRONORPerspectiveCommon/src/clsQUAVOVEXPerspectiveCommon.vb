@@ -114,21 +114,21 @@ Public Class clsQUAVOVEXPerspectiveCommon
 
         Try
 
-            Dim regVersion As RegistryKey
+            Dim regExtension As RegistryKey
             Dim regProgName As RegistryKey
 
-            regVersion = Registry.ClassesRoot
+            regExtension = Registry.ClassesRoot
             regProgName = Registry.ClassesRoot
 
             If Not strExtension.Contains(".") Then
                 strExtension = "." & strExtension
             End If
 
-            regVersion = regVersion.OpenSubKey(strExtension)
+            regExtension = regExtension.OpenSubKey(strExtension)
             ' The extension key's default value is the program ID. That ID's own key holds the
             ' descriptive name as its default value. A missing key gives Nothing and lands in the
             ' catch, keeping the fallback.
-            regProgName = regProgName.OpenSubKey(regVersion.GetValue(""))
+            regProgName = regProgName.OpenSubKey(regExtension.GetValue(""))
 
             If Not String.IsNullOrEmpty(regProgName.GetValue("").ToString) Then
                 strFileTypeName = regProgName.GetValue("")

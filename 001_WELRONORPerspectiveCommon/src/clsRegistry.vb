@@ -54,21 +54,21 @@ Public Class clsRegistry
     ''' </summary>
     Public Shared Sub WriteRegistry(ByVal ParentKey As RegistryKey, ByVal SubKey As String, ByVal ValueName As String, ByVal Value As Object)
 
-        Dim m_Key As RegistryKey
+        Dim objKey As RegistryKey
 
         Try
 
             ' Open the SubKey for the current user
-            m_Key = ParentKey.OpenSubKey(SubKey, True)
+            objKey = ParentKey.OpenSubKey(SubKey, True)
 
             ' If the SubKey does not exist then create the key
-            If m_Key Is Nothing Then
+            If objKey Is Nothing Then
                 ' CreateSubKey also creates any missing intermediate keys in the path.
-                m_Key = ParentKey.CreateSubKey(SubKey)
+                objKey = ParentKey.CreateSubKey(SubKey)
             End If
 
             ' Set the value for the registry key
-            m_Key.SetValue(ValueName, Value)
+            objKey.SetValue(ValueName, Value)
 
         Catch ex As Exception
 
@@ -78,7 +78,7 @@ Public Class clsRegistry
 
     Public Shared Sub WriteRegistry(ByVal SubKey As String, ByVal ValueName As String, ByVal Value As Object)
 
-        Dim m_Key As RegistryKey
+        Dim objKey As RegistryKey
         Dim ParentKey As RegistryKey
 
         ParentKey = Registry.CurrentUser
@@ -86,15 +86,15 @@ Public Class clsRegistry
         Try
 
             ' Open the SubKey for the current user
-            m_Key = ParentKey.OpenSubKey(SubKey, True)
+            objKey = ParentKey.OpenSubKey(SubKey, True)
 
             ' If the SubKey does not exist then create the key
-            If m_Key Is Nothing Then
-                m_Key = ParentKey.CreateSubKey(SubKey)
+            If objKey Is Nothing Then
+                objKey = ParentKey.CreateSubKey(SubKey)
             End If
 
             ' Set the value for the registry key
-            m_Key.SetValue(ValueName, Value)
+            objKey.SetValue(ValueName, Value)
 
         Catch ex As Exception
 
@@ -109,18 +109,18 @@ Public Class clsRegistry
     ''' </summary>
     Public Shared Sub ReadRegistry(ByVal ParentKey As RegistryKey, ByVal SubKey As String, ByVal ValueName As String, ByRef Value As Object)
 
-        Dim m_Key As RegistryKey
+        Dim objKey As RegistryKey
 
         Try
 
-            m_Key = ParentKey.OpenSubKey(SubKey, False)
-            If m_Key Is Nothing Then
+            objKey = ParentKey.OpenSubKey(SubKey, False)
+            If objKey Is Nothing Then
                 ' This is caught by the Catch just below. It only serves to skip the read and
                 ' leave Value untouched.
                 Throw New System.Exception("The registry key doesn't exist")
             End If
 
-            Value = m_Key.GetValue(ValueName)
+            Value = objKey.GetValue(ValueName)
 
         Catch ex As Exception
 
@@ -130,19 +130,19 @@ Public Class clsRegistry
 
     Public Shared Sub ReadRegistry(ByVal ParentKey As RegistryKey, ByVal SubKey As String, ByVal ValueName As String, ByRef Value As String)
 
-        Dim m_Key As RegistryKey
+        Dim objKey As RegistryKey
 
         Try
 
-            m_Key = ParentKey.OpenSubKey(SubKey, False)
-            If m_Key Is Nothing Then
+            objKey = ParentKey.OpenSubKey(SubKey, False)
+            If objKey Is Nothing Then
                 Throw New System.Exception("The registry key doesn't exist")
             End If
 
             ' CStr turns a DWORD value into its decimal text, so a port stored as 8080 comes
             ' back as "8080". A missing value yields Nothing, so callers test with
             ' IsNullOrEmpty.
-            Value = CStr(m_Key.GetValue(ValueName))
+            Value = CStr(objKey.GetValue(ValueName))
 
         Catch ex As Exception
 

@@ -14,13 +14,13 @@ Public Class clsXMLResult
         m_xmlResultFile = New XmlDocument
 
         ' Create a new XML document
-        Dim strResult As New StringBuilder
+        Dim sbResult As New StringBuilder
         ' XmlDocument.Save writes using the declared encoding, so the file is written as
         ' windows-1252, not UTF-8.
-        strResult.AppendLine("<?xml version=""1.0"" encoding=""windows-1252""?>")
-        strResult.AppendLine("<nbsResult xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance""  parent=""" & ReturnApplicationName() & """ version=""" & ReturnApplicationVersion() & """>")
-        strResult.AppendLine("</nbsResult>")
-        m_xmlResultFile.LoadXml(strResult.ToString)
+        sbResult.AppendLine("<?xml version=""1.0"" encoding=""windows-1252""?>")
+        sbResult.AppendLine("<nbsResult xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance""  parent=""" & ReturnApplicationName() & """ version=""" & ReturnApplicationVersion() & """>")
+        sbResult.AppendLine("</nbsResult>")
+        m_xmlResultFile.LoadXml(sbResult.ToString)
 
 
     End Sub
@@ -61,15 +61,15 @@ Public Class clsXMLResult
         xmlCommandElement.AppendChild(xmlAnnotationsElement)
 
         ' Add the annotations
-        Dim objAnnoation As Annotation
+        Dim objAnnotation As Annotation
         ' With a count of zero the loop does not run, and the command still holds an empty
         ' annotations element.
         For intIndex As Integer = 0 To objAnnotations.Count - 1 Step 1
 
-            objAnnoation = objAnnotations.Item(intIndex)
+            objAnnotation = objAnnotations.Item(intIndex)
 
             ' Just add a chuck of XML to the file
-            Dim xmlAnnotation As XmlElement = ReturnAnnotationXmlFromObject(m_xmlResultFile, objAnnoation)
+            Dim xmlAnnotation As XmlElement = ReturnAnnotationXmlFromObject(m_xmlResultFile, objAnnotation)
             xmlAnnotationsElement.AppendChild(xmlAnnotation)
 
         Next
@@ -150,9 +150,9 @@ Public Class clsXMLResult
 
         Try
 
-            Dim objReader As New System.IO.StreamWriter(FullPath)
-            objReader.Write(strData)
-            objReader.Close()
+            Dim objWriter As New System.IO.StreamWriter(FullPath)
+            objWriter.Write(strData)
+            objWriter.Close()
             bResult = True 'If it got this far, there were no issues
 
         Catch Ex As Exception

@@ -262,10 +262,10 @@ Public Class ZipViewer
       End If
    End Sub
 
-   Private Function IsFileViewable(ByVal strFileFileName As String) As Boolean
+   Private Function IsFileViewable(ByVal strFileName As String) As Boolean
       Dim strExt As String
       Try
-         strExt = Path.GetExtension(strFileFileName)
+         strExt = Path.GetExtension(strFileName)
          ' Viewable types are stored without the dot, so "report.PDF" is looked up as "pdf". A
          ' name with no extension only matches if "" was listed.
          strExt = strExt.TrimStart(New Char() {"."c})

@@ -81,13 +81,13 @@ Partial Class MyApplication
                     Dim objNBS As New AnnotationManager()
 
                     ' Launch NBS 
-                    Dim strTemp As String = ""
-                    strTemp = objNBS.SelectSpecification()
+                    Dim strSpecificationPath As String = ""
+                    strSpecificationPath = objNBS.SelectSpecification()
 
                     ' An empty path from SelectSpecification is treated as the user cancelling.
-                    If strTemp <> "" Then
+                    If strSpecificationPath <> "" Then
                         Dim objResults As New NBSAWPI.clsXMLResult
-                        objResults.WriteSpecificationResult(strTemp)
+                        objResults.WriteSpecificationResult(strSpecificationPath)
                         Me.MainForm = frmDummy
                         Exit Sub
 
