@@ -659,10 +659,10 @@ Public Class arPrelims : Inherits ActiveReport
                                 ' These match the FontStyle flag values (Bold 1, Italic 2,
                                 ' Underline 4, Strikeout 8). Each is added at most once, so
                                 ' the sum equals combining them.
-                                If .Bold Then FontStyl += 1
-                                If .Italic Then FontStyl += 2
-                                If .Underline Then FontStyl += 4
-                                If .Strikeout Then FontStyl += 8
+                                If .Bold Then FontStyl += FontStyle.Bold
+                                If .Italic Then FontStyl += FontStyle.Italic
+                                If .Underline Then FontStyl += FontStyle.Underline
+                                If .Strikeout Then FontStyl += FontStyle.Strikeout
                             End With
 
                             objPageTmp.Font = New Font(Me.m_cashColmStyle.FontFamily, FontSize, FontStyl)
@@ -764,10 +764,10 @@ Public Class arPrelims : Inherits ActiveReport
                         strccFamily = .FontFamily.ToString
                         FontStyl = FontStyle.Regular
                         FontSize = .FontSize
-                        If .Bold Then FontStyl += 1
-                        If .Italic Then FontStyl += 2
-                        If .Underline Then FontStyl += 4
-                        If .Strikeout Then FontStyl += 8
+                        If .Bold Then FontStyl += FontStyle.Bold
+                        If .Italic Then FontStyl += FontStyle.Italic
+                        If .Underline Then FontStyl += FontStyle.Underline
+                        If .Strikeout Then FontStyl += FontStyle.Strikeout
                     End With
                     objPageTmp.Font = New Font(Me.m_cashColmStyle.FontFamily, FontSize, FontStyl)
                 End If
