@@ -656,9 +656,8 @@ Public Class arPrelims : Inherits ActiveReport
                                 strccFamily = .FontFamily.ToString
                                 FontStyl = FontStyle.Regular
                                 FontSize = .FontSize
-                                ' These match the FontStyle flag values (Bold 1, Italic 2,
-                                ' Underline 4, Strikeout 8). Each is added at most once, so
-                                ' the sum equals combining them.
+                                ' Each flag is added at most once, so the sum equals combining
+                                ' them.
                                 If .Bold Then FontStyl += FontStyle.Bold
                                 If .Italic Then FontStyl += FontStyle.Italic
                                 If .Underline Then FontStyl += FontStyle.Underline
