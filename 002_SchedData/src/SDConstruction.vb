@@ -22,6 +22,7 @@ Public Class SDConstruction
         m_strTitle = xmlElemRoot.GetAttribute("Title")
         m_strNumber = xmlElemRoot.GetAttribute("Number")
         m_strGuidID = xmlElemRoot.GetAttribute("GuidanceID")
+        If m_strGuidID = "" Then m_strGuidID = xmlElemRoot.GetAttribute("GuID")
 
         m_lstWorkItems = New List(Of SDWorkItem)
         For Each xmlElem As System.Xml.XmlElement In xmlElemRoot.SelectNodes("WorkItem")
