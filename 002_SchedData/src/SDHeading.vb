@@ -181,7 +181,7 @@ Public Class SDHeading
     End Function
 
     ''' <summary>
-    ''' Writes Code and Title, then subheadings before constructions. As in
+    ''' Writes ID, Code and Title, then subheadings before constructions. As in
     ''' SDConstruction.GetAsXML, the element is created in xmlDoc and returned unattached.
     ''' </summary>
     Public Function GetAsXML(Optional ByVal xmlDoc As System.Xml.XmlDocument = Nothing) As System.Xml.XmlElement
@@ -190,6 +190,7 @@ Public Class SDHeading
             xmlDoc.LoadXml("<TextExport/>")
         End If
         Dim xmlElem As System.Xml.XmlElement = xmlDoc.CreateElement("Heading")
+        xmlElem.SetAttribute("ID", m_strID)
         xmlElem.SetAttribute("Code", m_strNumber)
         xmlElem.SetAttribute("Title", m_strTitle)
         For Each head As SDHeading In m_lstHeadings
