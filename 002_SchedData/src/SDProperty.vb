@@ -96,6 +96,11 @@ Public Class SDProperty
         ' Boolean.ToString writes "True" or "False", which the reading constructor parses
         ' back.
         xmlElem.SetAttribute("Hidden", m_boolHidden.ToString)
+        For Each strPV As String In m_lstPropValues
+            Dim xmlPV As System.Xml.XmlElement = xmlDoc.CreateElement("AddPropertyValue")
+            xmlPV.SetAttribute("Value", strPV)
+            xmlElem.AppendChild(xmlPV)
+        Next
         Return (xmlElem)
 
     End Function
