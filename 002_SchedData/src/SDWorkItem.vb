@@ -91,6 +91,7 @@ Public Class SDWorkItem
         Dim xmlElem As System.Xml.XmlElement = xmlDoc.CreateElement("WorkItem")
         xmlElem.SetAttribute("Title", m_strTitle)
         xmlElem.SetAttribute("ID", m_strID)
+        xmlElem.SetAttribute("RefSpecID", m_strRefSpecID)
         ' No trade is written as an empty attribute, so reading the element back gives Nothing
         ' again.
         If Not m_Trade Is Nothing Then

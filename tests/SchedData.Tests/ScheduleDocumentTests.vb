@@ -92,6 +92,18 @@ Public Class ScheduleDocumentTests
     End Sub
 
     <Fact>
+    Public Sub TradeLimitedCopy_KeepsGuidanceIdRefSpecIdAndExtraValues()
+        Dim xml As New XmlDocument
+        xml.LoadXml("<Construction ID='K1' Title='Walls' Number='1' GuID='G1'>" &
+            "<WorkItem ID='W1' Trade='Mason' Title='Build' RefSpecID='F10'>" &
+            "<Property ID='P1' Name='Colour' Value='Red'><AddPropertyValue Value='Buff'/></Property></WorkItem></Construction>")
+        Dim copy As SDConstruction = New SDConstruction(xml.DocumentElement).GetTradeLimitedCopy("Mason")
+        Assert.Equal("G1", copy.GuidanceID)
+        Assert.Equal("F10", copy.WorkItems(0).RefSpecID)
+        Assert.Equal(New String() {"Buff"}, copy.WorkItems(0).Props(0).PropValues.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub TextExport_OfHeadingsTradesAndRefSpec()
         Dim strFile As String = MakeSchedule(True)
         Using doc As New clsScheduleDocument(strFile)
