@@ -99,9 +99,8 @@ Public Class clsPrelimSection
                 If curClause.GetAttribute("heading") = "1" Then
                     If curClause.GetAttribute("disabled") <> "1" Then
                         Try
-                            ' A non-element sibling, such as whitespace or a comment, makes this
-                            ' cast throw. The catch then leaves the heading out.
-                            Dim eleChild As XmlElement = CType(curClause.NextSibling, XmlElement)
+                            ' Non-element siblings, such as whitespace or comments, are skipped.
+                            Dim eleChild As XmlElement = NextElementSibling(curClause)
                             Dim boolheading As Boolean = True
 
                             While eleChild IsNot Nothing
@@ -114,7 +113,7 @@ Public Class clsPrelimSection
                                         Exit While
                                     End If
                                 End If
-                                eleChild = CType(eleChild.NextSibling, XmlElement)
+                                eleChild = NextElementSibling(eleChild)
                             End While
 
                             If boolheading = False Then
@@ -157,14 +156,14 @@ Public Class clsPrelimSection
     Public Function GetNamedClause(ByVal strClauseTitle As String) As XmlDocument
         Dim clauseXML As New XmlDocument
         Dim strStylesheet As String
-        Dim strClausePath As String = "//Clause[@title='%1'][@chk='1'][@disabled='0']"
-        strClausePath = strClausePath.Replace("%1", strClauseTitle)
+        Dim strClausePath As String = "//Clause[@title=%1][@chk='1'][@disabled='0']"
+        strClausePath = strClausePath.Replace("%1", XPathLiteral(strClauseTitle))
         strStylesheet = m_xmlDoc.SelectSingleNode("//StyleSheet").OuterXml
 
         'if the Selection is 0 then check if the clause is a heading
         If m_xmlDoc.SelectSingleNode(strClausePath) Is Nothing Then
-            strClausePath = "//Clause[@title='%1'][@heading='1'][@disabled='0']"
-            strClausePath = strClausePath.Replace("%1", strClauseTitle)
+            strClausePath = "//Clause[@title=%1][@heading='1'][@disabled='0']"
+            strClausePath = strClausePath.Replace("%1", XPathLiteral(strClauseTitle))
             strStylesheet = m_xmlDoc.SelectSingleNode("//StyleSheet").OuterXml
         End If
 
@@ -205,6 +204,24 @@ Public Class clsPrelimSection
             Throw New ArgumentException("object is not a clsPrelimSection construct")
         End If
 
+    End Function
+
+    Private Shared Function NextElementSibling(ByVal node As XmlNode) As XmlElement
+        Dim sib As XmlNode = node.NextSibling
+        While sib IsNot Nothing AndAlso Not TypeOf sib Is XmlElement
+            sib = sib.NextSibling
+        End While
+        Return CType(sib, XmlElement)
+    End Function
+
+    Private Shared Function XPathLiteral(ByVal strValue As String) As String
+        If Not strValue.Contains("'") Then
+            Return "'" & strValue & "'"
+        End If
+        If Not strValue.Contains("""") Then
+            Return """" & strValue & """"
+        End If
+        Return "concat('" & strValue.Replace("'", "', ""'"", '") & "')"
     End Function
 
 End Class

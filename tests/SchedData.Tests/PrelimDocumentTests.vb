@@ -24,6 +24,17 @@ Public Class PrelimDocumentTests
     End Sub
 
     <Fact>
+    Public Sub PrelimSection_CommentAfterAHeading_AndATitleWithAnApostrophe()
+        Dim xml As New XmlDocument
+        xml.LoadXml("<SectionHeading key='A10' title='Project particulars' chk='1'>" &
+            "<Clause id='c1' title='Heading one' heading='1' disabled='0' chk='0'/><!-- site -->" &
+            "<Clause id='c2' title=""Employer's agent"" chk='1' disabled='0'/></SectionHeading>")
+        Dim sect As New clsPrelimSection(xml.DocumentElement)
+        Assert.Equal(New String() {"c1", "c2"}, sect.ListOfClauseIDsToPrint.ToArray())
+        Assert.Equal("c2", sect.GetNamedClause("Employer's agent").SelectSingleNode("/Fragment/Clause/@id").Value)
+    End Sub
+
+    <Fact>
     Public Sub BuildFromXml_Reload_AndTextExportKeepsOnlyChosenClauses()
         Dim strFile As String = MakePrelims(False)
         Dim raw As New XmlDocument
