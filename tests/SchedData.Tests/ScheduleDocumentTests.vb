@@ -92,6 +92,19 @@ Public Class ScheduleDocumentTests
     End Sub
 
     <Fact>
+    Public Sub RefSpecSubSection_TitledWithAnApostrophe()
+        Dim raw As XmlDocument = RawSchedule()
+        DirectCast(raw.SelectSingleNode("//SubSection[@Title='Workmanship']"), XmlElement).SetAttribute("Title", "Contractor's work")
+        Dim strFile As String = MakeSchedule(False)
+        Using doc As New clsScheduleDocument(strFile, raw)
+            Dim sect As clsRefSpecSectionLite = doc.RefSpec.GetSelectedSections(New List(Of String) From {"F10"}).Single()
+            Assert.Equal("Laying", sect.GetNamedSubSection("Contractor's work").SelectSingleNode("/Fragment/SubSection/Clause").InnerText)
+            Assert.Single(sect.GetListClauseXML("Contractor's work"))
+        End Using
+        File.Delete(strFile)
+    End Sub
+
+    <Fact>
     Public Sub TradeLimitedCopy_KeepsGuidanceIdRefSpecIdAndExtraValues()
         Dim xml As New XmlDocument
         xml.LoadXml("<Construction ID='K1' Title='Walls' Number='1' GuID='G1'>" &
