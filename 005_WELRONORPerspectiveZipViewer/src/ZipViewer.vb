@@ -68,18 +68,24 @@ Public Class ZipViewer
 
    Public Sub LoadZip(Optional ByVal filename As String = "", Optional ByVal tempPath As String = "")
 
+      Dim ZipInfo As ZipInputStream = Nothing
       Try
 
+         If Not String.IsNullOrEmpty(tempPath) Then
+            mZipTempPathname = tempPath
+         End If
          If String.IsNullOrEmpty(mZipTempPathname) Then
             mZipTempPathname = Path.Combine(Path.GetTempPath(), "QUAVOVEX Perspective\ZipViewer")
             clsQUAVOVEXPerspectiveCommon.HouseKeepFolder(mZipTempPathname)
          End If
 
          ' Ensure the filename is set
-         mZipFileName = filename
+         If Not String.IsNullOrEmpty(filename) Then
+            mZipFileName = filename
+         End If
 
          ' Create a stream to read the file names
-         Dim ZipInfo As ZipInputStream = New ZipInputStream(System.IO.File.OpenRead(mZipFileName))
+         ZipInfo = New ZipInputStream(System.IO.File.OpenRead(mZipFileName))
          Dim ZipEntry As ZipEntry = ZipInfo.GetNextEntry()
 
          Dim ds As New WELRONOR.Perspective.ZipViewer.dsZipFile
@@ -148,12 +154,14 @@ Public Class ZipViewer
             End If
             ZipEntry = ZipInfo.GetNextEntry()
          End While
-         ZipInfo.Close()
 
          ' Set data source to the Grid
          ZipControl.DataSource = ds.ZipItems
 
       Catch ex As Exception
+      Finally
+         ' Closed on every path, so a listing that fails part way does not keep the archive open.
+         If ZipInfo IsNot Nothing Then ZipInfo.Close()
       End Try
 
    End Sub
@@ -174,12 +182,12 @@ Public Class ZipViewer
       If (IsFileViewable(strFileName) = False) Then
          Exit Sub
       End If
-      ' Extraction errors are dropped; the File.Exists check below decides whether ViewFile is
-      ' raised.
+      ' An extraction error stops the view; otherwise the File.Exists check below decides whether
+      ' ViewFile is raised.
       Try
          ExtractEntry(zipFilePath, strFileName)
       Catch ex As Exception
-
+         Exit Sub
       End Try
 
 

@@ -99,6 +99,31 @@ Public Class ZipViewerTests
     End Sub
 
     <Fact>
+    Public Sub DoubleClick_OnAnEntryThatFailsToExtract_RaisesNoViewFile()
+        ' The CRC in the first entry's local header (offset 14) is changed, so extracting
+        ' docs/readme.txt ends in a CRC error.
+        Dim strBad As String = Path.Combine(m_strDir, "bad.zip")
+        Dim abytZip As Byte() = File.ReadAllBytes(m_strZip)
+        abytZip(14) = CByte(abytZip(14) Xor &HFF)
+        File.WriteAllBytes(strBad, abytZip)
+
+        m_viewer.LoadZip(strBad)
+        DoubleClick("readme.txt")
+        Assert.Empty(m_lstViewed)
+    End Sub
+
+    <Fact>
+    Public Sub LoadZip_OfABrokenArchive_LeavesTheFileClosed()
+        Dim strBroken As String = Path.Combine(m_strDir, "broken.zip")
+        ' Cut inside the first entry's header, so reading the first entry fails.
+        File.WriteAllBytes(strBroken, File.ReadAllBytes(m_strZip).Take(40).ToArray())
+
+        m_viewer.LoadZip(strBroken)
+        Using objFile As New FileStream(strBroken, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ViewMenu_ViewsTheCurrentRowWhenItsTypeIsViewable()
         m_viewer.LoadZip(m_strZip)
         Dim menu As ContextMenuStrip = Grid.ContextMenuStrip
