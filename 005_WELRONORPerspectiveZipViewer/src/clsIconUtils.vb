@@ -12,6 +12,7 @@ Public Class clsIconUtils
     Public Const SHGFI_LARGEICON As Int32 = &H0
     Public Const SHGFI_OPENICON As Int32 = &H2
     Public Const SHGFI_USEFILEATTRIBUTES As Int32 = &H10
+    Private Const FILE_ATTRIBUTE_NORMAL As Int32 = &H80
 
     <StructLayout(LayoutKind.Sequential)> _
     Public Structure SHFILEINFO
@@ -86,9 +87,9 @@ Public Class clsIconUtils
             End If
 
             If Not bLargeIcon Then
-                sh = SHGetFileInfo(strPath, SHGFI_ICON, shfi, Marshal.SizeOf(shfi), SHGFI_ICON Or SHGFI_SMALLICON Or SHGFI_USEFILEATTRIBUTES)
+                sh = SHGetFileInfo(strPath, FILE_ATTRIBUTE_NORMAL, shfi, Marshal.SizeOf(shfi), SHGFI_ICON Or SHGFI_SMALLICON Or SHGFI_USEFILEATTRIBUTES)
             Else
-                sh = SHGetFileInfo(strPath, SHGFI_ICON, shfi, Marshal.SizeOf(shfi), SHGFI_ICON Or SHGFI_LARGEICON Or SHGFI_USEFILEATTRIBUTES)
+                sh = SHGetFileInfo(strPath, FILE_ATTRIBUTE_NORMAL, shfi, Marshal.SizeOf(shfi), SHGFI_ICON Or SHGFI_LARGEICON Or SHGFI_USEFILEATTRIBUTES)
             End If
 
             Return Icon.FromHandle(shfi.hIcon)
