@@ -13,6 +13,7 @@ Public Class ProxySettings
 #Region "Class Variables"
 
     Private Shared m_objProxy As IWebProxy = Nothing 'Local storage for the proxy information
+    Private Shared ReadOnly m_objProxyLock As New Object() 'Guards building of the proxy information
 
 #End Region
 
@@ -24,14 +25,16 @@ Public Class ProxySettings
     ''' </summary>
     Public Shared Property ProxyInformation As IWebProxy
         Get
-            'test to see if the proxy information has been set/created
-            If m_objProxy Is Nothing Then
-                ' SetProxyInformation also writes the values back, so the registry ends up
-                ' matching the proxy that was built. If it throws before assigning, Nothing is
-                ' returned and the next read tries again.
-                SetProxyInformation(clsRegistry.ProxyHostname, clsRegistry.ProxyPort, clsRegistry.ProxyUsername, clsRegistry.ProxyPass)
-            End If
-            Return m_objProxy
+            SyncLock m_objProxyLock
+                'test to see if the proxy information has been set/created
+                If m_objProxy Is Nothing Then
+                    ' SetProxyInformation also writes the values back, so the registry ends up
+                    ' matching the proxy that was built. If it throws before assigning, Nothing is
+                    ' returned and the next read tries again.
+                    SetProxyInformation(clsRegistry.ProxyHostname, clsRegistry.ProxyPort, clsRegistry.ProxyUsername, clsRegistry.ProxyPass)
+                End If
+                Return m_objProxy
+            End SyncLock
         End Get
         Set(ByVal value As IWebProxy)
             m_objProxy = value
@@ -52,6 +55,10 @@ Public Class ProxySettings
             If String.IsNullOrEmpty(strHostname) Then
                 'Hostname is empty - use the default system proxy settings.
                 m_objProxy = WebRequest.DefaultWebProxy
+                If m_objProxy Is Nothing Then
+                    'No system proxy configured - use an empty proxy, which connects directly.
+                    m_objProxy = New WebProxy()
+                End If
                 ' Writes only when the value differs, so a plain read of the property does not
                 ' rewrite the registry each time.
                 If clsRegistry.ProxyHostname <> "" Then
