@@ -131,9 +131,10 @@ Public Class clsQUAVOVEXOnlineUpdates
             Dim intReturn As Integer
 
             Try
-                ' An empty or malformed version string makes the Version constructor throw, and
-                ' the result is -1.
-                Dim objRequiredVersion As New Version(RequiredVersion)
+                ' An empty required version is skipped. A malformed version string makes the
+                ' Version constructor throw, and the result is -1.
+                Dim objRequiredVersion As Version = Nothing
+                If Not String.IsNullOrEmpty(RequiredVersion) Then objRequiredVersion = New Version(RequiredVersion)
                 'We dont want to use the QuavovexWorkbench version number if its the successor product doing the call...
                 Dim objThisVersion As Version
                 ' The product with this ID is compared using the assembly that called this getter.
@@ -145,7 +146,8 @@ Public Class clsQUAVOVEXOnlineUpdates
                 End If
 
                 Dim objCurrentversion As New Version(CurrentVersionNo)
-                If objThisVersion.CompareTo(objCurrentversion) < 0 Then
+                If objThisVersion.CompareTo(objCurrentversion) < 0 OrElse _
+                   (objRequiredVersion IsNot Nothing AndAlso objThisVersion.CompareTo(objRequiredVersion) < 0) Then
                     Return 1
                 Else
                     Return 0

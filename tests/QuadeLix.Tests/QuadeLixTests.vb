@@ -18,6 +18,10 @@ Public Class UpdateCheckTests
             Assert.Equal("42", objUpdates.Data_DataNumber)
             Assert.Equal(clsQUAVOVEXOnlineUpdates.enUpdate.Available, CType(objUpdates.SoftwareUpdateAvailable, clsQUAVOVEXOnlineUpdates.enUpdate))
         End Using
+        ' A product the server lists without a required version is still compared by its version.
+        Using New UpdateServerFixture("<Versions><Product><ID>CostTracking</ID><Version>99.0.0.0</Version><URLDownload/><URLInfo/></Product></Versions>")
+            Assert.Equal(1, New clsQUAVOVEXOnlineUpdates(False, "CostTracking").SoftwareUpdateAvailable)
+        End Using
     End Sub
 
     <Fact>

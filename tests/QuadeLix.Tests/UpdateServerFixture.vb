@@ -12,14 +12,15 @@ Friend Class UpdateServerFixture
     Private ReadOnly m_objServer As UpdateServer.VersionServer
     Private ReadOnly m_strFile As String = Path.GetTempFileName()
 
-    Public Sub New()
-        File.WriteAllText(m_strFile,
+    ''' <summary>strVersions replaces the usual versions file.</summary>
+    Public Sub New(Optional ByVal strVersions As String = Nothing)
+        File.WriteAllText(m_strFile, If(strVersions,
             "<Versions>" &
             "<Product><ID>NorroVio</ID><Version>99.0.0.0</Version><RequiredVersion>98.0</RequiredVersion><URLDownload>http://updates.example/n.msi</URLDownload><URLInfo>http://updates.example/n.htm</URLInfo>" &
             "<Data><Requiredversion>3.1</Requiredversion><DataNumber>42</DataNumber><DateModified>2026-01-02</DateModified><IssuedStamp>S1</IssuedStamp></Data></Product>" &
             "<Product><ID>CostTracking</ID><Version>99.0.0.0</Version><RequiredVersion>1.0</RequiredVersion><URLDownload>http://127.0.0.1:1/c.msi</URLDownload><URLInfo>http://127.0.0.1:1/c.htm</URLInfo></Product>" &
             "<Product><ID>PrisaNex</ID><Version>0.0.0.1</Version><RequiredVersion>0.0.0.1</RequiredVersion><URLDownload>http://updates.example/p.msi</URLDownload><URLInfo>http://updates.example/p.htm</URLInfo></Product>" &
-            "</Versions>")
+            "</Versions>"))
         Dim objPort As New TcpListener(IPAddress.Loopback, 0)
         objPort.Start()
         Dim intPort As Integer = CType(objPort.LocalEndpoint, IPEndPoint).Port
