@@ -69,6 +69,7 @@ Public Class clsRegistry
 
             ' Set the value for the registry key
             objKey.SetValue(ValueName, Value)
+            objKey.Close()
 
         Catch ex As Exception
 
@@ -95,6 +96,7 @@ Public Class clsRegistry
 
             ' Set the value for the registry key
             objKey.SetValue(ValueName, Value)
+            objKey.Close()
 
         Catch ex As Exception
 
@@ -121,6 +123,7 @@ Public Class clsRegistry
             End If
 
             Value = objKey.GetValue(ValueName)
+            objKey.Close()
 
         Catch ex As Exception
 
@@ -143,6 +146,7 @@ Public Class clsRegistry
             ' back as "8080". A missing value yields Nothing, so callers test with
             ' IsNullOrEmpty.
             Value = CStr(objKey.GetValue(ValueName))
+            objKey.Close()
 
         Catch ex As Exception
 

@@ -43,6 +43,7 @@ Public Class clsRegistry
             ' The registry type follows the .NET type: a String is written as REG_SZ and an
             ' Integer as REG_DWORD.
             objReg.SetValue(ValueName, Value)
+            objReg.Close()
 
         Catch ex As Exception
 
@@ -71,6 +72,7 @@ Public Class clsRegistry
 
             ' GetValue returns Nothing when the value name is absent.
             Value = objReg.GetValue(ValueName)
+            objReg.Close()
 
         Catch ex As Exception
 
@@ -97,6 +99,7 @@ Public Class clsRegistry
             ' CStr turns a DWORD into text, e.g. 8080 becomes "8080". The ProxyPort getter relies
             ' on this.
             Value = CStr(objReg.GetValue(ValueName))
+            objReg.Close()
 
         Catch ex As Exception
 
