@@ -57,7 +57,7 @@ Public Class frmCrashReport
 
     Private Sub pnlTitle_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pnlTitle.Paint
         ' Draws a separator line two pixels above the bottom edge of the title panel.
-        e.Graphics.DrawLine(New Pen(SystemColors.ControlDark), 0, pnlTitle.Height - 2, pnlTitle.Width, pnlTitle.Height - 2)
+        e.Graphics.DrawLine(SystemPens.ControlDark, 0, pnlTitle.Height - 2, pnlTitle.Width, pnlTitle.Height - 2)
     End Sub
 
     Private Sub CreateErrorReport()
@@ -231,7 +231,7 @@ Public Class frmCrashReport
             prgView.StartInfo.CreateNoWindow = False
             prgView.Start()
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -246,6 +246,7 @@ Public Class frmCrashReport
             End If
         Catch ex As Exception
             MessageBox.Show("Error creating crash report.", m_strProduct, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Throw
         Finally
             ' Closing in Finally releases the file even if Write fails, so the viewer or mail
             ' client can open it.

@@ -64,7 +64,7 @@ Public Class frmCrashReport
     Private Sub pnlTitle_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pnlTitle.Paint
         ' Draws a separator line two pixels above the bottom edge of the white title panel, across
         ' its full width.
-        e.Graphics.DrawLine(New Pen(SystemColors.ControlDark), 0, pnlTitle.Height - 2, pnlTitle.Width, pnlTitle.Height - 2)
+        e.Graphics.DrawLine(SystemPens.ControlDark, 0, pnlTitle.Height - 2, pnlTitle.Width, pnlTitle.Height - 2)
     End Sub
 
     Private Sub CreateErrorReport()
@@ -324,6 +324,7 @@ Public Class frmCrashReport
             End If
         Catch ex As Exception
             MessageBox.Show("Error creating crash report.", GetProductName(ProductType.NotDefined), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Throw
         Finally
             If Not objStreamWriter Is Nothing Then
                 objStreamWriter.Flush()

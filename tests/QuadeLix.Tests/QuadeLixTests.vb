@@ -98,7 +98,8 @@ Public Class CrashReportTests
     Public Sub ViewTheReport_WritesItAsTextWithTheExceptionsAndProduct()
         Using frm As frmCrashReport = NewReport()
             Dim datStart As Date = Now.AddSeconds(-1)
-            CallPrivate(frm, "llViewData_LinkClicked", Nothing, Nothing)
+            ' Where no program opens .txt files (as under Mono here), the viewer's failure shows a box.
+            CloseMessageBoxes(Sub() CallPrivate(frm, "llViewData_LinkClicked", Nothing, Nothing))
             Dim strFile As String = Directory.GetFiles(Path.GetTempPath(), "Annotator_*_error_report_*.txt").
                 Where(Function(f) File.GetLastWriteTime(f) >= datStart).Single()
             Dim strText As String = File.ReadAllText(strFile).Replace(vbCrLf, vbLf)
