@@ -103,8 +103,8 @@ Public Class ucProxySettings
     End Sub
 
     ''' <summary>
-    ''' This checks only that the fields are non-empty. It does not check the format of the address
-    ''' or the port.
+    ''' This checks that the fields are non-empty and that the port is a whole number. It does not
+    ''' check the format of the address.
     ''' </summary>
     Private Function CheckProxySettingsAreValid() As Boolean
         If Me.chkUseProxy.Checked = False Then
@@ -113,7 +113,8 @@ Public Class ucProxySettings
             If Me.txtAddress.Text = "" Then
                 Return False
             End If
-            If Me.txtPort.Text = "" Then
+            Dim port As Integer
+            If Not Integer.TryParse(Me.txtPort.Text, port) Then
                 Return False
             End If
 

@@ -174,6 +174,9 @@ Public Class ProxyTests
                 Ctl(Of TextBox)(uc, "txtPassword2").Text = "password2"
                 Assert.False(uc.SaveProxySettings())
                 Ctl(Of TextBox)(uc, "txtPassword2").Text = "password1"
+                Ctl(Of TextBox)(uc, "txtPort").Text = "80a"
+                Assert.False(uc.SaveProxySettings())
+                Ctl(Of TextBox)(uc, "txtPort").Text = "8080"
                 Assert.True(uc.SaveProxySettings())
             End Using
             Assert.NotEqual("password1", Registry.CurrentUser.OpenSubKey(clsRegistry.REGLOC_SETTINGS).GetValue(clsRegistry.REGNAME_PROXY_PASS))
