@@ -51,8 +51,9 @@ Public Class QUAVOVEXCreateUpgradeListener
         ' Set before the dialog opens and never reset in this class, so version errors stay
         ' suppressed after it closes.
         GlobalOptions.SuppressVersionError = True
-        Dim objUpgradeSpec As New frmUpgradeSpec(strFileName)
-        objUpgradeSpec.ShowDialog()
+        Using objUpgradeSpec As New frmUpgradeSpec(strFileName)
+            objUpgradeSpec.ShowDialog()
+        End Using
         ' Set only after ShowDialog returns, whatever the dialog result, so the operation is
         ' cancelled even when the file was upgraded. Only the Cancel setter clears it again.
         m_objCancelUpgrade = True
