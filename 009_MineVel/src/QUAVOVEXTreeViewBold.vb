@@ -213,6 +213,11 @@ Partial Friend Class QUAVOVEXTreeViewBold
     Private tagFont As Font
     Private tagFontBold As Font
 
+    Private Sub QUAVOVEXTreeViewBold_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        tagFont.Dispose()
+        tagFontBold.Dispose()
+    End Sub
+
     Private Function NodeBounds(ByVal node As TreeNode) As Rectangle
         Dim bound As Rectangle = node.Bounds
 
