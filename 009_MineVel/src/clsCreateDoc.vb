@@ -361,10 +361,15 @@ Friend Class clsCreateDoc : Implements iQUAVOVEXDoc
         requiredVersion = upgradeMessage.Substring(upgradeMessage.LastIndexOf(startOfReq) + startOfReq.Length, upgradeMessage.LastIndexOf(endOfReqStart) - (upgradeMessage.LastIndexOf(startOfReq) + startOfReq.Length))
         detectedVersion = upgradeMessage.Substring(upgradeMessage.LastIndexOf(endOfReqStart) + endOfReqStart.Length, upgradeMessage.Length - (upgradeMessage.LastIndexOf(endOfReqStart) + endOfReqStart.Length))
 
-        ' The versions are compared as strings, and equal versions show no message.
-        If (requiredVersion < detectedVersion) Then
+        ' The versions are compared as versions, and equal versions show no message. A detected
+        ' version that does not parse counts as older, as it does when the job is opened.
+        Dim objRequired As Version = Nothing
+        Dim objDetected As Version = Nothing
+        Version.TryParse(requiredVersion, objRequired)
+        Version.TryParse(detectedVersion, objDetected)
+        If objDetected IsNot Nothing AndAlso objDetected.CompareTo(objRequired) > 0 Then
           MsgBox("QUAVOVEX Annotator can't open this file" & vbCrLf & vbCrLf & "Upgrade to the latest version of QUAVOVEX Annotator from http://www.vendor.example/tools/.")
-        ElseIf requiredVersion > detectedVersion Then
+        ElseIf objDetected Is Nothing OrElse objDetected.CompareTo(objRequired) < 0 Then
           MsgBox("QUAVOVEX Annotator can't open this file" & vbCrLf & vbCrLf & "Please open your job in QUAVOVEX Create to automatically upgrade it to " + requiredVersion)
         End If
       Else
@@ -389,10 +394,11 @@ Friend Class clsCreateDoc : Implements iQUAVOVEXDoc
 
       strURL = ""
       ' A missing registry key leaves the URL empty, which turns guidance off.
-      Dim reg As RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey(strBasePath)
-      If Not reg Is Nothing Then
-        strURL = CStr(reg.GetValue("QUAVOVEXCreateGuidanceURL", ""))
-      End If
+      Using reg As RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey(strBasePath)
+        If Not reg Is Nothing Then
+          strURL = CStr(reg.GetValue("QUAVOVEXCreateGuidanceURL", ""))
+        End If
+      End Using
 
       If strURL = "" Then
         ShowQUAVOVEXCreateGuidance = False
@@ -415,7 +421,9 @@ Friend Class clsCreateDoc : Implements iQUAVOVEXDoc
       strBasePath = GetRegistryPathForPlatform("SOFTWARE\QUAVABEX Ltd.\QUAVOVEX Tools\QUAVOVEX Annotator")
       ' OpenSubKey returns Nothing for a missing key; the resulting exception is caught and yields
       ' an empty URL.
-      QUAVOVEXCreateGuidanceURL = CStr(My.Computer.Registry.LocalMachine.OpenSubKey(strBasePath).GetValue("QUAVOVEXCreateGuidanceURL", ""))
+      Using reg As RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey(strBasePath)
+        QUAVOVEXCreateGuidanceURL = CStr(reg.GetValue("QUAVOVEXCreateGuidanceURL", ""))
+      End Using
 
     Catch ex As Exception
       QUAVOVEXCreateGuidanceURL = ""

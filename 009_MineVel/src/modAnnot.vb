@@ -430,7 +430,8 @@ Module modAnnot
 
                         'Releases up to 1.0.24 just accept a path on the command line whereas later releases require /oa switch
                         'and the annotation codes need to be encoded in a single string with '_' as the delimiter
-                        If productVersion <= "1.0.24.0" Then
+                        Dim objVersion As Version = Nothing
+                        If Not Version.TryParse(productVersion, objVersion) OrElse objVersion <= New Version(1, 0, 24, 0) Then
                             strArgs = fileName
                         Else
                             ' Later releases take the path quoted, so its spaces stay as they are,

@@ -68,6 +68,30 @@ Public Class AnnotatorTests
     End Sub
 
     <Fact>
+    Public Sub AJobOfANewerDatabaseAsksForANewerAnnotator()
+        Dim strJob As String = MakeJob()
+        Using conn As New System.Data.SQLite.SQLiteConnection("Data Source=" & strJob)
+            conn.Open()
+            Using cmd As New System.Data.SQLite.SQLiteCommand("UPDATE Document SET DatabaseVersion = '1.10' WHERE ID = 1", conn)
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Dim lstTexts As New List(Of String)
+        Try
+            Using h As New Host, d As New Dialogs
+                d.AnswerNamed("MessageBoxForm", Sub(f)
+                                                    lstTexts.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                                                    f.DialogResult = DialogResult.OK
+                                                End Sub)
+                h.Control.OpenFile(strJob)
+            End Using
+        Finally
+            GlobalOptions.SuppressVersionError = False
+        End Try
+        Assert.Contains(lstTexts, Function(t) t.Contains("Upgrade to the latest version of QUAVOVEX Annotator"))
+    End Sub
+
+    <Fact>
     Public Sub ClosingReturnsToTheStartPage()
         Using h As New Host
             h.Control.OpenFile(Write("Office.spec", SPEC))
