@@ -184,9 +184,9 @@ Friend Class clsSchedDoc
 
             End If
 
-            ' The match is case-sensitive, so ".SDL" and every other extension open as
-            ' preliminaries.
-            If m_strFileName.EndsWith(".sdl") Then
+            ' The match ignores case, so ".SDL" opens as a schedule and every other extension
+            ' opens as preliminaries.
+            If m_strFileName.EndsWith(".sdl", StringComparison.OrdinalIgnoreCase) Then
 
                 m_objSchedDoc = New clsScheduleDocument(m_strFileName, False)
 
@@ -314,7 +314,7 @@ Friend Class clsSchedDoc
 
                     Try
 
-                        Dim objRegKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegkey, False)
+                        Using objRegKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegkey, False)
 
                         If objRegKey Is Nothing Then
 
@@ -328,6 +328,8 @@ Friend Class clsSchedDoc
                         ' this gives "mk:@MSITStore:C:\Lib%20Dir\QUAVOVEXGuidance_S.chm::/".
                         strGuidanceURL = "mk:@MSITStore:" & objRegKey.GetValue("QUAVOVEXLibraryPath") & "\" & "QUAVOVEXGuidance_S.chm::/"
                         strGuidanceURL = strGuidanceURL.Replace(" ", "%20")
+
+                        End Using
 
                     Catch ex As Exception
 
@@ -361,7 +363,7 @@ Friend Class clsSchedDoc
 
                     Try
 
-                        Dim objRegKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegkey, False)
+                        Using objRegKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegkey, False)
 
                         If objRegKey Is Nothing Then
 
@@ -376,6 +378,8 @@ Friend Class clsSchedDoc
 
                         'Change any white space to %20 so the URL works
                         strGuidanceURL = strGuidanceURL.Replace(" ", "%20")
+
+                        End Using
 
                     Catch ex As Exception
 

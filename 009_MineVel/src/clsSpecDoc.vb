@@ -382,8 +382,8 @@ Friend Class clsSpecDoc
             Select Case GetSpecType(m_strFileName)
                 Case SpecFileTypes.Building
                     m_strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Building\Options"
+                    Dim RK As Microsoft.Win32.RegistryKey = Nothing
                     Try
-                        Dim RK As Microsoft.Win32.RegistryKey
 
                         RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
                         If RK Is Nothing Then
@@ -419,6 +419,8 @@ Friend Class clsSpecDoc
 
                     Catch ex As Exception
 
+                    Finally
+                        If RK IsNot Nothing Then RK.Close()
                     End Try
 
                     If objNode Is Nothing Then
@@ -493,8 +495,8 @@ Friend Class clsSpecDoc
                 Case SpecFileTypes.ES
                     m_strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\Engineering Services\Options"
 
+                    Dim RK As Microsoft.Win32.RegistryKey = Nothing
                     Try
-                        Dim RK As Microsoft.Win32.RegistryKey
                         RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
                         If RK Is Nothing Then
                             'try the Wow six-four path
@@ -526,6 +528,8 @@ Friend Class clsSpecDoc
 
                     Catch ex As Exception
 
+                    Finally
+                        If RK IsNot Nothing Then RK.Close()
                     End Try
 
                     If objNode Is Nothing Then
@@ -609,8 +613,8 @@ Friend Class clsSpecDoc
                 Case SpecFileTypes.Landscape
                     m_strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Landscape\Options"
 
+                    Dim RK As Microsoft.Win32.RegistryKey = Nothing
                     Try
-                        Dim RK As Microsoft.Win32.RegistryKey
                         RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
                         If RK Is Nothing Then
                             'try the Wow six-four path
@@ -643,6 +647,8 @@ Friend Class clsSpecDoc
 
                     Catch ex As Exception
 
+                    Finally
+                        If RK IsNot Nothing Then RK.Close()
                     End Try
 
                     If objNode Is Nothing Then

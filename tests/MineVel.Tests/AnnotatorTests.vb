@@ -52,9 +52,14 @@ Public Class AnnotatorTests
 
     <Fact>
     Public Sub OpensAScheduleAsItsHeadingsAndConstructions()
-        Using h As New Host
-            h.Control.OpenFile(MakeSchedule())
-            Assert.Equal({"10 Groundworks", "10 Groundworks\1 Walls", "10 Groundworks\2 Drains"}, h.Paths())
+        ' The extension is matched in any case.
+        Dim strUpper As String = Path.Combine(NewFolder(), "WORKS.SDL")
+        File.Copy(MakeSchedule(), strUpper)
+        Using h As New Host, d As New Dialogs
+            For Each strFile As String In {strUpper, MakeSchedule()}
+                h.Control.OpenFile(strFile)
+                Assert.Equal({"10 Groundworks", "10 Groundworks\1 Walls", "10 Groundworks\2 Drains"}, h.Paths())
+            Next
         End Using
     End Sub
 
