@@ -208,8 +208,8 @@ Partial Public Class ucAnnotationControl
         If WhereToLook IsNot Nothing Then
             If WhereToLook.GetValue("WindowDiag") = False Then
                 WhereToLook.SetValue("WindowDiag", "True")
-                WhereToLook.Close()
             End If
+            WhereToLook.Close()
         End If
 
         WhereToLook = Nothing
@@ -219,8 +219,8 @@ Partial Public Class ucAnnotationControl
         If WhereToLook IsNot Nothing Then
             If WhereToLook.GetValue("WindowDiag") = False Then
                 WhereToLook.SetValue("WindowDiag", "True")
-                WhereToLook.Close()
             End If
+            WhereToLook.Close()
         End If
 
         WhereToLook = Nothing
@@ -230,8 +230,8 @@ Partial Public Class ucAnnotationControl
         If WhereToLook IsNot Nothing Then
             If WhereToLook.GetValue("WindowDiag") = False Then
                 WhereToLook.SetValue("WindowDiag", "True")
-                WhereToLook.Close()
             End If
+            WhereToLook.Close()
         End If
 
         WhereToLook = Nothing
@@ -631,16 +631,16 @@ Partial Public Class ucAnnotationControl
             Else
                 btn_ShowHideGuMa.Enabled = True
                 ' reinstate guidance and manufacturers tabs upon reverting to alternative file
-                If TabGuidance Is Nothing = False And TabManuf Is Nothing = False Then
+                If TabManuf Is Nothing = False Then
                     If btn_ShowHideGuMa.Checked = True Then
                         sc_Main.Panel2Collapsed = False
                         ' Indices 0/1 in the side tab control and 1/2 in the main one put the
                         ' pages back after the clause tab. tsbGuidance and tsbManuf select
                         ' tabs by index 1 and 2, so these positions must be kept.
-                        tcGuMa.TabPages.Insert(0, TabGuidance)
+                        If TabGuidance Is Nothing = False Then tcGuMa.TabPages.Insert(0, TabGuidance)
                         tcGuMa.TabPages.Insert(1, TabManuf)
                     Else
-                        tcMain.TabPages.Insert(1, TabGuidance)
+                        If TabGuidance Is Nothing = False Then tcMain.TabPages.Insert(1, TabGuidance)
                         tcMain.TabPages.Insert(2, TabManuf)
                     End If
                     TabGuidance = Nothing

@@ -97,6 +97,25 @@ Public Class AnnotatorTests
     End Sub
 
     <Fact>
+    Public Sub AJobWithCreateGuidanceGivesItsManufacturerTabBackToTheNextFile()
+        Const TOOLS As String = "SOFTWARE\QUAVABEX Ltd.\QUAVOVEX Tools"
+        Using reg = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(TOOLS & "\QUAVOVEX Annotator")
+            reg.SetValue("QUAVOVEXCreateGuidanceURL", "http://guidance.example/")
+        End Using
+        Try
+            Using h As New Host, d As New Dialogs
+                h.Control.OpenFile(MakeJob())
+                Assert.DoesNotContain(h.Control.tpManuf, h.Control.tcMain.TabPages.Cast(Of TabPage)())
+                h.Control.OpenFile(Write("Office.spec", SPEC))
+                h.Control.tsbManuf.PerformClick()
+                Assert.Same(h.Control.tpManuf, h.Control.tcMain.SelectedTab)
+            End Using
+        Finally
+            Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(TOOLS, False)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ClosingReturnsToTheStartPage()
         Using h As New Host
             h.Control.OpenFile(Write("Office.spec", SPEC))
