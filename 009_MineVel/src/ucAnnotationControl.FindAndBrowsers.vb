@@ -143,7 +143,7 @@ Partial Public Class ucAnnotationControl
                                 Try
                                     ' A missing key or a read error leaves boolCheckOK False, so
                                     ' the network warning is shown.
-                                    Dim hypRegKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\HTMLHelp\1.x\HHRestrictions")
+                                    Using hypRegKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\HTMLHelp\1.x\HHRestrictions")
                                     If hypRegKey IsNot Nothing Then
                                         'read max allowed
                                         If hypRegKey.GetValue("MaxAllowedZone", Nothing) IsNot Nothing Then
@@ -153,6 +153,7 @@ Partial Public Class ucAnnotationControl
                                             boolCheckOK = True
                                         End If
                                     End If
+                                    End Using
                                 Catch ex2 As Exception
                                 End Try
                                 If Not boolCheckOK Then
@@ -176,6 +177,7 @@ Partial Public Class ucAnnotationControl
                     Else
                         url = tvFilePreview.GetGuidanceURL(True)
                         m_strGUID_URL = url
+                        wbGuidance.Navigate(m_strGUID_URL)
                     End If
                 Else
                     'there might be no valid licence
@@ -704,10 +706,12 @@ Partial Public Class ucAnnotationControl
                 tvFilePreview.CloseDoc()
                 tvFilePreview.Dispose()
                 tvFilePreview = Nothing
+                If components IsNot Nothing Then components.Dispose()
                 GC.Collect()
             End If
         End If
         Me.disposedValue = True
+        MyBase.Dispose(disposing)
     End Sub
 
 
