@@ -362,6 +362,7 @@ Module modAnnot
                     ' appToUse empty or Nothing, File.Exists then returns False, and the viewer is
                     ' tried next.
                     appToUse = specRegKey.GetValue(regName)
+                    specRegKey.Close()
                 End If
 
                 'Does Specifier exist?
@@ -398,6 +399,7 @@ Module modAnnot
                 If Not schedInstall Is Nothing Then
                     ' Here the value is a folder, and Scheduler.exe is appended to it.
                     appToUse = schedInstall.GetValue("InstallPath")
+                    schedInstall.Close()
                     appToUse = My.Computer.FileSystem.CombinePath(appToUse, "Scheduler.exe")
                     If File.Exists(appToUse) Then
                         Dim proc As New Process
@@ -419,6 +421,7 @@ Module modAnnot
                 Dim createInstall As RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\QUAVOVEX\QUAVOVEX Create", False)
                 If Not createInstall Is Nothing Then
                     appToUse = createInstall.GetValue("InstallLocation")
+                    createInstall.Close()
                     If File.Exists(appToUse) Then
 
                         Dim myProcess As New Process()
@@ -486,6 +489,7 @@ Module modAnnot
                 ' InstallLocation here is a folder, and the viewer executable name is appended.
                 ' Any failure returns "", which callers reject through File.Exists.
                 appToUse = My.Computer.FileSystem.CombinePath(viewerInstall.GetValue("InstallLocation"), "PrisaNex.exe")
+                viewerInstall.Close()
             End If
             Return appToUse
 
@@ -688,7 +692,7 @@ Module modAnnot
 
         myUserKey = My.Computer.Registry.CurrentUser
 
-        myUserKey.CreateSubKey(Registry_Root & "\" & sNewKeyName)
+        myUserKey.CreateSubKey(Registry_Root & "\" & sNewKeyName).Close()
 
         myUserKey.Close()
 

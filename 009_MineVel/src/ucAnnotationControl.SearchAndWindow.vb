@@ -71,7 +71,7 @@ Partial Public Class ucAnnotationControl
                         ' The key is opened read-only. A missing key throws into the empty Catch
                         ' below, so a product that is not installed shows nothing and raises no
                         ' error.
-                        Dim rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
+                        Using rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                         If rk Is Nothing Then
                             Throw New Exception("The registry key: " & strRegKey & " doesn't exist")
                         End If
@@ -84,6 +84,7 @@ Partial Public Class ucAnnotationControl
                         If IO.File.Exists(strCHMFullPath) Then
                             System.Windows.Forms.Help.ShowHelp(Me, strCHMFullPath, HelpNavigator.Find, "")
                         End If
+                        End Using
 
                     Catch ex As Exception
                     End Try
@@ -107,7 +108,7 @@ Partial Public Class ucAnnotationControl
                     End Select
 
                     Try
-                        Dim rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
+                        Using rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                         If rk Is Nothing Then
                             Throw New Exception("The registry key: " & strRegKey & " doesn't exist")
                         End If
@@ -117,6 +118,7 @@ Partial Public Class ucAnnotationControl
                         If IO.File.Exists(strCHMFullPath) Then
                             System.Windows.Forms.Help.ShowHelp(Me, strCHMFullPath, HelpNavigator.Find, "")
                         End If
+                        End Using
 
                     Catch ex As Exception
                     End Try
@@ -162,7 +164,7 @@ Partial Public Class ucAnnotationControl
                     'OK, if we have a full  regkey path, we must be ES, Bd or Ls.
                     'So we can attempt to show search in SBCAS
                     Try
-                        Dim rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
+                        Using rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                         If rk Is Nothing Then
                             Throw New Exception("The registry key: " & strRegKey & " doesn't exist")
                         End If
@@ -172,6 +174,7 @@ Partial Public Class ucAnnotationControl
                         If IO.File.Exists(strCHMFullPath) Then
                             Call modAnnot.HTMLHelp(Me.Handle, strCHMFullPath, 3, 0) 'Press ^F in manufacturers info tab
                         End If
+                        End Using
 
                     Catch ex As Exception
                     End Try
@@ -183,7 +186,7 @@ Partial Public Class ucAnnotationControl
                     strChmName = "QUAVOVEXPlus_full.chm"
 
                     Try
-                        Dim rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
+                        Using rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                         If rk Is Nothing Then
                             Throw New Exception("The registry key: " & strRegKey & " doesn't exist")
                         End If
@@ -193,6 +196,7 @@ Partial Public Class ucAnnotationControl
                         If IO.File.Exists(strCHMFullPath) Then
                             System.Windows.Forms.Help.ShowHelp(Me, strCHMFullPath, HelpNavigator.Find, "")
                         End If
+                        End Using
 
                     Catch ex As Exception
                     End Try
