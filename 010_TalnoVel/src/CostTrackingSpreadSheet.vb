@@ -416,7 +416,7 @@ Imports System.Text
             End If
             Return Format(((cost / agreedCost) * 100), "0.00")
         Else
-            boolExists = True
+            boolExists = False
             Return 0
         End If
 
@@ -434,7 +434,7 @@ Imports System.Text
             boolExists = True
             Return progDetail.CostToDate
         Else
-            boolExists = True
+            boolExists = False
             Return 0
         End If
 
@@ -452,7 +452,7 @@ Imports System.Text
             boolExists = True
             Return progDetail.ItemComplete
         Else
-            boolExists = True
+            boolExists = False
             Return False
         End If
 
@@ -503,7 +503,7 @@ Imports System.Text
     ''' </summary>
     Public Shared Function LoadFromDisk(ByVal filename As String) As CostTrackingSpreadSheet
         Dim s As New System.Xml.Serialization.XmlSerializer(GetType(CostTrackingSpreadSheet))
-        Dim fs As FileStream
+        Dim fs As FileStream = Nothing
         Dim objSchedule As CostTrackingSpreadSheet = Nothing
         Try
             Dim reader As XmlTextReader
@@ -517,6 +517,7 @@ Imports System.Text
             fs.Dispose()
             GC.Collect()
         Catch ex As Exception
+            If fs IsNot Nothing Then fs.Dispose()
         End Try
         Return objSchedule
     End Function
