@@ -46,6 +46,7 @@ Public Class SpreadSheetInfo
         End Get
         Set(ByVal Value As CostTrackingSpreadSheet)
             Me.m_objCostTrackingSpreadSheet = Value
+            Me.m_dblContractCost = -1
         End Set
     End Property
 #End Region
