@@ -855,6 +855,8 @@ Public Class SpreadSheetManager
                             ' The item is removed only after confirmation. The table and the
                             ' quick navigation are then rebuilt.
                             m_objSchedule.RemoveItem(enmItemType, strId)
+                            m_boolIsDirty = True
+                            RaiseEvent EnableSaveItems(True)
                             LoadAndDisplayModelFromObject()
                             m_frmQuickNav.SetHTML(ReturnQuickNavigationHtml)
                         End If
@@ -868,6 +870,8 @@ Public Class SpreadSheetManager
                     If Not objVariation Is Nothing Then
                         If MessageBox.Show("Are you sure you want to remove the instruction item '" & objVariation.Title.TrimEnd & "' ?", My.Settings.NBSCT_APPLICATION_TITLE, MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes Then
                             m_objSchedule.RemoveItem(enmItemType, strId)
+                            m_boolIsDirty = True
+                            RaiseEvent EnableSaveItems(True)
                             LoadAndDisplayModelFromObject()
                             m_frmQuickNav.SetHTML(ReturnQuickNavigationHtml)
                         End If
@@ -882,6 +886,8 @@ Public Class SpreadSheetManager
                     If Not objAdd Is Nothing Then
                         If MessageBox.Show("Are you sure you want to remove the additional payment '" & objAdd.Title.TrimEnd & "' ?", My.Settings.NBSCT_APPLICATION_TITLE, MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes Then
                             m_objSchedule.RemoveItem(enmItemType, strId)
+                            m_boolIsDirty = True
+                            RaiseEvent EnableSaveItems(True)
                             LoadAndDisplayModelFromObject()
                             m_frmQuickNav.SetHTML(ReturnQuickNavigationHtml)
                         End If
@@ -918,7 +924,7 @@ Public Class SpreadSheetManager
                 strMsg &= REMOVE_PP_MESSAGE
             End If
 
-            If MessageBox.Show(strMsg, My.Settings.NBSCT_APPLICATION_TITLE, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button3) = DialogResult.Yes Then
+            If MessageBox.Show(strMsg, My.Settings.NBSCT_APPLICATION_TITLE, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
 
                 Try
                     m_objSchedule.ProgressPeriods.Remove(m_objSchedule.CurrentPPKey)
@@ -1151,7 +1157,7 @@ Public Class SpreadSheetManager
 
         End Try
         elm.DomElement.Focus()
-        m_wbSpreadSheet.Document.DomDocument.selection.createRange().text = Clipboard.GetText()
+        m_SSViewMain.HTMLDocument.DomDocument.selection.createRange().text = Clipboard.GetText()
 
     End Sub
 
@@ -1257,6 +1263,7 @@ Public Class SpreadSheetManager
             frmRename = Nothing
             If Not String.IsNullOrEmpty(title) Then
                 m_objSchedule.Title = title
+                m_boolIsDirty = True
                 RaiseEvent EnableSaveItems(True)
                 LoadAndDisplayModelFromObject()
 
@@ -1934,6 +1941,9 @@ Public Class SpreadSheetManager
                         ' Worked example: 750 against an agreed cost of 3,000 gives 750 /
                         ' 3,000 * 100 = 25.
                         dblPerComplete = dblAmount / dblAgreed * 100
+                        If Double.IsNaN(dblPerComplete) OrElse Double.IsInfinity(dblPerComplete) Then
+                            dblPerComplete = 0
+                        End If
                         ' The no-change test is made on the cost, and the method exits before
                         ' storing anything or touching the view.
                         If m_objSchedule.ReturnItemCostToDate(strItemKey, strProgPeriod) = dblAmount Then
@@ -1976,9 +1986,9 @@ Public Class SpreadSheetManager
                         End If
 
                         dblPerComplete = dblAmount / dblAgreed * 100
-                        ' 0 / 0 gives NaN when both the agreed cost and the amount are 0. It
-                        ' is shown as 0 percent.
-                        If Double.IsNaN(dblPerComplete) Then
+                        ' With an agreed cost of 0 the division gives NaN or Infinity. It is
+                        ' shown as 0 percent.
+                        If Double.IsNaN(dblPerComplete) OrElse Double.IsInfinity(dblPerComplete) Then
                             dblPerComplete = 0
                         End If
 
@@ -2254,6 +2264,7 @@ Public Class SpreadSheetManager
                 objCon.VisibleKey = frm.VisibleKey
                 objCon.Title = frm.Title
                 objCon.AgreedCost = frm.Cost
+                m_boolIsDirty = True
 
                 RaiseEvent EnableSaveItems(True)
                 LoadAndDisplayModelFromObject()

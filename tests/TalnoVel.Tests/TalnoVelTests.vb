@@ -312,6 +312,30 @@ Public Class EditTests
         End Using
     End Sub
 
+    ' Removing an item and renaming the sheet or a contract item are changes: closing asks to save them.
+    <Fact>
+    Public Sub RemoveAndRenames_AskToBeSavedOnClose()
+        Dim lstEdits As New List(Of Action(Of Program, Dialogs)) From {
+            Sub(p, d) p.Manager.RemoveItem(SchedulerPriceableItemType.Construction, "2"),
+            Sub(p, d)
+                d.Fill(Of frmNewTitle)(Sub(f) f.txtNewTitle.Text = "Block B")
+                AfterRedraw(Sub() p.Manager.OFS_RenameTitle())
+            End Sub,
+            Sub(p, d)
+                d.Fill(Of frmNewContractItem)(Sub(f) f.Title = "Roof tiles")
+                AfterRedraw(Sub() p.Manager.OFS_RenameConstructionItem("2"))
+            End Sub}
+        For Each edit As Action(Of Program, Dialogs) In lstEdits
+            Using p As New Program, d As New Dialogs
+                p.Open(SampleSheet())
+                edit(p, d)
+                d.MessageAnswer = DialogResult.No
+                Assert.True(p.Main.CloseSpreadSheet())
+                Assert.Contains(d.Shown, Function(s) s.Contains("Do you want to save the changes?"))
+            End Using
+        Next
+    End Sub
+
     <Fact>
     Public Sub RenameTheSheet()
         Using p As New Program, d As New Dialogs
