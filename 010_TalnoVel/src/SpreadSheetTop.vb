@@ -59,10 +59,11 @@ Public Class SpreadSheetTop
 
 
     Friend Sub LockTitle()
-        ' The title is rebound to tdTitle before ScheduleTitle is read, so this read and all
+        ' The title is read from the current element before it is rebound to tdTitle, so all
         ' later title reads and writes use tdTitle instead of aTitle.
+        Dim strTitle As String = ScheduleTitle
         m_tdTitle = m_objDocument.GetElementById("tdTitle")
-        m_tdTitle.InnerHtml = ScheduleTitle
+        m_tdTitle.InnerHtml = strTitle
     End Sub
      
 
