@@ -129,7 +129,6 @@ Public Class StartUpManager
 
                         ' Filename.
                         Dim strAnchor As String = fiMRU.FullName
-                        strAnchor = strAnchor.Replace("\", "\\")
                         ' Percent-encoded so the path fits inside the JavaScript string
                         ' literal, and OFS_OpenSpreadSheet decodes it. For example, a space
                         ' travels as %20.
@@ -198,6 +197,7 @@ Public Class StartUpManager
         ' Nothing shows the welcome topic.
         If strPage Is Nothing Then
             Help.ShowHelp(m_wbStartUp, MakeResource(enResType.RES_HELP, ""), HelpNavigator.Topic, "CostTrackingWelcome.htm")
+            Return
         End If
         ' "All" opens the welcome topic and "Search" opens the help search. Any other value is
         ' taken as a topic name in the help file.
