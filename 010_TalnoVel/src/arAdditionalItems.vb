@@ -186,6 +186,7 @@ Public Class arAdditionalItems
                 rtbProgPeriod.Location = New PointF(dblLeft, 0.063)
                 rtbProgPeriod.Width = 1
                 rtbProgPeriod.Height = 0.2
+                Me.GroupHeader1.Controls.Add(rtbProgPeriod)
 
                 Dim rtbDataProgPeriod As New DataDynamics.ActiveReports.RichTextBox
                 rtbDataProgPeriod.Location = New PointF(dblLeft, 0.063)
@@ -216,6 +217,7 @@ Public Class arAdditionalItems
             rtbProgPeriod.Location = New PointF(dblLeft, 0.063)
             rtbProgPeriod.Width = 1
             rtbProgPeriod.Height = 0.2
+            Me.GroupHeader1.Controls.Add(rtbProgPeriod)
 
             Dim rtbDataProgPeriod As New DataDynamics.ActiveReports.RichTextBox
             rtbDataProgPeriod.Location = New PointF(dblLeft, 0.063)

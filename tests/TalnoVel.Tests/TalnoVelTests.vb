@@ -193,6 +193,10 @@ Public Class PrintAndMailTests
             For Each strPair As String() In {({"Amount certified to date", "dtPPactd1"}), ({"Total for progress period", "dtPPtpp1"}), ({"Total", "dtPPft1"})}
                 Assert.Equal(lstItems.Single(Function(i) i.Name = strPair(1)).Bounds.Top, lstItems.Single(Function(i) i.Text = strPair(0)).Bounds.Top)
             Next
+            ' The instruction items and additional payments each head their period column.
+            For Each strSection As String In {"Instruction items (1)", "Addional payments (1)"}
+                Assert.Contains(lstItems, Function(i) i.Text = "Month 1" AndAlso i.Bounds.Top = lstItems.Single(Function(h) h.Text = strSection).Bounds.Top)
+            Next
             Assert.Contains(Application.OpenForms.Cast(Of Form)(), Function(f) TypeOf f Is frmPrintPreview)
             For Each frm As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot p.Host).ToList()
                 frm.Close()
