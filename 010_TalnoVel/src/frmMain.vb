@@ -69,6 +69,7 @@ Public Class frmMain
                 Me.UcMain1.OpenSpreadSheet(strFile)
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
