@@ -39,8 +39,8 @@ Public Class frmNewAdditionalPayment
 
         ' Check if Cost is empty -- do not proceed until the user
         ' enters a numeric value for Cost
-        If String.IsNullOrEmpty(txtCost.Text) OrElse Not IsNumeric(txtCost.Text) OrElse Double.Parse(txtCost.Text) = 0 Then
-            ' OrElse short-circuits, so Double.Parse only sees text IsNumeric accepted.
+        If String.IsNullOrEmpty(txtCost.Text) OrElse Not IsNumeric(txtCost.Text) OrElse CDbl(txtCost.Text) = 0 Then
+            ' OrElse short-circuits, so CDbl only sees text IsNumeric accepted.
             MessageBox.Show("Please enter a non zero numerical value", My.Settings.NBSCT_APPLICATION_TITLE, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             ' Pass focus to Cost text box
             txtCost.Focus()

@@ -340,6 +340,21 @@ Public Class EditTests
         Next
     End Sub
 
+    ' A negative cost written in brackets passes the payment's number check and is taken.
+    <Fact>
+    Public Sub AdditionalPayment_WithACostInBrackets_IsAdded()
+        Using p As New Program, d As New Dialogs
+            p.Open(SampleSheet(1))
+            d.Fill(Of frmNewAdditionalPayment)(Sub(f)
+                                                   f.txtTitle.Text = "Omission"
+                                                   f.txtCost.Text = "(250)"
+                                                   f.btnOK.PerformClick()
+                                               End Sub)
+            p.Manager.OFS_AddAdditionalPayment()
+            Assert.Equal(-250.0, p.Sheet.AdditionalPayments("pay00001").AgreedCost)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub RenameTheSheet()
         Using p As New Program, d As New Dialogs
