@@ -42,9 +42,10 @@ Public Class frmNewContractItem
 
     Private Sub frmNewContractItem_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         ' code to draw lines underneath Cancel and OK buttons
-        Dim lineColor As Pen = New Pen(Color.FromArgb(165, 172, 178))
-        ' Drawn at y 115, between the cost row and the buttons at y 131.
-        e.Graphics.DrawLine(lineColor, 15, 115, 305, 115)
+        Using lineColor As Pen = New Pen(Color.FromArgb(165, 172, 178))
+            ' Drawn at y 115, between the cost row and the buttons at y 131.
+            e.Graphics.DrawLine(lineColor, 15, 115, 305, 115)
+        End Using
     End Sub
 
     ''' <summary>
