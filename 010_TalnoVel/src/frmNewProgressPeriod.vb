@@ -35,6 +35,6 @@ Public Class frmNewProgressPeriod
         ' DialogResult stays unset until the description is non-empty, so a failed check leaves
         ' the dialog open.
         btnOK.DialogResult = Windows.Forms.DialogResult.OK
-        System.Windows.Forms.SendKeys.Send("{ENTER}")
+        Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 End Class
