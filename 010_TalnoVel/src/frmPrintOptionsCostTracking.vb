@@ -139,7 +139,7 @@ Public Class frmPrintOptionsCostTracking
   Private Sub SetPreview()
 
     ' InvokeScript needs the preview page loaded, so this does nothing until DocumentCompleted
-    ' sets the flag; Shown calls it again.
+    ' sets the flag and calls it; Shown calls it again.
     If Me.m_bComplete Then
       Dim bLand As Boolean = (Me.rbOrLandscape.Checked)
       Dim bA4 As Boolean = (Me.rbSizeA4.Checked)
@@ -154,6 +154,7 @@ Public Class frmPrintOptionsCostTracking
 
   Private Sub wbPreview_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles wbPreview.DocumentCompleted
     Me.m_bComplete = True
+    Me.SetPreview()
   End Sub
 
   Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
