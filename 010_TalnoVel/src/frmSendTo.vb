@@ -46,9 +46,6 @@ Public Class frmSendTo
                     ' True shows the mail client's compose dialog, so the user can edit or cancel
                     ' before sending.
                     .Send(True)
-
-                    'Close mail session
-                    Me.MAPISession1.SignOff()
                 End With
             Catch ex As Exception
                 ' Cancelling in the mail client raises an exception; only a message matching this
@@ -57,6 +54,11 @@ Public Class frmSendTo
                 If ex.Message <> "User cancelled process" Then
                     MessageBox.Show("Unable to generate email message",
                         My.Settings.NBSCT_APPLICATION_TITLE, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End If
+            Finally
+                'Close mail session
+                If Me.MAPISession1.SessionID <> 0 Then
+                    Me.MAPISession1.SignOff()
                 End If
             End Try
         End If
