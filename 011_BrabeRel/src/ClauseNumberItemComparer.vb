@@ -12,8 +12,8 @@ Friend Class ClauseNumberItemComparer
         Dim intX As Integer
         Dim intY As Integer
 
-        ' Stays 0 if anything below throws, such as a body that isn't numeric, so unparseable
-        ' clauses count as equal.
+        ' If anything below throws, such as a body that isn't numeric, unparseable clauses sort
+        ' after parseable ones and are ordered among themselves as strings.
         Compare = 0
 
         Try
@@ -38,6 +38,7 @@ Friend Class ClauseNumberItemComparer
 
             If intX = intY Then
                 If IsNumeric(Right(x, 1)) = True Then
+                    If IsNumeric(Right(y, 1)) = True Then Return String.Compare(x, y)
                     ' Equal bodies and x has no suffix: lowering intX makes x sort first, so "12"
                     ' comes before "12a".
                     intX -= 1
@@ -62,7 +63,23 @@ Friend Class ClauseNumberItemComparer
             End If
             Return Decimal.Compare(intX, intY)
         Catch ex As Exception
+            Dim okX As Boolean = TryClauseBody(x, intX)
+            Dim okY As Boolean = TryClauseBody(y, intY)
+            If okX <> okY Then Return If(okX, -1, 1)
+            Return String.Compare(x, y)
+        End Try
+    End Function
 
+    Private Shared Function TryClauseBody(ByVal s As Object, ByRef body As Integer) As Boolean
+        Try
+            If IsNumeric(Right(s, 1)) = True Then
+                body = s
+            Else
+                body = Left(s, s.Length - 1)
+            End If
+            Return True
+        Catch ex As Exception
+            Return False
         End Try
     End Function
 End Class
