@@ -1,3 +1,4 @@
+Imports System.Linq
 Imports System.Xml.Xsl
 
 Imports DataDynamics.ActiveReports
@@ -82,7 +83,7 @@ Public Class arContent
             Dim objClausesNode As Xml.XmlElement = objDeleteXML.SelectSingleNode("//Clauses")
             Dim objNodeClause As Xml.XmlElement
             Dim strClauseRevisedKey As String = ""
-            For Each objNodeClause In objDeleteXML.SelectNodes("//Clause[@Status='30']")
+            For Each objNodeClause In objDeleteXML.SelectNodes("//Clause[@Status='30']").Cast(Of Xml.XmlElement)().ToList()
                 ' Built as Number followed by Suffix so it matches the keys made in the
                 ' constructor. The Suffix attribute must follow the same counter scheme.
                 strClauseRevisedKey = String.Format("{0}{1}", objNodeClause.GetAttribute("Number"), objNodeClause.GetAttribute("Suffix"))
@@ -270,7 +271,7 @@ Public Class arContent
             ' repeating this record.
             m_strPreviousClauseTitle = ""
             ' An empty previous title makes the heading print as itself.
-            Fields("ClauseBody").Value = TransformClauseXml(m_objCurrentClauseItem.ClausePointer, "", bLastClause)
+            Fields("ClauseBody").Value = TransformClauseXml(m_objCurrentClauseItem.ClausePointer, "", True)
             m_strClauseRevisedKey = ""
             m_strHeadingRevisedKey = ""
         End If
