@@ -223,10 +223,10 @@ DO_FOOTER:
 DO_LINES:
         ' This reads the specification's style sheet, so it needs m_objSpecification to be set.
         With m_objSpecification.StyleSheet
-            ' The lines span the full print width only when the style sheet turns off the
+            ' The lines span the full print width only when the style sheet turns on the
             ' title-page header and footer and turns on the matching separator. In every other
             ' case both lines are hidden.
-            If Not .ShowHeaderFooterOnTitlePage Then
+            If .ShowHeaderFooterOnTitlePage Then
                 If .ShowHeaderSeparatorLine Then
                     lnHeader.Left = rtfHeaderLeft.Left
                     lnHeader.Width = PrintWidth

@@ -412,11 +412,11 @@ Public Class arTitlePage
                 Me.rtfFooterCentre.Visible = False
             End If
         End If
-        ' Separator lines are drawn only when the stylesheet's ShowHeaderFooterOnTitlePage is off.
+        ' Separator lines are drawn only when the stylesheet's ShowHeaderFooterOnTitlePage is on.
         ' Header and footer visibility is decided separately in PageHeader_Format from the print
         ' options.
         With m_objSpecification.StyleSheet
-            If Not .ShowHeaderFooterOnTitlePage Then
+            If .ShowHeaderFooterOnTitlePage Then
                 If .ShowHeaderSeparatorLine Then
                     Me.lnHeader.Left = Me.rtfHeaderLeft.Left
                     Me.lnHeader.Width = PrintWidth
