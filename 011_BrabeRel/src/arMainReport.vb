@@ -114,6 +114,7 @@ Public Class arMainReport
     Public Event ProgressBarClose()
 
     Private m_bHideHeaderFooterOnCurrentPage As Boolean
+    Private m_bCashColumnFooterSet As Boolean = False
     Private Shared m_XSLDom As XslCompiledTransform
     Private m_colRevisedClauses As Collection
     Private m_strRevisionText As String
@@ -229,7 +230,7 @@ Public Class arMainReport
         m_colGroups = GetGroupsCollection(objSpecification.GroupsXML, _
                                            m_colSectionsToPrint)
 
-        Dim objXmlTextReader As XmlTextReader
+        Dim objXmlTextReader As XmlTextReader = Nothing
         Dim objSettings As XsltSettings
         ' The transform is Shared. It is compiled only by the first instance that finds it unset,
         ' and every later report reuses it.
@@ -242,11 +243,19 @@ Public Class arMainReport
                 objSettings = New XsltSettings(True, True)
                 m_XSLDom.Load(objXmlTextReader, objSettings, Nothing)
             Catch objErr As System.Exception
+                m_XSLDom = Nothing
                 MessageBox.Show("An error has occurred while trying initialise report" + vbNewLine _
                     + objErr.Message, GetProductName( _
                     MelreRix.modPublicValues.ProductType.BrabeRel_BIM), MessageBoxButtons.OK, _
                     MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            Finally
+                If Not objXmlTextReader Is Nothing Then
+                    objXmlTextReader.Close()
+                End If
             End Try
+        End If
+        If Not objStream Is Nothing Then
+            objStream.Close()
         End If
 
 
@@ -592,7 +601,8 @@ Public Class arMainReport
         PageHeader.Visible = m_objPrintOptions.ShowHeaderAndFooterOnMainReport
         PageFooter.Visible = m_objPrintOptions.ShowHeaderAndFooterOnMainReport
 
-        If m_objPrintOptions.ShowCashColumns Then
+        If m_objPrintOptions.ShowCashColumns AndAlso Not m_bCashColumnFooterSet Then
+            m_bCashColumnFooterSet = True
             With PageFooter
                 .Height = .Height + 0.2
             End With
@@ -754,6 +764,7 @@ Public Class arMainReport
         AndAlso Not m_colBookmarks Is Nothing Then
 
             Dim objTableOfContents As arTableOfContents
+            Dim nProvisionalTOCPageCount As Integer = m_objPrintOptions.TOCPageCount
             objTableOfContents = New arTableOfContents(m_objSpecification, _
                                                        m_colBookmarks, _
                                                        m_objPrintOptions, _
@@ -765,13 +776,13 @@ Public Class arMainReport
             Dim nLastPageIndex As Integer
             If m_objPrintOptions.ShowTitlePage = True Then
                 nFirstPageIndex = m_objPrintOptions.TitlePageCount
-                nLastPageIndex = m_objPrintOptions.TitlePageCount + objTableOfContents.Document.Pages.Count - 1
+                nLastPageIndex = m_objPrintOptions.TitlePageCount + nProvisionalTOCPageCount - 1
             ElseIf m_objPrintOptions.ShowCustomTitlePage = True Then
                 nFirstPageIndex = m_objPrintOptions.CustomTitlePageCount
-                nLastPageIndex = m_objPrintOptions.CustomTitlePageCount + objTableOfContents.Document.Pages.Count - 1
+                nLastPageIndex = m_objPrintOptions.CustomTitlePageCount + nProvisionalTOCPageCount - 1
             Else
                 nFirstPageIndex = 0
-                nLastPageIndex = objTableOfContents.Document.Pages.Count - 1
+                nLastPageIndex = nProvisionalTOCPageCount - 1
             End If
 
             'Remove table of contents if one exists
