@@ -236,9 +236,8 @@ Public Class arPreview
             End With
             With txtClauseTitle
                 .Left += sngIndent
-                ' This control is widened rather than narrowed, so its right edge moves right by
-                ' twice the indent.
-                .Width += sngIndent
+                ' This control is narrowed like the others, so its right edge stays put.
+                .Width -= sngIndent
             End With
             With txtClauseBody
                 .Left += sngIndent
