@@ -93,6 +93,7 @@ Public Class arSchedulesAppendix
         Me.SetControlsSize()
     End Sub
     Private Sub SetMargins()
+        If m_objPrintOptions Is Nothing Then Exit Sub
         With PageSettings.Margins
             'Convert Twips to Inch   1 Inch = 1440 Twip
             .Top = m_objPrintOptions.TopMargin / TWIPS_TOINCHES
