@@ -115,9 +115,8 @@ Public Class arSectionRevisionSummary
             Dim nAvailWidth As Single = CSng(.PaperWidth - (.Margins.Right + .Margins.Left + Me.PrintWidth))
 
             If nAvailWidth > 0 Then
-                ' The new width starts from the print options' width, not from the layout's
-                ' current PrintWidth.
-                Me.PrintWidth = m_objPrintOptions.PrintWidth + nAvailWidth
+                ' The new width starts from the layout's current PrintWidth.
+                Me.PrintWidth = Me.PrintWidth + nAvailWidth
                 Me.lblSectionOrClauses.Width += nAvailWidth
                 ' The spare width is split evenly across the three columns. Each column is then
                 ' moved to start where the previous one ends, so 0.6 spare adds 0.2 to each.
