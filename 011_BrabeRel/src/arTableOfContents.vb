@@ -492,9 +492,9 @@ Public Class arTableOfContents
                 With item
                     ' The A-group count is raised here, before FetchData reads the row. So the
                     ' first A group sees a count of 1 and shows "A", and the second sees 2 and
-                    ' shows "A(2)". Two-character keys ending in "A" are counted too, though
-                    ' FetchData only shortens keys longer than two characters.
-                    If item.ItemType = clsItemDetails.ItemTypes.Group AndAlso .GroupKey.Length > 1 AndAlso .GroupKey.Substring(.GroupKey.Length - 1) = "A" Then
+                    ' shows "A(2)". Only keys longer than two characters are counted, matching
+                    ' the keys FetchData shortens.
+                    If item.ItemType = clsItemDetails.ItemTypes.Group AndAlso .GroupKey.Length > 2 AndAlso .GroupKey.Substring(.GroupKey.Length - 1) = "A" Then
                         m_intAGroupCount = m_intAGroupCount + 1
                     End If
                 End With
