@@ -409,11 +409,11 @@ Public Class arTenderSummary
 
                                         If objItem.Cost <> 0 Then
                                             .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
-                                            ' The first character of the current culture's
-                                            ' currency format is dropped, because the symbol
-                                            ' already heads the column. For example, £1,234.50
-                                            ' becomes 1,234.50. A zero cost leaves the cell blank.
-                                            .DrawText(objItem.Cost.ToString("c").Substring(1), sngSideExternal - SINGLE_SMALL_CELL_WIDTH + 0.05, sngTop, 0.75, SINGLE_ROW_HEIGHT)
+                                            ' The current culture's currency format is used
+                                            ' without its symbol, because the symbol already
+                                            ' heads the column. For example, £1,234.50 becomes
+                                            ' 1,234.50. A zero cost leaves the cell blank.
+                                            .DrawText(FormatAmount(objItem.Cost), sngSideExternal - SINGLE_SMALL_CELL_WIDTH + 0.05, sngTop, 0.75, SINGLE_ROW_HEIGHT)
                                         End If
                                     End If
                                 End If
@@ -553,7 +553,7 @@ Public Class arTenderSummary
                 End If
 
                 If objItem.Cost <> 0 Then
-                    objDocumentPage.DrawText(objItem.Cost.ToString("c").Substring(1), sngSideExternal - SINGLE_SMALL_CELL_WIDTH + 0.05, sngTop, 0.75, SINGLE_ROW_HEIGHT)
+                    objDocumentPage.DrawText(FormatAmount(objItem.Cost), sngSideExternal - SINGLE_SMALL_CELL_WIDTH + 0.05, sngTop, 0.75, SINGLE_ROW_HEIGHT)
                 End If
             End If
             sngTop = sngTop - SINGLE_ROW_HEIGHT
@@ -575,6 +575,12 @@ Public Class arTenderSummary
         objDocumentPage.DrawText(m_strCurrencySymbol, sngSideExternal - SINGLE_SMALL_CELL_WIDTH + 0.05, sngTop, 0.75, SINGLE_ROW_HEIGHT)
 
     End Sub
+
+    Private Shared Function FormatAmount(ByVal objAmount As IFormattable) As String
+        Dim objFormat As Globalization.NumberFormatInfo = CType(Globalization.NumberFormatInfo.CurrentInfo.Clone(), Globalization.NumberFormatInfo)
+        objFormat.CurrencySymbol = String.Empty
+        Return objAmount.ToString("c", objFormat).Trim()
+    End Function
 #End Region
 
 End Class

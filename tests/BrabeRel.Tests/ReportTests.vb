@@ -26,4 +26,22 @@ Public Class ReportTests
         Assert.Contains("Clause amendments in revision B", strText)
         Assert.Contains("Revised", strText)
     End Sub
+
+    <Fact>
+    Public Sub Preview_TenderSummary_PrintsACreditWithItsSign()
+        Dim xmlTS As New Xml.XmlDocument()
+        xmlTS.LoadXml("<TenderSummary CurrencySymbol=""£""><TSItem Type=""User""><Code/><Title>Discount</Title><Revision/><Cost>-500</Cost></TSItem></TenderSummary>")
+        Dim objOptions As New clsPrintOptions(bIncludeTenderSummary:=True, xmlTenderSummary:=xmlTS)
+        Dim objReport As New arMainReport(SpecFile.Open(), New Collection From {SpecFile.Section("A", "10")}, Nothing, objOptions)
+        Dim objCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            objReport.Run()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = objCulture
+        End Try
+        Dim strText As String = objReport.Document.Text
+        Assert.Contains("Discount", strText)
+        Assert.Contains("-500.00", strText)
+    End Sub
 End Class
