@@ -100,7 +100,9 @@ Public Class clsSpecExporter
             m_objExportedSpec = m_objWorkspace.OpenSpecification(m_strDestinationFilename, strPassword, False, False)
 
             'remove optional items (excluded clauses and user guidance)
-            RemoveOptionalStuffFromSpec()
+            If Not RemoveOptionalStuffFromSpec() Then
+                Throw New ApplicationException("RemoveOptionalStuffFromSpec Failed")
+            End If
 
             ' The copy is closed and released before the file-level repair and compact, which
             ' work on the file by name.
@@ -118,6 +120,8 @@ Public Class clsSpecExporter
                 File.Delete(m_strDestinationFilename)
                 File.Move(m_strDestinationFilename & ".compact", m_strDestinationFilename)
             End If
+            ' Either the compacted or the uncompacted copy is a usable export.
+            bRet = True
 
             'set readonly attribute if required
             If (m_objExportOptions And ExportOptions.MakeFileReadOnly) = ExportOptions.MakeFileReadOnly Then
@@ -130,6 +134,13 @@ Public Class clsSpecExporter
             ' Exception details are discarded. Any destination file already written stays on
             ' disk, in whatever state it reached.
             bRet = False
+            If m_objExportedSpec IsNot Nothing Then
+                Try
+                    m_objExportedSpec.Close()
+                Catch
+                End Try
+                m_objExportedSpec = Nothing
+            End If
         End Try
 
         ' Raised on both success and failure.
@@ -148,7 +159,7 @@ Public Class clsSpecExporter
         ' Asks for the destination, rejects the source path and copies the source file there.
         ' It returns False on cancel, an empty name, the source path or any error. On True,
         ' m_strDestinationFilename is set and the copy exists.
-        Dim frmSaveAs As SaveFileDialog
+        Dim frmSaveAs As SaveFileDialog = Nothing
         Dim strNewPath As String
         Dim strCurrentFile As String
         Dim strNewTitle As String
@@ -240,6 +251,7 @@ Public Class clsSpecExporter
             If File.Exists(strNewPath) Then
                 If String.Compare(strCurrentFile, strNewPath, True) = 0 Then
                     MessageBox.Show("You cannot overwrite this file as it is currently in use.", modPublicValues.GetProductName(modPublicValues.ProductType.QUAVOVEXMasterSpec), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    Return False
                 Else
                     File.Delete(strNewPath)
                 End If
@@ -255,6 +267,10 @@ Public Class clsSpecExporter
             ' False as failure.
             MessageBox.Show("Error saving specification. " & ex.Message & ".", modPublicValues.GetProductName(modPublicValues.ProductType.QUAVOVEXMasterSpec), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return False
+        Finally
+            If frmSaveAs IsNot Nothing Then
+                frmSaveAs.Dispose()
+            End If
         End Try
 
         Return True
@@ -269,7 +285,7 @@ Public Class clsSpecExporter
 
         ' Walks every group and worksection of the opened copy. Worksections not in
         ' m_objSectionsToPrint are deleted. Kept ones are unsigned and checked out for
-        ' editing, then restored. Returns the result of the final Save.
+        ' editing, then restored. Returns False if cancelled, otherwise the result of the final Save.
         Dim bRemoveExcludedClauses As Boolean
         Dim bRemoveUserGuidance As Boolean
         Dim bRet As Boolean
@@ -379,6 +395,10 @@ Public Class clsSpecExporter
                 objGroup.Delete()
             End If
         Next
+
+        If m_bCancelOperation Then
+            Return False
+        End If
 
         'change spec name to keeep things tidy
         m_objExportedSpec.Title = Path.GetFileNameWithoutExtension(m_strDestinationFilename)
