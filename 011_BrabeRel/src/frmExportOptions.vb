@@ -53,7 +53,7 @@ Public Class frmExportOptions
             ' OK, Cancel and the rule, which stay bottom-anchored.
             Me.Height = Me.Height - 39
         End If
-        radSpec.Text = CStr(radSpec.Tag).Format(GetProductName, GetFileExtSpec(ApplicationType).ToUpper.Replace(".", ""))
+        radSpec.Text = String.Format(CStr(radSpec.Tag), GetProductName, GetFileExtSpec(ApplicationType).ToUpper.Replace(".", ""))
         Me.radSpec.Checked = True
     End Sub
 
