@@ -1014,8 +1014,7 @@ Public Class clsPublisher
 
     ''' <summary>
     ''' This prints through the shell "Print" verb of the file's association, then blocks until
-    ''' that process exits so the caller can delete the file afterwards. Every failure is
-    ''' swallowed, so a schedule that cannot be printed gives no message.
+    ''' that process exits so the caller can delete the file afterwards. A failure is reported.
     ''' </summary>
     Private Sub PrintTempExcelFile(ByVal strTempFileName As String)
         Try
@@ -1032,12 +1031,14 @@ Public Class clsPublisher
             End With
 
             ' start process
-            objProcess.Start()
             ' If the shell hands the file to a process that is already running, Start returns
-            ' False and WaitForExit throws; the empty Catch absorbs this.
-            objProcess.WaitForExit()
+            ' False and there is no process to wait for.
+            If objProcess.Start() Then
+                objProcess.WaitForExit()
+            End If
 
         Catch exError As Exception
+            MsgBox("There was a problem printing the schedule." & vbNewLine & vbNewLine & exError.Message, MsgBoxStyle.Exclamation, modPublicValues.GetProductName())
         End Try
     End Sub
 

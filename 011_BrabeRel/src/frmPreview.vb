@@ -474,11 +474,11 @@ Public Class frmPreview
 
             'Default to the last spec name used
             arrString = Split(objFileInfo.FullName, ".")
-            ' Only the part before the first dot is kept. For example, "C:\Specs\Office.spec"
+            ' Only the file's extension is removed. For example, "C:\Specs\Office.spec"
             ' gives "C:\Specs\Office", and AddExtension then appends the chosen format's
             ' extension.
             If Not arrString Is Nothing Then
-                objSaveFileDialog.FileName = arrString(0)
+                objSaveFileDialog.FileName = Path.ChangeExtension(objFileInfo.FullName, Nothing)
             Else
                 objSaveFileDialog.FileName = ""
             End If
@@ -697,13 +697,13 @@ Public Class frmPreview
             objProcess.StartInfo.FileName = strTempFileName
             objProcess.StartInfo.UseShellExecute = True
             objProcess.StartInfo.CreateNoWindow = False
-            'Start the process
-            objProcess.Start()
-
-            'Wait until end of process
-            objProcess.WaitForExit()
+            'Start the process; False means the file went to a program that was already running
+            If objProcess.Start() Then
+                'Wait until end of process
+                objProcess.WaitForExit()
+            End If
         Catch ex As Exception
-
+            MsgBox("There was a problem printing the schedule." & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.Exclamation, GetProductName)
         End Try
     End Sub
 
