@@ -177,6 +177,7 @@ Partial Public Class frmPrintOptions
         ctxmnuWorksections.Items.Clear()
         Dim str As String = ""
 
+        If Me.UcDocumentView1.lvSections.SelectedItems.Count = 0 Then Return
         If Me.UcDocumentView1.lvSections.SelectedItems(0).Checked = True Then
             If Me.UcDocumentView1.lvSections.SelectedItems.Count = 1 Then
                 ctxmnuWorksections.Items.Add("Exclude section " & Me.UcDocumentView1.lvSections.SelectedItems(0).Tag.WorksectionKey, _
@@ -388,7 +389,7 @@ Partial Public Class frmPrintOptions
 
     Private Sub chkShowHeaderOnSeperatorPg_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkShowHeaderOnSeperatorPg.CheckStateChanged
         If m_blnIsInitialised Then
-            If Me.chkShowHeaderOnSeperatorPg.Checked = True And (Me.chkSectionSeperator.Checked = False Or Me.chkGroupSeperator.Checked = True) Then
+            If Me.chkShowHeaderOnSeperatorPg.Checked = True And (Me.chkSectionSeperator.Checked = False Or Me.chkGroupSeperator.Checked = False) Then
                 SetSeparatorPage("Header")
             End If
         End If
@@ -475,6 +476,7 @@ Partial Public Class frmPrintOptions
             If Me.chkDocSubtitle.Checked = True Or Me.chkRevisionDetails.Checked = True Or Me.chkShowHeaderOnTitlePg.Checked = True Then
                 If Me.chkDocSubtitle.Checked = True Then sMsg += "Document subtitle." & vbCrLf
                 If Me.chkRevisionDetails.Checked = True Then sMsg += "Section revision details." & vbCrLf
+                If Me.chkShowHeaderOnTitlePg.Checked = True Then sMsg += "The header and footer." & vbCrLf
                 MessageBox.Show(sMsg & vbNewLine & "By not selecting the title page, these details will not appear on your title page.", _
                                 GetProductName(ProductType.SpecView), MessageBoxButtons.OK, _
                            MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
