@@ -83,7 +83,7 @@ Partial Public Class frmPrintOptions
                 If m_currentStyle.Bold Then styleCSSinTHML = styleCSSinTHML & "font-weight:bold; "
                 If m_currentStyle.Italic Then styleCSSinTHML = styleCSSinTHML & "font-style:italic; "
                 If m_currentStyle.Underline Then styleCSSinTHML = styleCSSinTHML & "text-decoration: underline; "
-                If m_currentStyle.Strikeout Then styleCSSinTHML = styleCSSinTHML & "text-decoration: line-through; "
+                If m_currentStyle.Strikeout Then styleCSSinTHML = styleCSSinTHML & IIf(m_currentStyle.Underline, "text-decoration: underline line-through; ", "text-decoration: line-through; ")
                 Dim colorCSSinTHML As String
                 ' If the colour code cannot be converted, the preview falls back to black text.
                 If GetColorCodeToRGB(m_currentStyle.Color, styleRedColor, styleGreenColor, styleBlueColor) Then
@@ -134,7 +134,7 @@ Partial Public Class frmPrintOptions
                 If style.Bold Then styleCSSinTHML = styleCSSinTHML & "font-weight:bold; "
                 If style.Italic Then styleCSSinTHML = styleCSSinTHML & "font-style:italic; "
                 If style.Underline Then styleCSSinTHML = styleCSSinTHML & "text-decoration: underline; "
-                If style.Strikeout Then styleCSSinTHML = styleCSSinTHML & "text-decoration: line-through; "
+                If style.Strikeout Then styleCSSinTHML = styleCSSinTHML & IIf(style.Underline, "text-decoration: underline line-through; ", "text-decoration: line-through; ")
                 Dim colorCSSinTHML As String
                 If GetColorCodeToRGB(style.Color, styleRedColor, styleGreenColor, styleBlueColor) Then
                     colorCSSinTHML = "color: rgb(#R,#G,#B);"
@@ -379,7 +379,7 @@ Partial Public Class frmPrintOptions
     Private Sub cmdTSAddCustom_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTSAddCustom.Click
         ' The placeholder text marks "nothing entered", so the exact text "Enter a custom item"
         ' can never be added.
-        If txtTSCustomItem.Text <> "Enter a custom item" Then
+        If txtTSCustomItem.Text <> "Enter a custom item" AndAlso txtTSCustomItem.Text <> "" Then
             Dim liTSItem As ListViewItem
             liTSItem = CreateTSItem(txtTSCustomItem.Text, "user")
             liTSItem.Tag = New clsTenderItem(txtTSCustomItem.Text)
@@ -430,16 +430,21 @@ Partial Public Class frmPrintOptions
         If dblCost = 0 Then
             strCost = ""
         Else
-            ' Drops the first character of the local currency format, assuming that character is
-            ' the symbol, e.g. 1234.5 under en-GB gives "£1,234.50", shown as "1,234.50". The
-            ' printed symbol comes separately from cboTSSymbol.
-            strCost = dblCost.ToString("c").Substring(1)
+            ' Uses the local currency format with the symbol left out, e.g. 1234.5 under en-GB
+            ' gives "1,234.50". The printed symbol comes separately from cboTSSymbol.
+            strCost = FormatCostWithoutSymbol(dblCost)
         End If
         lsCost.Text = strCost
         lsCost.Name = "tsCost"
         liItem.SubItems.Add(lsCost)
 
         Return liItem
+    End Function
+
+    Private Function FormatCostWithoutSymbol(ByVal dblCost As Double) As String
+        Dim nfi As Globalization.NumberFormatInfo = CType(Globalization.NumberFormatInfo.CurrentInfo.Clone(), Globalization.NumberFormatInfo)
+        nfi.CurrencySymbol = ""
+        Return dblCost.ToString("c", nfi).Trim()
     End Function
 
     ''' <summary>
@@ -596,10 +601,11 @@ Partial Public Class frmPrintOptions
                     If tenderitem.Cost = 0 Then
                         strCost = ""
                     Else
-                        strCost = tenderitem.Cost.ToString("c").Substring(1)
+                        strCost = FormatCostWithoutSymbol(tenderitem.Cost)
                     End If
                     lvTSItems.SelectedItems(0).SubItems("tsCost").Text = strCost
                 End If
+                frmEditTendItem.Dispose()
             End If
         End If
     End Sub

@@ -635,10 +635,8 @@ Partial Public Class frmPrintOptions
                     If pstTemp.Underline Then
                         strStyle = strStyle & "text-decoration: underline; "
                     End If
-                    ' Both underline and strikeout write text-decoration. When both are set, the
-                    ' later declaration is the one applied.
                     If pstTemp.Strikeout Then
-                        strStyle = strStyle & "text-decoration: line-through; "
+                        strStyle = strStyle & IIf(pstTemp.Underline, "text-decoration: underline line-through; ", "text-decoration: line-through; ")
                     End If
                     'need to add back the font colour and borders for the currently selected style
 
@@ -702,7 +700,7 @@ Partial Public Class frmPrintOptions
                 strStyle = strStyle & "text-decoration: underline; "
             End If
             If m_selectedStyleElement.Strikeout Then
-                strStyle = strStyle & "text-decoration: line-through; "
+                strStyle = strStyle & IIf(m_selectedStyleElement.Underline, "text-decoration: underline line-through; ", "text-decoration: line-through; ")
             End If
             'need to add back the font colour and borders for the currently selected style
 
