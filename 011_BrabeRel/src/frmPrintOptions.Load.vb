@@ -194,7 +194,7 @@ Partial Public Class frmPrintOptions
             ExportType = m_enuExportType
         End Get
         Set(ByVal value As modPublicMethods.ExportType)
-            m_enuOpType = value
+            m_enuExportType = value
         End Set
     End Property
 
