@@ -767,6 +767,8 @@ Partial Public Class frmPrintOptions
         grfPanel.DrawLine(pnBlack, 575, 0, 575, 407) 'right
         grfPanel.DrawLine(pnBlack, sngNotCoveredX2, 0, 575, 0) 'top right
         grfPanel.DrawLine(pnBlack, 0, 0, sngNotCoveredX1, 0) 'top left
+        pnBlack.Dispose()
+        grfPanel.Dispose()
 
 
     End Sub
