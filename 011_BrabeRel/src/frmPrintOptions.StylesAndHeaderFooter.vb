@@ -31,6 +31,8 @@ Partial Public Class frmPrintOptions
         g.DrawLine(p, 575, 0, 575, 407)
         g.DrawLine(p, StartXRight, 0, 575, 0)
         g.DrawLine(p, 0, 0, StartXLeft, 0)
+        p.Dispose()
+        g.Dispose()
     End Sub
 
     Private Sub pnlHeaderFooter_Paint(ByVal sender As Object, _
@@ -52,6 +54,8 @@ Partial Public Class frmPrintOptions
         g.DrawLine(p, 575, 0, 575, 407)
         g.DrawLine(p, StartXRight, 0, 575, 0)
         g.DrawLine(p, 0, 0, StartXLeft, 0)
+        p.Dispose()
+        g.Dispose()
     End Sub
 
     Private Sub pnlSMReports_Paint(ByVal sender As Object, _
@@ -73,6 +77,8 @@ Partial Public Class frmPrintOptions
         g.DrawLine(p, 575, 0, 575, 407)
         g.DrawLine(p, StartXRight, 0, 575, 0)
         g.DrawLine(p, 0, 0, StartXLeft, 0)
+        p.Dispose()
+        g.Dispose()
     End Sub
 
     Private Sub pnlDefaults_Paint(ByVal sender As Object, _
@@ -87,6 +93,8 @@ Partial Public Class frmPrintOptions
         g.DrawLine(p, 0, 0, 0, 40)
         g.DrawLine(p, 575, 0, 575, 40)
         g.DrawLine(p, 0, 39, 575, 39)
+        p.Dispose()
+        g.Dispose()
     End Sub
 
     Private Sub pnlTenderSummary_Paint(ByVal sender As Object, _
@@ -108,6 +116,8 @@ Partial Public Class frmPrintOptions
         g.DrawLine(p, 575, 0, 575, 407)
         g.DrawLine(p, StartXRight, 0, 575, 0)
         g.DrawLine(p, 0, 0, StartXLeft, 0)
+        p.Dispose()
+        g.Dispose()
     End Sub
 
 #End Region
@@ -440,13 +450,14 @@ Partial Public Class frmPrintOptions
         Dim colorPick As System.Windows.Forms.ColorDialog = _
             New System.Windows.Forms.ColorDialog
         With colorPick
-            .ShowDialog()
+            If .ShowDialog() = Windows.Forms.DialogResult.OK Then
             cmdColorPick.BackColor = .Color
             ' VB's RGB packs the channels low byte first, as R + G*256 + B*65536, so pure red
             ' (255,0,0) is stored as 255 and pure blue (0,0,255) as 16711680. This is not the ARGB
             ' order of Color.ToArgb.
             m_currentStyle.Color = RGB(colorPick.Color.R, colorPick.Color.G, colorPick.Color.B)
             UpdateSingleStyle()
+            End If
         End With
     End Sub
 
@@ -481,7 +492,7 @@ Partial Public Class frmPrintOptions
     Private Sub cboFontFamily_SelectedIndexChanged(ByVal sender As System.Object, _
                                                    ByVal e As System.EventArgs) Handles cboFontFamily.SelectedIndexChanged
         ' Update selected font
-        If m_currentStyle.Font.ToString <> "-" Then
+        If m_currentStyle.Font Is Nothing OrElse m_currentStyle.Font.ToString <> "-" Then
             ' While fonts are mixed ("-"), the All style keeps its marker rather than taking the
             ' combo text.
             m_currentStyle.Font = cboFontFamily.Text
@@ -734,7 +745,7 @@ Partial Public Class frmPrintOptions
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
                 ' The size check must come before the paste, because a logo over MAX_LOGO_WIDTH by
                 ' MAX_LOGO_HEIGHT makes the paste fail.
-                Dim MyImage As Image = Image.FromFile(.FileName)
+                Using MyImage As Image = Image.FromFile(.FileName)
                 ' Check the logo is not too large to be used as a header/footer image. If we allow a logo larger than this
                 ' to be copied and pasted then it will cause the program to fail when the logo image is copied.
                 If MyImage.Width > MAX_LOGO_WIDTH OrElse MyImage.Height > MAX_LOGO_HEIGHT Then
@@ -745,13 +756,14 @@ Partial Public Class frmPrintOptions
                                          MyImage.Width.ToString, MyImage.Height.ToString)
 
                     MessageBox.Show(Me, data, GetProductName(ProductType.State), MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                Else
+                ElseIf Not m_rtbCurrentHeaderFooter Is Nothing Then
                     ' The logo reaches the box by the clipboard, so whatever the user had copied
                     ' is replaced.
-                    Clipboard.SetDataObject(MyImage)
+                    Clipboard.SetDataObject(MyImage, True)
                     m_rtbCurrentHeaderFooter.Paste()
                     m_rtbCurrentHeaderFooter.Focus()
                 End If
+                End Using
             End If
         End With
     End Sub
