@@ -423,7 +423,7 @@ Partial Public Class frmPrintOptions
             sng = objStyleSheet.CashColumnWidth / TWIPS_TOCM
             If sng > CSng(numCCWidth.Maximum) Or sng < CSng(numCCWidth.Minimum) Then
                 numCCWidth.Value = numCCWidth.Minimum
-                objStyleSheet.CashColumnWidth = CInt(numCCWidth.Minimum)
+                objStyleSheet.CashColumnWidth = CInt(numCCWidth.Minimum * CDec(TWIPS_TOCM))
             Else
                 numCCWidth.Value = CDec(sng)
             End If
@@ -445,7 +445,7 @@ Partial Public Class frmPrintOptions
         sng = m_objSpecification.PageLayout.Indent / TWIPS_TOCM
         If sng > CSng(numIndent.Maximum) Or sng < CSng(numIndent.Minimum) Then
             numIndent.Value = numIndent.Minimum
-            m_objSpecification.PageLayout.Indent = CInt(numIndent.Minimum)
+            m_objSpecification.PageLayout.Indent = CInt(numIndent.Minimum * CDec(TWIPS_TOCM))
         Else
             numIndent.Value = CDec(sng)
         End If

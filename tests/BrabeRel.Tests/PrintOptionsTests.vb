@@ -18,6 +18,19 @@ Public Class PrintOptionsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Open_CashColumnWidthOutOfRange_TakesTheMinimumInTwips()
+        Dim objSpec As SpecData2.Specification = SpecFile.Open()
+        objSpec.StyleSheet.CashColumnWidth = 0
+        Using frm As frmPrintOptions = NewForm(objSpec)
+            frm.Show()
+            Assert.Equal(1D, Modal.Find(Of NumericUpDown)(frm, "numCCWidth").Value)
+            frm.Close()
+        End Using
+        ' The control's minimum of 1 cm, in twips.
+        Assert.Equal(567.0F, objSpec.StyleSheet.CashColumnWidth)
+    End Sub
+
     ''' <summary>Answers the dialogs of a print run: the A4 warning goes on, every other
     ''' question is refused, and a preview window is closed.</summary>
     Friend Shared Sub Refuse(ByVal f As Form)
