@@ -11,7 +11,7 @@ ByVal SubKey As String, _
 ByVal ValueName As String, _
 ByVal Value As Object)
 
-        Dim Key As RegistryKey
+        Dim Key As RegistryKey = Nothing
         Try
             ' Open the key
             Key = ParentKey.OpenSubKey(SubKey, True)
@@ -23,6 +23,8 @@ ByVal Value As Object)
             ' Set the value
             Key.SetValue(ValueName, Value)
         Catch exp As Exception
+        Finally
+            If Key IsNot Nothing Then Key.Close()
         End Try
     End Sub
 
@@ -34,10 +36,10 @@ ByVal SubKey As String, _
 ByVal ValueName As String, _
 ByRef Value As Object)
 
-        Dim Key As RegistryKey
+        Dim Key As RegistryKey = Nothing
         Try
             'Open the key
-            Key = ParentKey.OpenSubKey(SubKey, True)
+            Key = ParentKey.OpenSubKey(SubKey, False)
             ' If key is nothing then raise an exception
             If Key Is Nothing Then
                 Throw New Exception("The registry key doesn't exist")
@@ -45,6 +47,8 @@ ByRef Value As Object)
             ' return the value
             Value = Key.GetValue(ValueName)
         Catch exp As Exception
+        Finally
+            If Key IsNot Nothing Then Key.Close()
         End Try
     End Sub
 
