@@ -289,11 +289,11 @@ Public Class clsPublisher
                 Select Case enumExportType
                     Case ExportType.PDF
                         objExport = New PdfExport
-                        objExport.ShowBookmarks = True
+                        objExport.ExportBookmarks = True
                         objExport.ConvertMetaToPng = True
                     Case ExportType.PDFPasswordProtected
                         objExport = New PdfExport
-                        objExport.ShowBookmarks = True
+                        objExport.ExportBookmarks = True
                         objExport.ConvertMetaToPng = True
                         ' Encryption is applied only when a password was entered; with an
                         ' empty password the file is a plain bookmarked PDF.
@@ -729,6 +729,11 @@ Public Class clsPublisher
             MessageBox.Show("Error exporting clause details." & vbCrLf & ex.Message, _
                 GetProductName(), _
                 MessageBoxButtons.OK, MessageBoxIcon.Warning)
+
+            If Not objDatabase Is Nothing Then
+                objDatabase.Close()
+                objDatabase = Nothing
+            End If
 
             'Clean up the progress bar
             If Not frmProgress Is Nothing Then

@@ -494,11 +494,11 @@ Public Class frmPreview
             Select Case enumExportType
                 Case modPublicMethods.ExportType.PDF
                     objExportType = New DataDynamics.ActiveReports.Export.Pdf.PdfExport()
-                    objExportType.ShowBookmarks = True
+                    objExportType.ExportBookmarks = True
                     objExportType.ConvertMetaToPng = True 'In case image is in ole format
                 Case modPublicMethods.ExportType.PDFPasswordProtected
                     objExportType = New DataDynamics.ActiveReports.Export.Pdf.PdfExport()
-                    objExportType.ShowBookmarks = True
+                    objExportType.ExportBookmarks = True
                     objExportType.ConvertMetaToPng = True 'In case image is in ole format
                     ' An empty password produces an unencrypted PDF, even for the
                     ' password-protected type.

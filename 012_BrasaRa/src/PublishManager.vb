@@ -454,11 +454,11 @@ Public Class PublishManager
         intInserts += xnlProperties.Count
         xnlProperties = xddScheduleDoc.SelectNodes("//Property[contains(@Value, 'Insert Value') and @Hidden= 'False']")
         intInserts += xnlProperties.Count
-        xnlProperties = xddScheduleDoc.SelectNodes("//Property[contains(@Value, '???') and @Hidden= 'false']")
+        xnlProperties = xddScheduleDoc.SelectNodes("//Property[contains(@Value, '???') and @Hidden= 'False']")
         intMissingValues += xnlProperties.Count
         ' Visible properties with an empty value are added to the insert count and reported under
         ' the same message line.
-        xnlProperties = xddScheduleDoc.SelectNodes("//Property[@Value= '' and @Hidden= 'false']")
+        xnlProperties = xddScheduleDoc.SelectNodes("//Property[@Value= '' and @Hidden= 'False']")
         intInserts += xnlProperties.Count
         If intInserts > 0 OrElse intMissingValues > 0 Then
             Dim strMessage As String
@@ -894,7 +894,7 @@ Public Class PublishManager
                 Select Case frmExportOptions.ExportSelected
                     Case frmExportOptions.ExportOptions.PDF
                         objExport = New PdfExport()
-                        objExport.ShowBookmarks = True 'as before dev's esxports with bookmarks
+                        objExport.ExportBookmarks = True 'as before dev's esxports with bookmarks
                         If passwordProtected Then
                             'Set the pdf password
                             If strPassword <> "" Then
@@ -967,8 +967,6 @@ Public Class PublishManager
                 If Not m_report Is Nothing Then
                     'Export report to selected file.
                     Try
-                        objExport.Export(m_report, strReportToExportTo)
-
                         Dim strMessage As String
                         If boolValid Then
                             strMessage = "Export successful. Do you want to open the saved " & strExt & " file?"
@@ -977,6 +975,8 @@ Public Class PublishManager
                             MessageBox.Show(strMessage, "Export", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                             Exit Sub
                         End If
+
+                        objExport.Export(m_report, strReportToExportTo)
 
                         Dim objProcess As New Process()
                         If MessageBox.Show(strMessage, "Export", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
@@ -991,11 +991,14 @@ Public Class PublishManager
 
                     Catch ioErr As IO.IOException
                         Dim strMessage As String
-                        ' Only a locked-file error gets a message. The test relies on the
+                        ' A locked-file error gets its own message. The test relies on the
                         ' framework's English message text.
                         If ioErr.Message.Contains("used by another process") Then
                             strMessage = "Export unsuccessful. Please ensure the file exporting to is not currently open."
                             MessageBox.Show(strMessage & vbNewLine & vbNewLine & ioErr.Message, "Export", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                        Else
+                            strMessage = "Export unsuccessful."
+                            MessageBox.Show(strMessage & vbNewLine & ioErr.Message, "Export", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
                         End If
 
                     Catch excError As Exception
@@ -1079,6 +1082,7 @@ Public Class PublishManager
     End Sub
 
     Private Function ExportToMDB(ByVal strFileToExportTo As String, ByVal lstHead As List(Of SchedData.SDHeading)) As Boolean
+        Dim objOleDbConnection As OleDbConnection = Nothing
         Try
 
             ' The keynote template is copied out first, replacing any existing file, and Jet then
@@ -1089,7 +1093,6 @@ Public Class PublishManager
             objBinWriter.Close()
             objBinWriter = Nothing
 
-            Dim objOleDbConnection As OleDbConnection = Nothing
             Dim GROUP_INSERT As String = "INSERT INTO Groups (ID, Parent, [Group], Description, MODIFIED) VALUES (?, ?, ?, ?, ?)"
             Dim KEY_INSERT As String = "INSERT INTO Keynotes (ID, [Key], [Note], [Parent Group]) VALUES (?, ?, ?, ?)"
             Dim strSQLInsert As String
@@ -1153,6 +1156,10 @@ Public Class PublishManager
             End If
             Return True
         Catch excError As Exception
+            If Not objOleDbConnection Is Nothing Then
+                objOleDbConnection.Close()
+                objOleDbConnection = Nothing
+            End If
             MessageBox.Show("Export unsuccessful." & vbNewLine & excError.Message, "Export", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             Return False
         End Try
@@ -1261,7 +1268,9 @@ Public Class PublishManager
             If disposing Then
                 ' The manager owns the document passed to its constructor: disposing the manager
                 ' disposes that document too, so callers must not use it afterwards.
-                DirectCast(m_objQUAVOVEXDocument, IDisposable).Dispose()
+                If Not m_objQUAVOVEXDocument Is Nothing Then
+                    DirectCast(m_objQUAVOVEXDocument, IDisposable).Dispose()
+                End If
                 m_objQUAVOVEXDocument = Nothing
             End If
         End If

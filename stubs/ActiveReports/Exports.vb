@@ -39,7 +39,6 @@ Namespace Export.Pdf
     Public Class PdfExport
         Inherits DocumentExport
 
-        Public Property ShowBookmarks As Boolean
         Public Property ExportBookmarks As Boolean = True
         Public Property ConvertMetaToPng As Boolean
         Public ReadOnly Property Security As New PdfSecurity()
@@ -112,7 +111,7 @@ Namespace Export.Pdf
                 If options.Security.UserPassword <> "" Then pdf.SecuritySettings.UserPassword = options.Security.UserPassword
                 pdf.SecuritySettings.OwnerPassword = Guid.NewGuid().ToString("N")
             End If
-            If options.ShowBookmarks OrElse options.ExportBookmarks Then
+            If options.ExportBookmarks Then
                 For Each b As Document.Bookmark In doc.Bookmarks
                     If b.PageNumber >= 1 AndAlso b.PageNumber <= pdf.PageCount Then pdf.Outlines.Add(b.Label, pdf.Pages(b.PageNumber - 1))
                 Next

@@ -178,6 +178,21 @@ Public Class PrintWizardTests
     End Sub
 
     <Fact>
+    Public Sub IncompleteInserts_WarnOfTheDefaultValueText()
+        Dim doc As clsScheduleDocument = MakeSchedule()
+        doc.GetHeadings()(1).GetConstructions(True)(0).WorkItems(0).Props(0).Value = "???"
+        Dim strWarning As String = ""
+        Using pm As New PublishManager(doc, Nothing)
+            InWizard(pm, PrintDocumentType.ScheduleOfWork, Sub(w) w.btnPrintPreview.PerformClick(),
+                Sub(f)
+                    If MessageText(f) <> "" Then strWarning = MessageText(f)
+                    ClickButton(f, "No", "OK")
+                End Sub)
+        End Using
+        Assert.Contains("""???"" is used once", strWarning)
+    End Sub
+
+    <Fact>
     Public Sub Apply_PutsTheEditedStyleSheetIntoTheDocument()
         Dim doc As clsScheduleDocument = MakeSchedule()
         Dim intOffset As Integer
