@@ -715,7 +715,7 @@ Public Class arPrelims : Inherits ActiveReport
                     ' section. That is where the collection footer printed (NewPage
                     ' BeforeAfter).
                     Dim objPageTmp As DataDynamics.ActiveReports.Document.Page = Me.Document.Pages(objSectTmp.LastPage)
-                    objPageTmp.Font = New Font(Me.m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+                    objPageTmp.Font = Me.CashColumnFont(8, FontStyle.Regular)
                     objPageTmp.TextAlignment = TextAlignment.Right
                     ccb = objPageTmp.Height - (objPageTmp.Margins.Bottom + Me.PageFooter.Height)
                     objPageTmp.DrawLine(objPageTmp.Margins.Left, ccb, objPageTmp.Width - Me.m_singPseudoRightMargin, ccb)
@@ -743,7 +743,7 @@ Public Class arPrelims : Inherits ActiveReport
                     objPageTmp.TextAlignment = TextAlignment.Center
                     objPageTmp.DrawText(Me.m_printStyleSheet.GetCashColumnTitle(Me.m_printStyleSheet.CashColumnTotal - 1), ccx, ccy, ccw, cch)
                     objPageTmp.TextAlignment = TextAlignment.Right
-                    objPageTmp.Font = New Font(Me.m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+                    objPageTmp.Font = Me.CashColumnFont(8, FontStyle.Bold)
                     objPageTmp.DrawText(strCCText, 0, ccb + 0.05, objPageTmp.Width - (Me.m_singPseudoRightMargin + (Me.m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
                 End If
 
@@ -845,13 +845,13 @@ Public Class arPrelims : Inherits ActiveReport
         strTitleEnd = strTitleEnd.Replace("<General Summary Page #>", CStr(Me.m_intPageOfGeneralSummary + Me.m_intPageOffset))
 
         With pageToDrawOn
-            .Font = New Font(Me.m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = Me.CashColumnFont(8, FontStyle.Bold)
             .TextAlignment = TextAlignment.Right
             ccb = .Height - (.Margins.Bottom + Me.PageFooter.Height)
             ' Both lines sit just below the body, inside the footer area, right-aligned
             ' against the first cash column.
             .DrawText(strTitleStart, 0, ccb + 0.05, .Width - (Me.m_singPseudoRightMargin + (Me.m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
-            .Font = New Font(Me.m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = Me.CashColumnFont(8, FontStyle.Regular)
             .DrawText(strTitleEnd, 0, ccb + 0.25, .Width - (Me.m_singPseudoRightMargin + (Me.m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
         End With
     End Sub
@@ -925,7 +925,7 @@ Public Class arPrelims : Inherits ActiveReport
             'First Line (Occurs before each summary page in set order)
 
             ccx = (.Width - (Me.m_singPseudoRightMargin + 2.34))
-            .Font = New Font(Me.m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = Me.CashColumnFont(8, FontStyle.Regular)
 
             'Draw the signature area on the last page
             ccb = .Height - (.Margins.Bottom + Me.PageFooter.Height)
@@ -949,7 +949,7 @@ Public Class arPrelims : Inherits ActiveReport
             'Second Line
             ccy = ccb - 0.75
             .DrawLine(.Margins.Left, ccy, .Width - (Me.m_singPseudoRightMargin), ccy)
-            .Font = New Font(Me.m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = Me.CashColumnFont(8, FontStyle.Bold)
 
             If boolIsLastPage Then
                 .DrawText("Total carried to Tender Summary  " & Me.m_printStyleSheet.CurrencySymbol, 0, ccy - 0.18, .Width - (Me.m_singPseudoRightMargin + (Me.m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 0.25)
@@ -958,7 +958,7 @@ Public Class arPrelims : Inherits ActiveReport
             End If
 
             'Third Line
-            .Font = New Font(Me.m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = Me.CashColumnFont(8, FontStyle.Regular)
             ccb = ccy - 0.25
             .DrawLine(.Margins.Left, ccb, .Width - (Me.m_singPseudoRightMargin), ccb)
 
@@ -1011,7 +1011,7 @@ Public Class arPrelims : Inherits ActiveReport
             'General Summary (page <number of current summary page>, of <total number of summary pages>)
             ccb -= 0.25
             .DrawLine(.Margins.Left, ccb, .Width - (Me.m_singPseudoRightMargin), ccb)
-            .Font = New Font(Me.m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = Me.CashColumnFont(8, FontStyle.Bold)
             .DrawText("General Summary (page " & CStr(intCurrentPage) & " of " & CStr(intTotalPages) & ") ", 0, ccb - 0.18, .Width - (Me.m_singPseudoRightMargin + (Me.m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 0.25)
 
             ccx = .Width - (Me.m_singPseudoRightMargin + (Me.m_printStyleSheet.CashColumnWidth * 0.39)) + 0.05
@@ -1028,7 +1028,7 @@ Public Class arPrelims : Inherits ActiveReport
 
             strcc = ""
             ' The title is 2 points above the current font. Example: 8 pt bold becomes 10 pt.
-            .Font = New Font(Me.m_cashColmStyle.FontFamily, (.Font.Size + 2), FontStyle.Bold)
+            .Font = Me.CashColumnFont(.Font.Size + 2, FontStyle.Bold)
             strcc = Me.m_printStyleSheet.GetSelectedStyle("Title").GetExtraOption("TitleText")
             .DrawText(strcc, .Margins.Left, .Margins.Top + Me.PageHeader.Height + 0.15, .Width - (.Margins.Left + (Me.m_singPseudoRightMargin)), 1)
 
@@ -1055,7 +1055,7 @@ Public Class arPrelims : Inherits ActiveReport
 
             'First Line
             ccx = (.Width - (Me.m_singPseudoRightMargin + 2.34))
-            .Font = New Font(Me.m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = Me.CashColumnFont(8, FontStyle.Regular)
             ccb = .Height - (.Margins.Bottom + Me.PageFooter.Height)
             .DrawLine(ccx, ccb, .Width - (Me.m_singPseudoRightMargin), ccb) 'Ban at page bottom
             .DrawText("Date", .Margins.Left, ccb - 0.15, .Width - (.Margins.Left + (Me.m_singPseudoRightMargin) + 2.45), 0.25)
@@ -1069,11 +1069,11 @@ Public Class arPrelims : Inherits ActiveReport
             'Second Line
             ccy = ccb - 0.75
             .DrawLine(.Margins.Left, ccy, .Width - (Me.m_singPseudoRightMargin), ccy)
-            .Font = New Font(Me.m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = Me.CashColumnFont(8, FontStyle.Bold)
             .DrawText("Total carried to Tender Summary  " & Me.m_printStyleSheet.CurrencySymbol, 0, ccy - 0.18, .Width - (Me.m_singPseudoRightMargin + (Me.m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 0.25)
 
             'Third Line
-            .Font = New Font(Me.m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = Me.CashColumnFont(8, FontStyle.Regular)
             ccb = ccy - 0.25
             .DrawLine(.Margins.Left, ccb, .Width - (Me.m_singPseudoRightMargin), ccb)
 
@@ -1113,7 +1113,7 @@ Public Class arPrelims : Inherits ActiveReport
             'General Summary (page <number of current summary page>, of <total number of summary pages>)
             ccb -= 0.25
             .DrawLine(.Margins.Left, ccb, .Width - (Me.m_singPseudoRightMargin), ccb)
-            .Font = New Font(Me.m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = Me.CashColumnFont(8, FontStyle.Bold)
             .DrawText("General Summary", 0, ccb - 0.18, .Width - (Me.m_singPseudoRightMargin + (Me.m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 0.25)
 
             ccx = .Width - (Me.m_singPseudoRightMargin + (Me.m_printStyleSheet.CashColumnWidth * 0.39)) + 0.05
@@ -1129,12 +1129,17 @@ Public Class arPrelims : Inherits ActiveReport
             .TextAlignment = TextAlignment.Right
 
             strcc = ""
-            .Font = New Font(Me.m_cashColmStyle.FontFamily, (.Font.Size + 2), FontStyle.Bold)
+            .Font = Me.CashColumnFont(.Font.Size + 2, FontStyle.Bold)
             strcc = Me.m_printStyleSheet.GetSelectedStyle("Title").GetExtraOption("TitleText")
             .DrawText(strcc, .Margins.Left, .Margins.Top + Me.PageHeader.Height + 0.15, .Width - (.Margins.Left + (Me.m_singPseudoRightMargin)), 1)
         End With
 
     End Sub
+
+    Private Function CashColumnFont(ByVal sngSize As Single, ByVal fsStyle As FontStyle) As Font
+        If Me.m_cashColmStyle Is Nothing Then Return New Font(SystemFonts.DefaultFont.FontFamily, sngSize, fsStyle)
+        Return New Font(Me.m_cashColmStyle.FontFamily, sngSize, fsStyle)
+    End Function
 
     Private Sub gfSectionBasedGeneralSummary_AfterPrint(ByVal sender As Object, ByVal e As EventArgs) Handles gfSectionBasedGeneralSummary.AfterPrint
         ' After printing, m_intPageOfGeneralSummary moves from the summary's first page to its

@@ -887,7 +887,7 @@ Public Class arSchedule
         With pageToDrawOn
             .ForeColor = Color.Black
             .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
             Dim sngLeft As Single
             Dim sngTop As Single
             Dim sngWidth As Single
@@ -919,7 +919,7 @@ Public Class arSchedule
             .DrawLine(.Margins.Left, sngTop, .Width - m_singPseudoRightMargin, sngTop)
             'Add the next line if necessary
 
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             'Total brought forward from previous page........................  total sum upto that page   each page takes
 
             If boolIsLastPage Then
@@ -928,7 +928,7 @@ Public Class arSchedule
                 .DrawText("Total carried to next page  " & m_printStyleSheet.CurrencySymbol, 0, sngTop - 0.18, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 0.25)
             End If
 
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
 
             'Add as many lines as we need to refelc the subsections
             sngTop -= 0.25
@@ -976,7 +976,7 @@ Public Class arSchedule
             End If
             sngTop -= 0.25
             .DrawLine(.Margins.Left, sngTop, .Width - m_singPseudoRightMargin, sngTop)
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             .DrawText("Tender Summary (page " & intCurrentPage & " of " & intTotalPages & ") ", 0, sngTop - 0.18, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 0.25)
             'Add the Column Header at the very end
             sngLeft = .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39) + 0.05
@@ -994,7 +994,7 @@ Public Class arSchedule
             Dim strLegend As String = ""
 
             ' The font is 8 point bold here, so the legend is 10 point.
-            .Font = New Font(m_cashColmStyle.FontFamily, .Font.Size + 2, FontStyle.Bold)
+            .Font = CashColumnFont(.Font.Size + 2, FontStyle.Bold)
             strLegend = m_printStyleSheet.GetSelectedStyle("Title").GetExtraOption("TitleText")
             .DrawText(strLegend, .Margins.Left, .Margins.Top + Me.PageHeader.Height + 0.15, .Width - (.Margins.Left + m_singPseudoRightMargin), 1)
 
@@ -1015,7 +1015,7 @@ Public Class arSchedule
             Dim sngWidth As Single
             Dim sngHeight As Single
             sngLeft = .Width - (m_singPseudoRightMargin + 2.34)
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
             sngTop = .Height - (.Margins.Bottom + Me.PageFooter.Height)
             Dim sngBottomLine As Single
             .DrawLine(sngLeft, sngTop, .Width - m_singPseudoRightMargin, sngTop)
@@ -1033,11 +1033,11 @@ Public Class arSchedule
             'Add the next line if necessary
 
 
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             'Total brought forward from previous page........................  total sum upto that page   each page takes
             .DrawText("Total  " & m_printStyleSheet.CurrencySymbol, 0, sngTop - 0.18, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 0.25)
 
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
 
             'Add as many lines as we need to refelc the subsections
             sngTop -= 0.25
@@ -1071,12 +1071,12 @@ Public Class arSchedule
 
             sngTop -= 0.25
             .DrawLine(.Margins.Left, sngTop, .Width - m_singPseudoRightMargin, sngTop)
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             .DrawText("Preliminaries", 0, sngTop - 0.18, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 0.25)
 
             sngTop -= 0.25
             .DrawLine(.Margins.Left, sngTop, .Width - m_singPseudoRightMargin, sngTop)
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             .DrawText("Tender Summary", 0, sngTop - 0.18, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 0.25)
             'Add the Column Header
 
@@ -1094,7 +1094,7 @@ Public Class arSchedule
             .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
             Dim strLegend As String = ""
 
-            .Font = New Font(m_cashColmStyle.FontFamily, .Font.Size + 2, FontStyle.Bold)
+            .Font = CashColumnFont(.Font.Size + 2, FontStyle.Bold)
             strLegend = m_printStyleSheet.GetSelectedStyle("Title").GetExtraOption("TitleText")
             .DrawText(strLegend, .Margins.Left, .Margins.Top + Me.PageHeader.Height + 0.15, .Width - (.Margins.Left + m_singPseudoRightMargin), 1)
 
@@ -1200,7 +1200,7 @@ Public Class arSchedule
 
         With pageToDrawOn
             .ForeColor = Color.Black
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
             dblBottomPageStart = .Height - (.Margins.Bottom + Me.PageFooter.Height)
             ' Both lines sit just below the footer-top rule, at 0.05 and 0.25, left of the
@@ -1208,7 +1208,7 @@ Public Class arSchedule
             .DrawText(strTotalText, _
               0, dblBottomPageStart + 0.05, _
               .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
 
             .DrawText(strCarryForwardText, _
               0, dblBottomPageStart + 0.25, _
@@ -1295,7 +1295,7 @@ Public Class arSchedule
                     DrawCashColumnTotalText(pgTMp, objSectTmp, True, False, False)
                 End If
 
-                .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+                .Font = CashColumnFont(8, FontStyle.Regular)
 
 
                 ' Rows are drawn from the bottom up, highest page first, so they read ascending
@@ -1339,7 +1339,7 @@ Public Class arSchedule
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Center
                 .DrawText(m_printStyleSheet.GetCashColumnTitle(m_printStyleSheet.CashColumnTotal - 1), sngLeft, sngTop, sngWidth, sngHeight)
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
-                .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+                .Font = CashColumnFont(8, FontStyle.Bold)
                 .DrawText(strCollectionText, _
                   0, dblBottomPageStart + 0.05, _
                   .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
@@ -1533,5 +1533,10 @@ Public Class arSchedule
         End If
 
     End Sub
+
+    Private Function CashColumnFont(ByVal sngSize As Single, ByVal fsStyle As FontStyle) As Font
+        If m_cashColmStyle Is Nothing Then Return New Font(SystemFonts.DefaultFont.FontFamily, sngSize, fsStyle)
+        Return New Font(m_cashColmStyle.FontFamily, sngSize, fsStyle)
+    End Function
 
 End Class

@@ -851,7 +851,7 @@ Partial Public Class arTradesReport
 
             ' Relies on m_cashColmStyle, which DrawCashColumns sets before calling
             ' GeneralSummary.
-            .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
 
             ' Start at the bottom working up
             startSigLine = CSng(.Height - (.Margins.Bottom + Me.PageFooter.Height))
@@ -881,7 +881,7 @@ Partial Public Class arTradesReport
             'Move Across to the other totals
             colHeight = CSng(startSigLine - 0.75)
             .DrawLine(.Margins.Left, colHeight, .Width - m_singPseudoRightMargin, colHeight)
-            .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             If boolIsLastPage Then
                 .DrawText("Total " & m_printStyleSheet.CurrencySymbol, 0, colHeight - 0.18, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 0.25)
             Else
@@ -889,7 +889,7 @@ Partial Public Class arTradesReport
             End If
 
             '' Cash column changes - 01 Mar 12
-            .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
 
             startSigLine = colHeight - 0.25
             ' Draw the second line
@@ -952,7 +952,7 @@ Partial Public Class arTradesReport
             startSigLine = CSng(startSigLine - 0.25)
             .DrawLine(.Margins.Left, startSigLine, .Width - m_singPseudoRightMargin, startSigLine)
 
-            .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
 
             .DrawText("Tender Summary (page " & intCurrentPage & " of " & intTotalPages & ") ", 0, startSigLine - 0.18, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 0.25)
 
@@ -979,7 +979,7 @@ Partial Public Class arTradesReport
 
 
             ' The title is 2 pt larger than the current font: 8 gives 10 pt bold.
-            .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, .Font.Size + 2, FontStyle.Bold)
+            .Font = CashColumnFont(.Font.Size + 2, FontStyle.Bold)
 
             strTextToDraw = m_printStyleSheet.GetSelectedStyle("Title").GetExtraOption("TitleText")
             .DrawText(strTextToDraw, .Margins.Left, .Margins.Top + Me.PageHeader.Height + 0.15, .Width - (.Margins.Left + m_singPseudoRightMargin), 1)
@@ -1002,7 +1002,7 @@ Partial Public Class arTradesReport
 
             startColumn = CSng(.Width - (m_singPseudoRightMargin + 2.34))
 
-            .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
 
             ' Start at the bottom working up
             startSigLine = CSng(.Height - (.Margins.Bottom + Me.PageFooter.Height))
@@ -1026,11 +1026,11 @@ Partial Public Class arTradesReport
             colHeight = CSng(startSigLine - 0.75)
 
             .DrawLine(.Margins.Left, colHeight, .Width - m_singPseudoRightMargin, colHeight)
-            .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             .DrawText("Total  " & m_printStyleSheet.CurrencySymbol, 0, colHeight - 0.18, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 0.25)
 
             '' Cash column changes - 01 Mar 12
-            .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
 
             startSigLine = colHeight - 0.25
             ' Draw the second line
@@ -1071,7 +1071,7 @@ Partial Public Class arTradesReport
             startSigLine = CSng(startSigLine - 0.25)
             .DrawLine(.Margins.Left, startSigLine, .Width - m_singPseudoRightMargin, startSigLine)
 
-            .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             .DrawText("Preliminaries", 0, startSigLine - 0.18, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 0.25)
             startSigLine = CSng(startSigLine - 0.25)
             .DrawLine(.Margins.Left, startSigLine, .Width - m_singPseudoRightMargin, startSigLine)
@@ -1080,7 +1080,7 @@ Partial Public Class arTradesReport
             '' Col Heading
             ''
 
-            .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             ''
             '' Cash column changes - 03 Feb 12
             .DrawText("Tender Summary", 0, startSigLine - 0.18, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 0.25)
@@ -1100,7 +1100,7 @@ Partial Public Class arTradesReport
 
             Dim strTextToDraw As String = ""
 
-            .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, .Font.Size + 2, FontStyle.Bold)
+            .Font = CashColumnFont(.Font.Size + 2, FontStyle.Bold)
 
             strTextToDraw = m_printStyleSheet.GetSelectedStyle("Title").GetExtraOption("TitleText")
             .DrawText(strTextToDraw, .Margins.Left, .Margins.Top + Me.PageHeader.Height + 0.15, .Width - (.Margins.Left + m_singPseudoRightMargin), 1)
@@ -1210,7 +1210,7 @@ Partial Public Class arTradesReport
 
             '' Draw total text.
             .ForeColor = Color.Black
-            .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
 
             ' Start at the bottom working up
@@ -1220,7 +1220,7 @@ Partial Public Class arTradesReport
             ' right-aligned box ends 0.1 in left of the first cash column.
             .DrawText(strTextLeft, 0, startSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
 
-            .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
 
             .DrawText(strTextRight, 0, startSigLine + 0.25, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
 
@@ -1303,7 +1303,7 @@ Partial Public Class arTradesReport
                     DrawCashColumnTotalText(pageToDrawOn, objSectTmp, True)
                 End If
 
-                .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+                .Font = CashColumnFont(8, FontStyle.Regular)
 
                 ' Rows are drawn bottom-up, 0.25 in apart, so walking pages downward leaves
                 ' them in ascending order top to bottom.
@@ -1363,7 +1363,7 @@ Partial Public Class arTradesReport
 
                 ' Draw caption and page text in body.
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
-                .Font = New System.Drawing.Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+                .Font = CashColumnFont(8, FontStyle.Bold)
                 '' Cash column changes - 09 Mar 12 Textbox size extended to look better
                 .DrawText(strTextTmp, 0, dblStartSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
 
@@ -1536,5 +1536,10 @@ Partial Public Class arTradesReport
 
 #End Region
 
+
+    Private Function CashColumnFont(ByVal sngSize As Single, ByVal fsStyle As FontStyle) As System.Drawing.Font
+        If m_cashColmStyle Is Nothing Then Return New System.Drawing.Font(SystemFonts.DefaultFont.FontFamily, sngSize, fsStyle)
+        Return New System.Drawing.Font(m_cashColmStyle.FontFamily, sngSize, fsStyle)
+    End Function
 
 End Class

@@ -192,6 +192,37 @@ Public Class PrintWizardTests
         Assert.Contains("""???"" is used once", strWarning)
     End Sub
 
+    ''' <summary>Previews the document in the wizard and returns the report the viewer shows.</summary>
+    Private Shared Function PreviewOf(ByVal doc As iQUAVOVEXDocument, ByVal docType As PrintDocumentType) As DataDynamics.ActiveReports.Document.Document
+        Dim report As DataDynamics.ActiveReports.Document.Document = Nothing
+        Using pm As New PublishManager(doc, Nothing)
+            InWizard(pm, docType, Sub(w) w.btnPrintPreview.PerformClick(),
+                Sub(f)
+                    If TypeOf f Is frmPreview Then
+                        report = DirectCast(f, frmPreview).Viewer1.Document
+                        f.Close()
+                    End If
+                End Sub)
+        End Using
+        Return report
+    End Function
+
+    <Fact>
+    Public Sub Preview_OfASheetWithoutACashColumnStyle_StillDrawsTheSummary()
+        For Each doc As iQUAVOVEXDocument In New iQUAVOVEXDocument() {MakePrelims(), MakeSchedule()}
+            Dim strName As String = If(TypeOf doc Is clsPrelimDocument, "Prelims", "ScheduleOfWork")
+            Dim xmlSheet As Xml.XmlDocument = doc.GetNamedPrintStyleSheet(strName).GetStyleSheetForSaving()
+            Dim xnCash As Xml.XmlNode = xmlSheet.SelectSingleNode("//StyleElement[@id='Cash Column']")
+            xnCash.ParentNode.RemoveChild(xnCash)
+            Dim sheet As New clsPrintStyleSheet(xmlSheet, strName)
+            sheet.CashColumnTotal = 1
+            sheet.StartSectionOnNewPage = True
+            doc.ReplaceNamedPrintStyleSheet(strName, sheet)
+            Dim report = PreviewOf(doc, If(TypeOf doc Is clsPrelimDocument, PrintDocumentType.Prelims, PrintDocumentType.ScheduleOfWork))
+            Assert.Contains("For and on behalf of", report.Text)
+        Next
+    End Sub
+
     <Fact>
     Public Sub Apply_PutsTheEditedStyleSheetIntoTheDocument()
         Dim doc As clsScheduleDocument = MakeSchedule()
