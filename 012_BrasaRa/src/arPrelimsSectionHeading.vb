@@ -128,7 +128,7 @@ Public Class arPrelimsSectionHeading
                 ' Text fragments starting with neither an upper-case letter nor "-" get slbb="1"
                 ' before the transform runs.
                 For Each xNode As XmlElement In xDoc.SelectNodes("//Frag[@type='T']")
-                    If Not Char.IsUpper(xNode.GetAttribute("value").Chars(0)) Then
+                    If xNode.GetAttribute("value").Length > 0 AndAlso Not Char.IsUpper(xNode.GetAttribute("value").Chars(0)) Then
                         If Not xNode.GetAttribute("value").Chars(0) = "-" Then
                             xNode.SetAttribute("slbb", "1")
                         End If
