@@ -246,7 +246,7 @@ Public Class arSchedConstruction
         If m_printStyleSheet.DisplayThumbTabs = True Then
             Me.lnTotal.Width = Me.PrintWidth - Me.m_singPseudoRightMargin + 0.075
         Else
-            Me.lnTotal.Width = (m_printStyleSheet.PaperWidth - ((m_printStyleSheet.MarginLeft * 0.39) + (m_printStyleSheet.MarginRight * 0.39))) + 4
+            Me.lnTotal.Width = Me.PrintWidth
         End If
     End Sub
 End Class
