@@ -368,6 +368,10 @@ Public Class arPrelims : Inherits ActiveReport
         Me.m_intTocStart = titleReportHidden.Document.Pages.Count
         Me.srTitlePage.Report = titleReport
 
+    End Sub
+    Private Sub PageFooter_AfterPrint(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageFooter.AfterPrint
+        ' Runs once the last title page's footer has printed, so that footer keeps the title setting.
+        If Not (Me.ghTitle.Visible AndAlso Me.m_intPageNumber = Me.m_intTocStart) Then Exit Sub
         ' The page after the title is the TOC, so the hide flag switches to the TOC setting.
         If Me.ghTOC.Visible Then
             If Not Me.m_printStyleSheet.DisplayTOCHeadersFooters Then

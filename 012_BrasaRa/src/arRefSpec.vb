@@ -348,6 +348,10 @@ Public Class arRefSpec
 
         Me.srTitlePage.Report = repTitlePage
 
+    End Sub
+    Private Sub PageFooter_AfterPrint(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageFooter.AfterPrint
+        ' Runs once the last title page's footer has printed, so that footer keeps the title setting.
+        If Not (Me.ghTitle.Visible AndAlso m_intPageNumber = Me.m_intTocStart) Then Exit Sub
         ' The flag now applies to the page after the title, which is the contents page when
         ' contents are shown.
         If Me.ghTOC.Visible Then

@@ -464,19 +464,21 @@ Public Class arSchedule
 
         Me.srTitlePage.Report = tmpTitle
 
-
-        ' This covers the page after the title: the TOC rule applies if a TOC follows, otherwise
-        ' headers and footers show.
-        If Me.ghTOC.Visible Then
-            If Not Me.m_printStyleSheet.DisplayTOCHeadersFooters Then
-                m_boolHideHFonThisPage = True
+    End Sub
+    Private Sub PageFooter_AfterPrint(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageFooter.AfterPrint
+        ' Once the last title page's footer has printed, this covers the page after the title:
+        ' the TOC rule applies if a TOC follows, otherwise headers and footers show.
+        If Me.ghTitle.Visible AndAlso m_intPageNumber = m_intTocStart Then
+            If Me.ghTOC.Visible Then
+                If Not Me.m_printStyleSheet.DisplayTOCHeadersFooters Then
+                    m_boolHideHFonThisPage = True
+                Else
+                    m_boolHideHFonThisPage = False
+                End If
             Else
                 m_boolHideHFonThisPage = False
             End If
-        Else
-            m_boolHideHFonThisPage = False
         End If
-
     End Sub
     Private Sub SetHeadersFooters()
         m_strRTFHeaderLeft = CheckHeaderFooter(Me.m_printStyleSheet.HeaderLeft)
@@ -1236,8 +1238,8 @@ Public Class arSchedule
         intCountOfSectionPages = 1
         If Not intStartPage = intEndPage Then 'src same page
             'src label on the one page
-            intCountOfSectionPages = (intEndPage - intStartPage) \ 33
-            If (intEndPage - intStartPage) Mod 33 > 0 Then
+            intCountOfSectionPages = (intEndPage - intStartPage + 1) \ 33
+            If (intEndPage - intStartPage + 1) Mod 33 > 0 Then
                 intCountOfSectionPages += 1
             End If
 
@@ -1248,15 +1250,15 @@ Public Class arSchedule
 
 
                 If i > 0 Then
-                    intStartPage = intEndPage
-                    If (objSectTmp.LastPage - intEndPage) > 33 Then
-                        intEndPage = (intStartPage + 33)
+                    intStartPage = intEndPage + 1
+                    If (objSectTmp.LastPage - intStartPage) >= 33 Then
+                        intEndPage = (intStartPage + 32)
                     Else
                         intEndPage = objSectTmp.LastPage
                     End If
                 Else
-                    If (objSectTmp.LastPage - intStartPage) > 33 Then
-                        intEndPage = (intStartPage + 33)
+                    If (objSectTmp.LastPage - intStartPage) >= 33 Then
+                        intEndPage = (intStartPage + 32)
                     Else
                         intEndPage = objSectTmp.LastPage
                     End If

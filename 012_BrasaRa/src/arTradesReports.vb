@@ -375,6 +375,10 @@ Partial Public Class arTradesReport
         m_intTocStart = repTitlePageTemp.Document.Pages.Count
         Me.srTitlePage.Report = repTitlePage
 
+    End Sub
+    Private Sub PageFooter_AfterPrint(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageFooter.AfterPrint
+        ' Runs once the last title page's footer has printed, so that footer keeps the title setting.
+        If Not (Me.ghTitle.Visible AndAlso m_intPageNumber = Me.m_intTocStart) Then Exit Sub
         '' Hide Header/Footer - 26 Jan 12
         If Me.ghTOC.Visible Then
             If m_printStyleSheet.DisplayTOCHeadersFooters = False Then

@@ -224,6 +224,23 @@ Public Class PrintWizardTests
     End Sub
 
     <Fact>
+    Public Sub Preview_OfATitlePageWithoutHeadersAndFooters_HidesOnlyItsFooter()
+        For Each doc As iQUAVOVEXDocument In New iQUAVOVEXDocument() {MakeSchedule(), MakePrelims()}
+            Dim bPrelims As Boolean = TypeOf doc Is clsPrelimDocument
+            With doc.GetNamedPrintStyleSheet(If(bPrelims, "Prelims", "ScheduleOfWork"))
+                .DisplayTitlePage = 1
+                .DisplayTitlePageHeadersFooters = False
+                .DisplayTOC = True
+                .DisplayTOCHeadersFooters = True
+                .FooterCentre = "{\rtf1\ansi Footer text\par}"
+            End With
+            Dim report = PreviewOf(doc, If(bPrelims, PrintDocumentType.Prelims, PrintDocumentType.ScheduleOfWork))
+            Assert.DoesNotContain("Footer text", report.Pages(0).Text)
+            Assert.Contains("Footer text", report.Pages(1).Text)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub Apply_PutsTheEditedStyleSheetIntoTheDocument()
         Dim doc As clsScheduleDocument = MakeSchedule()
         Dim intOffset As Integer
