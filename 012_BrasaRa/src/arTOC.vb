@@ -314,7 +314,7 @@ Public Class arTOC
             Me.rtbPageNum.Left = rtfFooterRight.Left + rtfFooterRight.Width - 0.563
             Me.rtbPage.Left = rtfFooterRight.Left + rtfFooterRight.Width - 0.563
             Me.lnTbl.X2 = rtbPage.Left + rtbPage.Width
-            Me.rtbContentSection.Width = rtbContentSection.Left - rtbPageNum.Left
+            Me.rtbContentSection.Width = rtbPageNum.Left - rtbContentSection.Left
         End With
         ' Squash any white space
         rtbTemp = New DataDynamics.ActiveReports.RichTextBox
