@@ -1246,10 +1246,10 @@ Partial Public Class arTradesReport
         intPages = 1
         If Not intLastPage = intFirstPage Then
             ' Each collection page lists up to 33 section pages. Example: FirstPage 5 and
-            ' LastPage 80 give 75 \ 33 = 2, remainder 9, so 3 collection pages. A one-page
+            ' LastPage 80 give 76 \ 33 = 2, remainder 10, so 3 collection pages. A one-page
             ' section gets 1.
-            intPages = (intLastPage - intFirstPage) \ 33
-            intSectionsRemainder = (intLastPage - intFirstPage) Mod 33
+            intPages = (intLastPage - intFirstPage + 1) \ 33
+            intSectionsRemainder = (intLastPage - intFirstPage + 1) Mod 33
             If intSectionsRemainder > 0 Then intPages = intPages + 1
         End If
 
@@ -1261,18 +1261,18 @@ Partial Public Class arTradesReport
 
                 If intPageCounter > 0 Then
 
-                    intFirstPage = intLastPage
+                    intFirstPage = intLastPage + 1
                     '' Cash column changes - 31 Jan 12
-                    If objSectTmp.LastPage - intLastPage > 33 Then
-                        intLastPage = intFirstPage + 33
+                    If objSectTmp.LastPage - intFirstPage >= 33 Then
+                        intLastPage = intFirstPage + 32
                     Else
                         intLastPage = objSectTmp.LastPage
                     End If
                 Else
 
                     '' Cash column changes - 31 Jan 12
-                    If objSectTmp.LastPage - intFirstPage > 33 Then
-                        intLastPage = intFirstPage + 33
+                    If objSectTmp.LastPage - intFirstPage >= 33 Then
+                        intLastPage = intFirstPage + 32
                     Else
                         intLastPage = objSectTmp.LastPage
                     End If
