@@ -114,35 +114,35 @@ Partial Public Class frmPrintOptions
                         ' content has no other marker for them.
                         Me.m_tbActiveHeaderFooter.SelectedText = "Page PAGENO of PAGETOTAL"
                     Else
-                        Me.m_tbActiveHeaderFooter.Text += "Page PAGENO of PAGETOTAL"
+                        Me.m_tbActiveHeaderFooter.AppendText("Page PAGENO of PAGETOTAL")
                     End If
 
                 Case "btnHFPageNo"
                     If bSelected Then
                         Me.m_tbActiveHeaderFooter.SelectedText = "PAGENO"
                     Else
-                        Me.m_tbActiveHeaderFooter.Text += "PAGENO"
+                        Me.m_tbActiveHeaderFooter.AppendText("PAGENO")
                     End If
 
                 Case "btnHFPageTotal"
                     If bSelected Then
                         Me.m_tbActiveHeaderFooter.SelectedText = "PAGETOTAL"
                     Else
-                        Me.m_tbActiveHeaderFooter.Text += "PAGETOTAL"
+                        Me.m_tbActiveHeaderFooter.AppendText("PAGETOTAL")
                     End If
 
                 Case "btnHFDate"
                     If bSelected Then
                         Me.m_tbActiveHeaderFooter.SelectedText = "DATE"
                     Else
-                        Me.m_tbActiveHeaderFooter.Text += "DATE"
+                        Me.m_tbActiveHeaderFooter.AppendText("DATE")
                     End If
 
                 Case "btnHFDocumentTitle"
                     If bSelected Then
                         Me.m_tbActiveHeaderFooter.SelectedText = "TITLE"
                     Else
-                        Me.m_tbActiveHeaderFooter.Text += "TITLE"
+                        Me.m_tbActiveHeaderFooter.AppendText("TITLE")
                     End If
 
                 Case "btnHFLogo"
@@ -194,14 +194,17 @@ Partial Public Class frmPrintOptions
 
                                 ' The image is pasted through the system clipboard, so whatever
                                 ' the user had copied before is replaced by the logo.
-                                Clipboard.SetDataObject(imgLogo)
+                                Clipboard.SetDataObject(imgLogo, True)
                                 Me.m_tbActiveHeaderFooter.Paste()
 
                             End If
 
+                            imgLogo.Dispose()
+
                         End If
 
                     End With
+                    dlgFileOpen.Dispose()
 
             End Select
 
