@@ -1885,14 +1885,14 @@ Public Module modPublicValues
             objProcess.Start()
             Return True
         Catch ex As Exception
-            If objException IsNot Nothing Then
-                objException = ex
-            End If
+            objException = ex
 
             If bShowErrorMessage Then
                 MessageBox.Show(ex.Message, GetProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
             Return False
+        Finally
+            objProcess.Dispose()
         End Try
     End Function
 
@@ -1984,6 +1984,7 @@ Public Module modPublicValues
                 bDontShowMeResult = objWindow.DontShowMeAgain
             End If
         End If
+        objWindow.Dispose()
         Return objResult
     End Function
 
@@ -2505,7 +2506,7 @@ Public Module modPublicValues
         boolFileNameValid = System.Text.RegularExpressions.Regex.IsMatch( _
             strString, _
             strRegExPattern, _
-            System.Text.RegularExpressions.RegexOptions.Multiline + System.Text.RegularExpressions.RegexOptions.IgnoreCase _
+            System.Text.RegularExpressions.RegexOptions.IgnoreCase _
             )
 
 
@@ -2772,6 +2773,7 @@ Public Module modPublicValues
             Dim nKey As RegistryKey = ParentKey.OpenSubKey(SubKey, True)
             If nKey Is Nothing Then nKey = ParentKey.CreateSubKey(SubKey)
             nKey.SetValue(ValueName, Value)
+            nKey.Close()
         Catch ex As Exception
             'users without administrator rights cannot change HKEY_LOCAL_MACHINE
         End Try
@@ -2792,6 +2794,7 @@ Public Module modPublicValues
             nKey = ParentKey.OpenSubKey(SubKey, False)
             If nKey Is Nothing Then Throw New Exception("The registry key doesn't exist")
             Value = nKey.GetValue(ValueName)
+            nKey.Close()
         Catch ex As Exception
         End Try
 
@@ -2813,6 +2816,7 @@ Public Module modPublicValues
                 Throw New Exception("The registry key doesn't exist")
             Else
                 Value = CType(nKey.GetValue(ValueName), String)
+                nKey.Close()
             End If
         Catch ex As Exception
         End Try

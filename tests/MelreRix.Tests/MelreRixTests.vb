@@ -103,6 +103,12 @@ Public Class MelreRixTests
     End Sub
 
     <Fact>
+    Public Sub TextValidation_ChecksEveryLine()
+        Assert.True(TextIsValid("Walls" & vbCrLf & "Cost £5"))
+        Assert.False(TextIsValid("Walls" & vbCrLf & "Cost ≈ £5"))
+    End Sub
+
+    <Fact>
     Public Sub TextAndTitleValidation()
         Assert.True(TextIsValid("Clause 10: Walls (external) £5"))
         Assert.False(TextIsValid("Line one" & vbLf & "line two"))
