@@ -77,10 +77,10 @@ Public Class SecureLoginRequest
     Try
         If String.IsNullOrEmpty(clsCISOnlineSettings.GetSharedInstance(False).BRegs_Username) Or String.IsNullOrEmpty(clsCISOnlineSettings.GetSharedInstance(False).BRegs_Password) Then
             Dim strTempURL2 As String = m_strBRegs_URL & "&sectionid={0}&topic={1}"
-            strTempURL = String.Format(strTempURL2, strSection, strTopic)
+            strTempURL = String.Format(strTempURL2, HttpUtility.UrlEncode(strSection), HttpUtility.UrlEncode(strTopic))
         Else
             Dim strTempURL2 As String = m_strBRegs_URL & "&silent={0}&sectionid={1}&topic={2}"
-            strTempURL = String.Format(strTempURL2, HttpUtility.UrlEncode(ToEncryptedBradString()), strSection, strTopic)
+            strTempURL = String.Format(strTempURL2, HttpUtility.UrlEncode(ToEncryptedBradString()), HttpUtility.UrlEncode(strSection), HttpUtility.UrlEncode(strTopic))
         End If
     Catch ex As Exception
     End Try
