@@ -639,12 +639,12 @@ Public Class clsAdminOptions
 
     Private Sub SaveAdminOptions()
         Try
-            ' Write errors are caught here and not reported, so Save returns normally whether or
-            ' not the file was written.
+            ' Write errors are recorded in ErrorMessage and passed on to the caller of Save.
             If Not m_boolIsInited Then Return
             m_xmlDom.Save(m_strFilePath)
         Catch ex As Exception
-
+            m_strErrorString = ex.Message
+            Throw
         End Try
     End Sub
 
