@@ -102,7 +102,7 @@ Public Class clsEmail
 
         Catch ex As Exception
             MAPILogOff()
-            Exit Sub
+            Throw
         End Try
 
         Finalize()
