@@ -101,7 +101,7 @@ Public Class frmProgressBar
         Dim MySize As System.Drawing.SizeF
         Dim MyFormat As System.Drawing.StringFormat
         Dim MyNewSize As New System.Drawing.SizeF
-        MyFont = New Font("Tahoma", 8.25, FontStyle.Regular, GraphicsUnit.Point, Byte.Parse("0"))
+        MyFont = objLabel.Font
         MySize = New SizeF(objLabel.Width, objLabel.Height)
 
         MyFormat = New StringFormat
@@ -113,11 +113,13 @@ Public Class frmProgressBar
         ' Text that already fits the label is left unchanged.
         If (formGraphics.MeasureString(objLabel.Text, objLabel.Font).Width <= objLabel.Width) Then
         Else
+            MySize.Width -= formGraphics.MeasureString("...", MyFont).Width
             MyNewSize = formGraphics.MeasureString(objLabel.Text, MyFont, MySize, MyFormat, intCharsFitted, intLinesFilled)
-            ' Keeps one character fewer than fit, then appends the ellipsis: if 40 fit, 39
-            ' remain plus "...".
-            objLabel.Text = Mid(objLabel.Text, 1, intCharsFitted - 1) & "..."
+            ' Keeps the characters that fit beside the ellipsis, then appends "...".
+            objLabel.Text = Mid(objLabel.Text, 1, intCharsFitted) & "..."
         End If
+        formGraphics.Dispose()
+        MyFormat.Dispose()
     End Sub
 
     Public Property CancelButtonVisible() As Boolean
