@@ -331,6 +331,9 @@ Public Class frmQUAVOVEXMsgBox
         'Get the height
         lngHeight = CInt(objSize.Height)
 
+        objStrFormat.Dispose()
+        objGraphics.Dispose()
+
         Return lngHeight
     End Function
 
