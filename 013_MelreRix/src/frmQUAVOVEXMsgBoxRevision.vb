@@ -227,10 +227,10 @@ Public Class frmQUAVOVEXMsgBoxRevision
             LinkLabel4.Top = LinkLabel4.Top - ExtraMessageFirstLinkHeight
             LinkLabel5.Top = LinkLabel5.Top - ExtraMessageFirstLinkHeight
 
-            pbLink2.Top = pbLink2.Top - ExtraMessageTotalHeight
-            pbLink3.Top = pbLink3.Top - ExtraMessageTotalHeight
-            pbLink4.Top = pbLink4.Top - ExtraMessageTotalHeight
-            pbLink5.Top = pbLink5.Top - ExtraMessageTotalHeight
+            pbLink2.Top = pbLink2.Top - ExtraMessageFirstLinkHeight
+            pbLink3.Top = pbLink3.Top - ExtraMessageFirstLinkHeight
+            pbLink4.Top = pbLink4.Top - ExtraMessageFirstLinkHeight
+            pbLink5.Top = pbLink5.Top - ExtraMessageFirstLinkHeight
 
             btnYesOK.Top = btnYesOK.Top - ExtraMessageFirstLinkHeight
             btnNoCancel.Top = btnNoCancel.Top - ExtraMessageFirstLinkHeight
@@ -247,9 +247,9 @@ Public Class frmQUAVOVEXMsgBoxRevision
             LinkLabel4.Top = LinkLabel4.Top - ExtraMessageFirstLinkHeight
             LinkLabel5.Top = LinkLabel5.Top - ExtraMessageFirstLinkHeight
 
-            pbLink3.Top = pbLink3.Top - ExtraMessageTotalHeight
-            pbLink4.Top = pbLink4.Top - ExtraMessageTotalHeight
-            pbLink5.Top = pbLink5.Top - ExtraMessageTotalHeight
+            pbLink3.Top = pbLink3.Top - ExtraMessageFirstLinkHeight
+            pbLink4.Top = pbLink4.Top - ExtraMessageFirstLinkHeight
+            pbLink5.Top = pbLink5.Top - ExtraMessageFirstLinkHeight
 
             btnYesOK.Top = btnYesOK.Top - ExtraMessageFirstLinkHeight
             btnNoCancel.Top = btnNoCancel.Top - ExtraMessageFirstLinkHeight
@@ -265,8 +265,8 @@ Public Class frmQUAVOVEXMsgBoxRevision
             LinkLabel4.Top = LinkLabel4.Top - ExtraMessageFirstLinkHeight
             LinkLabel5.Top = LinkLabel5.Top - ExtraMessageFirstLinkHeight
 
-            pbLink4.Top = pbLink4.Top - ExtraMessageTotalHeight
-            pbLink5.Top = pbLink5.Top - ExtraMessageTotalHeight
+            pbLink4.Top = pbLink4.Top - ExtraMessageFirstLinkHeight
+            pbLink5.Top = pbLink5.Top - ExtraMessageFirstLinkHeight
 
             btnYesOK.Top = btnYesOK.Top - ExtraMessageFirstLinkHeight
             btnNoCancel.Top = btnNoCancel.Top - ExtraMessageFirstLinkHeight
@@ -281,7 +281,7 @@ Public Class frmQUAVOVEXMsgBoxRevision
 
             LinkLabel5.Top = LinkLabel5.Top - ExtraMessageFirstLinkHeight
 
-            pbLink5.Top = pbLink5.Top - ExtraMessageTotalHeight
+            pbLink5.Top = pbLink5.Top - ExtraMessageFirstLinkHeight
 
             btnYesOK.Top = btnYesOK.Top - ExtraMessageFirstLinkHeight
             btnNoCancel.Top = btnNoCancel.Top - ExtraMessageFirstLinkHeight
@@ -334,6 +334,8 @@ Public Class frmQUAVOVEXMsgBoxRevision
         LabelTotalHeight = g.MeasureString(strText, labelFont, layoutSize, measureFormat, charInsideLabel, charWasCrossed)
 
         recalculatedHeight = LabelTotalHeight.Height
+        measureFormat.Dispose()
+        g.Dispose()
 
         If recalculatedHeight > 200 Then
             txtMessage.ScrollBars = ScrollBars.Vertical
@@ -359,6 +361,8 @@ Public Class frmQUAVOVEXMsgBoxRevision
         LabelTotalHeight = g.MeasureString(strText, labelFont, layoutSize, measureFormat, charInsideLabel, charWasCrossed)
 
         recalculatedHeight = LabelTotalHeight.Height
+        measureFormat.Dispose()
+        g.Dispose()
 
         Return recalculatedHeight
     End Function
