@@ -53,6 +53,8 @@ Public Module modTraceLog
                     System.Diagnostics.Trace.Flush()
                     System.Diagnostics.Trace.Listeners.Remove(objListener)
                 End If
+                objListener.Close()
+                objListener = Nothing
             End If
             If objDebugListener IsNot Nothing Then
                 If System.Diagnostics.Trace.Listeners.Contains(objDebugListener) Then
@@ -189,7 +191,7 @@ Public Module modTraceLog
 
         For Each varFile As String In varFiles
             If System.IO.File.Exists(varFile) Then
-                System.Diagnostics.Trace.WriteLine(varFile & ": " & System.Diagnostics.FileVersionInfo.GetVersionInfo(varFile).ProductVersion.Replace(", ", "."))
+                System.Diagnostics.Trace.WriteLine(varFile & ": " & (System.Diagnostics.FileVersionInfo.GetVersionInfo(varFile).ProductVersion & "").Replace(", ", "."))
             End If
         Next
 

@@ -194,6 +194,19 @@ Public Class MelreRixTests
     End Sub
 
     <Fact>
+    Public Sub TraceLog_RegistersAgainAfterUnregistering()
+        LibraryLocation = m_strTemp & Path.DirectorySeparatorChar
+        modTraceLog.RegisterTraceListener()
+        modTraceLog.UnregisterTraceListener()
+        modTraceLog.RegisterTraceListener()
+        modTraceLog.WriteTraceMessage(modTraceLog.TraceLevel.Warning, "second session", "Tests.Run")
+        modTraceLog.UnregisterTraceListener()
+
+        Dim strLogs As String = String.Concat(Directory.GetFiles(Path.Combine(m_strTemp, "Log"), "TraceLog_*.log").Select(AddressOf File.ReadAllText))
+        Assert.Contains("second session", strLogs)
+    End Sub
+
+    <Fact>
     Public Sub CrashReport_BuildsViewsAndSendsByMail()
         Dim strOutbox As String = Path.Combine(m_strTemp, "outbox")
         Environment.SetEnvironmentVariable("MAPI_OUTBOX", strOutbox)
