@@ -49,7 +49,7 @@ Public Class Classification
             Dim oldVal = Me.m_strClassificationName
             Me.m_strClassificationName = value
 
-            Me.OnPropertyChanged("ClassificationName", Me.m_strClassificationName)
+            Me.OnPropertyChanged("ClassificationName", oldVal)
 
         End Set
     End Property
@@ -65,7 +65,7 @@ Public Class Classification
             Dim oldVal = Me.m_strSource
             Me.m_strSource = value
 
-            Me.OnPropertyChanged("Source", Me.m_strSource)
+            Me.OnPropertyChanged("Source", oldVal)
 
         End Set
     End Property
@@ -81,7 +81,7 @@ Public Class Classification
             Dim oldVal = Me.m_strEdition
             Me.m_strEdition = value
 
-            Me.OnPropertyChanged("Edition", Me.m_strEdition)
+            Me.OnPropertyChanged("Edition", oldVal)
 
         End Set
     End Property
@@ -99,7 +99,7 @@ Public Class Classification
             Dim oldVal = Me.m_objEditionDate
             Me.m_objEditionDate = value
 
-            Me.OnPropertyChanged("EditionDate", Me.m_objEditionDate)
+            Me.OnPropertyChanged("EditionDate", oldVal)
 
         End Set
     End Property
@@ -115,7 +115,7 @@ Public Class Classification
             Dim oldVal = Me.m_objGuidanceID
             Me.m_objGuidanceID = value
 
-            Me.OnPropertyChanged("GuidanceID", Me.m_objGuidanceID)
+            Me.OnPropertyChanged("GuidanceID", oldVal)
 
         End Set
     End Property
