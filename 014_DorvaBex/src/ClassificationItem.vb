@@ -485,16 +485,16 @@ Public Class ClassificationItem
 	''' <returns>String</returns>
        Public ReadOnly Property LastModifiedUserId As String
            Get
-               ' Entities are sorted by LastModifiedDate ascending, and those with no date sort
-               ' first. CreatedDate must have a value whenever LastModifiedDate does, or .Value
+               ' Entities are sorted by LastModifiedDate descending, and those with no date sort
+               ' last. CreatedDate must have a value whenever LastModifiedDate does, or .Value
                ' throws.
                Dim entity As Entity = Me.GetEntities() _
-                   .OrderBy(Function(f) f.LastModifiedDate) _
+                   .OrderByDescending(Function(f) f.LastModifiedDate) _
                    .FirstOrDefault()
                If entity IsNot Nothing Then
 
                    ' check if the entity has been modified, if not return the created user name.
-                   If Not entity.LastModifiedDate.HasValue OrElse entity.LastModifiedDate.Value >= entity.CreatedDate.Value Then
+                   If Not entity.LastModifiedDate.HasValue OrElse entity.LastModifiedDate.Value <= entity.CreatedDate.Value Then
                        Return entity.CreatedUserID
                    End If
                    Return entity.LastModifiedUserID
@@ -1506,7 +1506,7 @@ Public Class ClassificationItem
 
            ' The sort keys are evaluated for every entity, so each must have a non-null
            ' DisplaySuffix, or its Length throws.
-           For Each ent As Entity In objEnts.OrderBy(Function(e) e.SortPrelimNum).ThenBy(Function(e) e.DisplaySuffix).ThenBy(Function(e) e.DisplaySuffix.Length)
+           For Each ent As Entity In objEnts.OrderBy(Function(e) e.SortPrelimNum).ThenBy(Function(e) e.DisplaySuffix.Length).ThenBy(Function(e) e.DisplaySuffix)
                Dim hashObj As New Hashtable
                i += 1
                hashObj("Index") = i

@@ -44,6 +44,18 @@ Public Class KeywordAndClassificationTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ClassificationItemInfoText_NamesTheUserWhoLastModifiedItsClause()
+        Using job As New TestJob()
+            job.Scalar("UPDATE Entity SET CreatedUserID = 'author', LastModifiedUserID = 'editor', LastModifiedDate = @d WHERE EntityID = @id", "@d", New Date(2021, 3, 1), "@id", TestJob.ClauseID)
+            Dim spec As Specification = job.Open()
+            Dim clauseItem As ClassificationItem = spec.CacheAccessor.Read(Of ClassificationItem)().Single(Function(c) c.ClassificationItemID = TestJob.ClauseItemID)
+
+            Assert.EndsWith(Environment.NewLine & "editor", clauseItem.UpdateInfoText)
+            spec.Close()
+        End Using
+    End Sub
+
 End Class
 
 Public Class RetypeTests
