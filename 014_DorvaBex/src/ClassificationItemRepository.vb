@@ -139,14 +139,20 @@ Public Class ClassificationItemRepository
                     'sqlite_errorcode = SQLITE_CONSTRAINT(19)
                     'http://www.sqlite.org/c3ref/c_abort.html
                     objClassificationItem = Me.[Get](item.ClassificationItemID)
-                    ' The row exists despite the earlier check, so the stored copy is read
+                    ' If the row exists despite the earlier check, the stored copy is read
                     ' back and primed into the cache. The duplicate insert is treated like the
                     ' found case.
-                    m_objSpec.RaisePrimeCacheWithItems(Me, New PrimeCacheEventArgs(New List(Of ClassificationItem)({objClassificationItem})))
+                    If objClassificationItem IsNot Nothing Then
+                        m_objSpec.RaisePrimeCacheWithItems(Me, New PrimeCacheEventArgs(New List(Of ClassificationItem)({objClassificationItem})))
+                    Else
+                        QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("ClassificationItemRepository.Add() - Constraint violation{0}{1}", Environment.NewLine, objException.StackTrace))
+                    End If
                 ElseIf objException.ResultCode = SQLite.SQLiteErrorCode.Locked Then
                     QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("ClassificationItemRepository.Add() - Database is locked{0}{1}", Environment.NewLine, objException.StackTrace))
                 ElseIf objException.ResultCode = SQLite.SQLiteErrorCode.Busy Then
                     QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("ClassificationItemRepository.Add() - Database is busy{0}{1}", Environment.NewLine, objException.StackTrace))
+                Else
+                    QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("ClassificationItemRepository.Add() - Exception thrown{0}{1}", Environment.NewLine, objException.StackTrace))
                 End If
 
             Catch ex As Exception
