@@ -199,10 +199,10 @@ Partial Public MustInherit Class Entity
     ''' <remarks></remarks>
     Public Function GetLatestTypeKeyword() As Keyword
         Dim objKeyword As Keyword
-        ' The cached lookup filters on type only and returns the first match in cache order. The
+        ' The cached lookup filters on type and this entity and returns the first match in cache order. The
         ' database fallback below filters by this entity and orders by sort order.
         objKeyword = (From objKey In ParentSpec.CacheAccessor.Read(Of Keyword)()
-                          Where objKey.Type = Keyword.enumItemType.Repriviatization
+                          Where objKey.Type = Keyword.enumItemType.Repriviatization AndAlso objKey.EntityID = Me.EntityID
                             Select objKey).FirstOrDefault
         'look up the latest repriviatized
         'keyword from the database if none is cached.
@@ -776,7 +776,7 @@ Partial Public MustInherit Class Entity
             objHashTemp.Add(DATA_KEY, Me.ParentSpec)
 
             'NOW get the parent system IDs so that we can add them one at a time below to the HASHTABLE
-            objHashTemp.Add("ParentSystems", objEditorIDs.ToArray)
+            objHashTemp.Add("ParentSystems", If(objEditorIDs Is Nothing, New Guid() {}, objEditorIDs.ToArray))
 
             'finally, pass the hashtable as a second paramter into the post notification method.
             NotificationCentre.DefaultCentre.PostNotification("EntityDataMapper.Add", Me, objHashTemp)

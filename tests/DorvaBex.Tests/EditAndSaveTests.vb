@@ -46,6 +46,26 @@ Public Class EditAndSaveTests
     End Sub
 
     <Fact>
+    Public Sub CreateSystem_SaveAll_InsertsRow()
+        Using job As New TestJob()
+            Dim workSectionID As Guid = Guid.NewGuid()
+            job.Scalar("INSERT INTO ClassificationItem (ClassificationItemID, ParentID, Notation, Title, Type, ClassificationID, Excluded) SELECT @id, @p, '24_67_12', 'Blockwork walls', 3, ClassificationID, 0 FROM Classification",
+                       "@id", workSectionID, "@p", TestJob.SubGroupID)
+            Dim spec As Specification = job.Open()
+            Dim objSystem As SystemEntity = SystemEntity.CreateNewEntity(spec)
+            objSystem.Title = "Blockwork wall system"
+            objSystem.PrimaryClassificationItemID = workSectionID
+            objSystem.Add()
+
+            spec.SaveListManager.SaveAll(New CacheListener())
+
+            Assert.Equal("Blockwork wall system", job.Scalar("SELECT Title FROM Entity WHERE EntityID = @id", "@id", objSystem.EntityID))
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RemoveSystem_SaveStructure_ExcludesSystemItsKeywordAndLink_SoReopenedJobLeavesItOut()
         Using job As New TestJob()
             Dim spec As Specification = job.Open()

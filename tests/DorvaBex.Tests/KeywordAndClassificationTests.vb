@@ -81,4 +81,19 @@ Public Class RetypeTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TypeKeywordOfAClause_ShowsOnlyThatClausesSuffix()
+        Using job As New TestJob()
+            job.Scalar("INSERT INTO Keyword (KeywordID, ParentEntityID, KeywordName, KeywordValue, KeywordType, GuidanceID, SortOrder, Excluded, Status01, IsIdentifier) VALUES (@id, @e, 'Type', '<Txt>A</Txt>', 2, 'U_Tpe', 2, 0, 0, 0)",
+                       "@id", Guid.NewGuid(), "@e", TestJob.ClauseID)
+            Dim spec As Specification = job.Open()
+            Dim clause As Entity = spec.GetEntityByID(TestJob.ClauseID)
+            spec.CacheAccessor.LoadEntityIntoCache(clause)
+
+            Assert.True(clause.ShowSuffix)
+            Assert.False(spec.GetEntityByID(TestJob.SystemID).ShowSuffix)
+            spec.Close()
+        End Using
+    End Sub
+
 End Class
