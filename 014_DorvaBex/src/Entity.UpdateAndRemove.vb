@@ -426,7 +426,7 @@ Partial Public MustInherit Class Entity
                 ' key.
                 bHasOutstandingValidateActions = ParentSpec.CacheAccessor.Read(Of ValidateAction).Where(Function(v) (v.ENTITY_ID = Me.EntityID OrElse v.CLAUSE_EVALUATORS_USED_IN_ENTITY.ContainsKey(Me.EntityID)) AndAlso v.POLLING_TEMPLATE_SPEC_ID = pollingID AndAlso v.IsComplete = False).Any
             Else
-                bHasOutstandingValidateActions = ParentSpec.CacheAccessor.Read(Of ValidateAction).Where(Function(v) (v.ENTITY_ID = Me.EntityID OrElse v.CLAUSE_EVALUATORS_USED_IN_ENTITY.ContainsKey(Me.EntityID)) AndAlso v.POLLING_TEMPLATE_SPEC_ID = pollingID AndAlso v.IsComplete = False).Any
+                bHasOutstandingValidateActions = ParentSpec.CacheAccessor.Read(Of ValidateAction).Where(Function(v) v.ENTITY_ID = Me.EntityID AndAlso v.POLLING_TEMPLATE_SPEC_ID = pollingID AndAlso v.IsComplete = False).Any
             End If
             Return bHasOutstandingValidateActions
         Catch ex As Exception
@@ -477,8 +477,8 @@ Partial Public MustInherit Class Entity
         End If
 
 
-        ' Saves through the overload taking editor IDs and a save type, always as an Editor save.
-        Me.Update(editorIds, SaveListItemType.Editor)
+        ' Saves through the overload taking editor IDs and a save type, using the requested save type.
+        Me.Update(editorIds, saveListItemType)
         'send notification to clause form view model for updating the ui
         If Not ValidateActionHelper.CurrentActionHelper().SuppressNotificationToUI Then
             Dim hshParams As New Hashtable
