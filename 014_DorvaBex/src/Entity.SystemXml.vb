@@ -5,9 +5,9 @@ Partial Public MustInherit Class Entity
 #Region "System XML"
     Private Function GetSystemXML(bIsRevision As Boolean, Optional ByVal bSkipParentEntities As Boolean = False) As XDocument
 
-        ' Outside the office master editor, children come from cached system links rather than
+        ' In the office master editor, children come from cached system links rather than
         ' from spidering.
-        If ParentSpec.IsOfficeMasterEditor = False Then Return GetSystemXMLWithoutSpidering(bIsRevision, bSkipParentEntities)
+        If ParentSpec.IsOfficeMasterEditor = True Then Return GetSystemXMLWithoutSpidering(bIsRevision, bSkipParentEntities)
 
         'We need to spider the entity's children, and remove any composites
         Dim dctEntitiesByID As New Dictionary(Of Guid, Entity)
@@ -22,7 +22,7 @@ Partial Public MustInherit Class Entity
         If IncludeValidateInfo Then
             ' A copy, so adding Me for the flag lookup leaves the grouped list unchanged.
             Dim lstSameParents As List(Of Entity) = lstEntitiesInSystem.ToList
-            ' Always true here, because the method returns at the top when this is False.
+            ' Always false here, because the method returns at the top when this is True.
             If ParentSpec.IsOfficeMasterEditor Then
 
                 'Add in the entity itself only if it wasn't in the child list to begin with
