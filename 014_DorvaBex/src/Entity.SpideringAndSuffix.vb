@@ -328,7 +328,7 @@ Partial Public MustInherit Class Entity
 
         If Not dbKeyword Is Nothing Then
             If dbKeyword.KeywordValue IsNot Nothing Then
-                existingTypeNumber = CStr(TypeIdentifierFromSuffix(CInt(dbKeyword.KeywordValueInnerText)))
+                existingTypeNumber = dbKeyword.KeywordValueInnerText
             Else
                 'Handle the case when a brand new entity is consuming the A suffix for the very first time
                 existingTypeNumber = "A"
@@ -355,7 +355,7 @@ Partial Public MustInherit Class Entity
 
         ' The cache is consulted last and can only raise the result, never lower it.
         If Not cachedKeyword Is Nothing Then
-            Dim cachedTypeNumber As String = CStr(TypeIdentifierFromSuffix(CInt(cachedKeyword.KeywordValueInnerText)))
+            Dim cachedTypeNumber As String = cachedKeyword.KeywordValueInnerText
             If Not cachedTypeNumber Is Nothing AndAlso _
                (CompareSuffix(existingTypeNumber, cachedTypeNumber) < 0) Then
                 existingTypeNumber = cachedTypeNumber
@@ -530,10 +530,10 @@ Partial Public MustInherit Class Entity
 
                 End Select
 
-                CloneEntity(existingEntity, newEntity)
-
                 'replace the entity in the cache/savequeue with clone of original data
                 If Not (newEntity Is Nothing) Then
+
+                    CloneEntity(existingEntity, newEntity)
 
                     ' Pending edits on the old object are cleaned and its save-list entry
                     ' discarded before the new object replaces it in the cache.
