@@ -983,7 +983,11 @@ Partial Public MustInherit Class Entity
             Return _result
         End Get
         Set(value As Boolean)
-            Status = EntityStatus.Excluded
+            If value Then
+                Status = EntityStatus.Excluded
+            Else
+                Me.Excluded = False
+            End If
         End Set
     End Property
 
