@@ -359,7 +359,7 @@ Public Class SqlLiteBusinessObjectMapperFactory
 
         Try
             'turn the string data from the db back into enum and then switch on the enum type wanted
-            If Not objDALObject.Item("Type") Is Nothing Then
+            If Not IsDBNull(objDALObject.Item("Type")) Then
                 ' Enum.Parse here is case-sensitive and takes either a member name or a numeric
                 ' string. "Execution" gives an ExecutionEntity. A numeric string such as "99" that
                 ' names no member still parses and lands in Case Else as a GenericEntity. Text
