@@ -1341,7 +1341,7 @@ Namespace Factories
             Dim strSql As String = "SELECT ""ObjectID"", ""Reference"", ""Title"", ""OriginalFilename"", ""Content"" FROM ObjectStore WHERE {0}"
             Dim params As Dictionary(Of String, Object) = GetMappedObjectStoreParameters(objectStore, True)
 
-            Return QueryObject.CreateQueryObject_WithInsertClause(strSql, params)
+            Return QueryObject.CreateQueryObject_WithWhereClause(strSql, params)
         End Function
 
         Private Function GetAllObjectStores_SqlLite() As QueryObject
@@ -1361,7 +1361,7 @@ Namespace Factories
             Dim strSql As String = "DELETE FROM ObjectStore WHERE {0}"
             Dim params As Dictionary(Of String, Object) = GetMappedObjectStoreParameters(objectStore, True)
 
-            Return QueryObject.CreateQueryObject_WithInsertClause(strSql, params)
+            Return QueryObject.CreateQueryObject_WithWhereClause(strSql, params)
         End Function
 #End Region
 
@@ -1380,7 +1380,7 @@ Namespace Factories
             Dim strSql As String = "SELECT ""OptionKey"", ""OptionValue"" FROM Options WHERE {0}"
             Dim params As Dictionary(Of String, Object) = GetMappedOptionsParameters(options, True)
 
-            Return QueryObject.CreateQueryObject_WithInsertClause(strSql, params)
+            Return QueryObject.CreateQueryObject_WithWhereClause(strSql, params)
         End Function
 
         Private Function GetAllOptions_SqlLite() As QueryObject
@@ -1401,7 +1401,7 @@ Namespace Factories
             Dim strSql As String = "DELETE FROM Options WHERE {0}"
             Dim params As Dictionary(Of String, Object) = GetMappedOptionsParameters(options, True)
 
-            Return QueryObject.CreateQueryObject_WithInsertClause(strSql, params)
+            Return QueryObject.CreateQueryObject_WithWhereClause(strSql, params)
         End Function
 #End Region
 
@@ -1423,7 +1423,7 @@ Namespace Factories
             Dim strSql As String = "SELECT ""ReportID"", ""Title"", ""XML"", ""CreatedUserID"", ""CreatedDate"", ""LastModifiedUserID"", ""LastModifiedDate"" FROM PrintReport WHERE {0}"
             Dim params As Dictionary(Of String, Object) = GetMappedPrintReportParameters(printReport, True)
 
-            Return QueryObject.CreateQueryObject_WithInsertClause(strSql, params)
+            Return QueryObject.CreateQueryObject_WithWhereClause(strSql, params)
         End Function
 
         Private Function GetAllPrintReport_SqlLite() As QueryObject
