@@ -17,9 +17,9 @@ Public Class JobDetails
     Private m_strTitle As String
     Private m_strSubTitle As String
     ''' <summary>
-    ''' This field is Shared, so every JobDetails instance reads and writes the same ID value.
+    ''' Each JobDetails instance holds its own ID value.
     ''' </summary>
-    Private Shared m_intID As Integer
+    Private m_intID As Integer
     Private m_intCheckedOutLockCount As Integer?
     Private m_objCheckedOutTime As Date?
     Private m_strBuildingLocation As String
@@ -140,8 +140,7 @@ Public Class JobDetails
 #End Region 'Multiplayer
 
     ''' <summary>
-    ''' Reads and writes the Shared field, so a change made through one instance shows on all of
-    ''' them.
+    ''' Reads and writes this instance's ID field.
     ''' </summary>
     Public Property ID As Integer
         Get
