@@ -1337,7 +1337,7 @@ Partial Public Class Keyword
                       <lastModifiedDate><%= If(Me.LastModifiedDate.HasValue, Me.LastModifiedDate, Nothing) %></lastModifiedDate>
                       <lastModifiedUserID><%= Me.LastModifiedUserID %></lastModifiedUserID>
                       <!--<hasComments><%= If(Me.UserGuidance.Count > 0, True, False) %></hasComments>-->
-                      <isIdentifier><%= If(Me.IsIdentifier.HasValue, Nothing, Nothing) %></isIdentifier>
+                      <isIdentifier><%= If(Me.IsIdentifier.HasValue, Me.IsIdentifier, Nothing) %></isIdentifier>
                       <checkedOutUserId><%= Me.CheckedOutUserId %></checkedOutUserId>
                       <checkedOutTime><%= If(Me.CheckedOutTime Is Nothing, "", Me.CheckedOutTime.Value.ToString("G")) %></checkedOutTime>
                       <checkedOutMachine><%= Me.CheckedOutMachine %></checkedOutMachine>
@@ -1446,7 +1446,7 @@ Partial Public Class Keyword
                 xPrV = XElement.Parse(Me.KeywordValue, LoadOptions.PreserveWhitespace)
             Catch ex As Exception
                 If Me.KeywordValue.Contains("&") AndAlso Not Me.KeywordValue.Contains("&amp;") Then
-                    xPrV = XElement.Parse(Me.KeywordValue.Replace("&", "&amp; "), LoadOptions.PreserveWhitespace)
+                    xPrV = XElement.Parse(Me.KeywordValue.Replace("&", "&amp;"), LoadOptions.PreserveWhitespace)
                 Else
                     Throw
                 End If
@@ -2640,7 +2640,7 @@ Partial Public Class Keyword
                     ' grandparent has the same name.
                     bCanPromote = Not KeywordCollectionContainsName(objParent.ParentKeyword.GetChildKeywords.ToList, strName)
                 Else 'it's top level, check if parent entity has a keyword with the same name at the top level
-                    If Me.ParentKeyword IsNot Nothing AndAlso objAdjacentAbove.ParentKeyword Is Nothing Then
+                    If Me.ParentKeyword IsNot Nothing AndAlso (objAdjacentAbove Is Nothing OrElse objAdjacentAbove.ParentKeyword Is Nothing) Then
                         'check against the entity classification lvl toplvl collection of kws.
                         If objParent.ParentKeyword Is Nothing Then
                             bCanPromote = Not KeywordCollectionContainsName((From kTop As Keyword In objParent.ParentEntity.GetAllKeywords

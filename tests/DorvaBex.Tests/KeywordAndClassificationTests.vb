@@ -45,6 +45,24 @@ Public Class KeywordAndClassificationTests
     End Sub
 
     <Fact>
+    Public Sub LastSubKeyword_CanBePromoted()
+        Using job As New TestJob()
+            Dim childID As Guid = Guid.NewGuid()
+            job.Scalar("INSERT INTO Keyword (KeywordID, ParentEntityID, ParentKeywordID, KeywordName, KeywordValue, KeywordType, GuidanceID, SortOrder, Excluded) VALUES (@id, @e, @p, 'Colour', '<Txt>Red</Txt>', 2, 'K_Colour', 2, 0)",
+                       "@id", childID, "@e", TestJob.ClauseID, "@p", TestJob.ClauseKeywordID)
+            Dim spec As Specification = job.Open()
+            spec.CacheAccessor.LoadEntityIntoCache(spec.GetEntityByID(TestJob.ClauseID))
+
+            Dim bCanMoveUp, bCanMoveDown, bCanPromote, bCanDemote As Boolean
+            spec.GetKeywordByID(childID).CanMoveKeyword(bCanMoveUp, bCanMoveDown, bCanPromote, bCanDemote)
+
+            Assert.True(bCanPromote)
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ClassificationItemInfoText_NamesTheUserWhoLastModifiedItsClause()
         Using job As New TestJob()
             job.Scalar("UPDATE Entity SET CreatedUserID = 'author', LastModifiedUserID = 'editor', LastModifiedDate = @d WHERE EntityID = @id", "@d", New Date(2021, 3, 1), "@id", TestJob.ClauseID)
