@@ -111,7 +111,7 @@ Public Class NBSID
     Public Function IsChildOf(other As NBSID) As Boolean
         Dim blnRet As Boolean = False
         If (KeywordLevel > other.KeywordLevel) Then
-            If Me.ToString().StartsWith(other.ToString()) Then blnRet = True
+            If Me.ToString().StartsWith(other.ToString() & "_") Then blnRet = True
         End If
         Return blnRet
     End Function
@@ -129,6 +129,10 @@ Public Class NBSID
             Case 1
                 m_strFirstLevel = idRevisedParent.GetKeywordIDSimple()
             Case 2
+                If KeywordLevel = 2 Then
+                    m_strThirdLevel = m_strSecondLevel
+                    KeywordLevel = 3
+                End If
                 m_strFirstLevel = idRevisedParent.GetParentID()
                 m_strSecondLevel = idRevisedParent.GetKeywordIDSimple()
         End Select
