@@ -26,7 +26,7 @@ Public Class KeywordXmlHelper
             For i = 0 To objInnerXML.Count - 1
                 Dim objinnerXmlString = objInnerXML(i)
                 If (i = objInnerXML.Count - 1) Then
-                    objinnerXmlString &= "."
+                    If (Not objinnerXmlString.EndsWith(".")) Then objinnerXmlString &= "."
                 ElseIf (i = objInnerXML.Count - 2) Then
                     objinnerXmlString &= ";<Brk />and "
                 Else
@@ -64,6 +64,8 @@ Public Class KeywordXmlHelper
     ''' Same as the document version, but for &lt;Spa&gt; links.
     ''' </summary>
     Public Shared Function RemoveSpaceFromKeywordValue(ByVal keywordValue As String, ByVal spaceId As Guid)
+        If keywordValue Is Nothing Then Return Nothing
+
         Dim xKeyword = KeywordXmlToXDocument(keywordValue)
         Dim listOfElements As List(Of XElement) = KeywordXmlToElementList(xKeyword)
 
@@ -111,7 +113,7 @@ Public Class KeywordXmlHelper
 
         If docElement IsNot Nothing Then
             ' The link markup is dropped but its text stays in place.
-            docElement.ReplaceWith(XElement.Parse("<Txt>" & docElement.Value & "</Txt>"))
+            docElement.ReplaceWith(New XElement("Txt", docElement.Value))
         End If
     End Sub
     Private Shared Sub RemoveSpaceWithId(ByRef elementList As List(Of XElement), ByVal spaceId As Guid)
@@ -121,7 +123,7 @@ Public Class KeywordXmlHelper
                                                Select node).SingleOrDefault()
 
         If spaceElement IsNot Nothing Then
-            spaceElement.ReplaceWith(XElement.Parse("<Txt>" & spaceElement.Value & "</Txt>"))
+            spaceElement.ReplaceWith(New XElement("Txt", spaceElement.Value))
         End If
     End Sub
 #End Region
