@@ -31,6 +31,7 @@ Public Class ManufacturerLinkInfoRepository
                     m_objSpec.RaisePrimeCacheWithItems(Me, New PrimeCacheEventArgs(New ManufacturerLinkInfo() {comp}.ToList))
                 Else
                     WriteLogEntry(ex)
+                    Throw
                 End If
 
             End Try
