@@ -27,6 +27,7 @@ Public Class ManufacturerRepository
                     m_objSpec.RaisePrimeCacheWithItems(Me, New PrimeCacheEventArgs(New Manufacturer() {comp}.ToList))
                 Else
                     WriteLogEntry(ex)
+                    Throw
                 End If
             End Try
         Else
