@@ -31,8 +31,16 @@ Public Class NotificationCentre
             ' Held weakly so that registration alone does not keep the observer from being
             ' collected.
             Me.Observer = New WeakReference(objObsever)
-            Me.NotificationReceivedDelegate = objDelegate
+            If objDelegate IsNot Nothing AndAlso objDelegate.Target Is objObsever AndAlso objDelegate.GetInvocationList().Length = 1 Then
+                ' A delegate bound to the observer itself is kept as its method only, so that it
+                ' does not hold the observer either.
+                m_objMethod = objDelegate.Method
+            Else
+                Me.NotificationReceivedDelegate = objDelegate
+            End If
         End Sub
+
+        Private m_objMethod As System.Reflection.MethodInfo
 
 #Region "Properties"
 
@@ -46,7 +54,11 @@ Public Class NotificationCentre
 
         Public Sub SendNotification(ByVal strNotificationName As String, ByVal objSender As Object, ByVal objUserInfo As Hashtable)
             ' Entries whose observer has been collected are skipped here, not removed.
-            If Me.Observer.IsAlive AndAlso Me.NotificationReceivedDelegate IsNot Nothing Then
+            Dim objTarget As Object = Me.Observer.Target
+            If objTarget Is Nothing Then Return
+            If m_objMethod IsNot Nothing Then
+                DirectCast([Delegate].CreateDelegate(GetType(NotificationCentre.NotificationReceivedDelegate), objTarget, m_objMethod), NotificationCentre.NotificationReceivedDelegate).Invoke(strNotificationName, objSender, objUserInfo)
+            ElseIf Me.NotificationReceivedDelegate IsNot Nothing Then
                 Me.NotificationReceivedDelegate.Invoke(strNotificationName, objSender, objUserInfo)
             End If
         End Sub
