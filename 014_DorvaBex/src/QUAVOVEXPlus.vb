@@ -629,8 +629,8 @@ Public Class Manufacturer
         ' property keeps &amp;, &lt; and &gt; but shows quotes as plain characters. For
         ' example, a name set as Smith & Sons' Ltd is stored as Smith &amp; Sons&#39; Ltd and
         ' comes back here as Smith &amp; Sons' Ltd. A field that was never assigned is
-        ' Nothing, and calling Replace on it throws, so every Encoded property needs its field
-        ' set first.
+        ' Nothing, and is returned as Nothing.
+        If strProperty Is Nothing Then Return Nothing
         Return strProperty.Replace("&quot;", Chr(34)).Replace("&#39;", Chr(39))
     End Function
 
@@ -642,7 +642,7 @@ Public Class Manufacturer
     ''' <param name="objParentSpec">This is a reference to the Specification
     ''' object that will own this Manufacturer.</param>
     ''' <param name="ManufacturerID">This is a globally unique identifier (Guid)
-    ''' provided by the caller. The Manufacturer is assigned a new Guid.</param>
+    ''' provided by the caller. The Manufacturer is assigned this Guid.</param>
     ''' <param name="quavovexPlusID">Tis is a string id for the manufacturer</param>
     ''' <returns>The function returns a reference to the newly created Manufacturer
     ''' object. The calling routine is responsible for adding the object 
@@ -652,7 +652,7 @@ Public Class Manufacturer
 
         Dim objManufacturer As New Manufacturer
         With objManufacturer
-            .ManufacturerID = Guid.NewGuid
+            .ManufacturerID = manufacturerID
             .QUAVOVEXPlusID = quavovexPlusID
 
             ' Set the ParentSpec property. This line should be placed between
