@@ -1041,7 +1041,7 @@ Public MustInherit Class RevisionComparer
             lstEntityIDs.Add(Guid.Parse(s.Elements("ID").Value))
         Next
 
-        Dim lstOriginalClauses As List(Of LabelLinkInfo) = New List(Of LabelLinkInfo)
+        Dim lstOriginalClauses As List(Of LabelLinkInfo) = (From objLink As LabelLinkInfo In objFirstLabel.Entities Select objLink).ToList
         Dim lstRevisedClauses As List(Of XElement) = New List(Of XElement)
         For Each objClause As LabelLinkInfo In lstOriginalClauses
             lstRevisedClauses.Add(XElement.Parse(objClause.BodyXML))
@@ -1050,6 +1050,7 @@ Public MustInherit Class RevisionComparer
         Dim lstOriginalClausesNew As List(Of LabelLinkInfo) = New List(Of LabelLinkInfo)
         Dim lstRevisedClausesNew As List(Of XElement) = New List(Of XElement)
         If Not objSecondLabel Is Nothing Then
+            lstOriginalClausesNew = (From objLink As LabelLinkInfo In objSecondLabel.Entities Select objLink).ToList
             For Each objClause As LabelLinkInfo In lstOriginalClausesNew
                 lstRevisedClausesNew.Add(XElement.Parse(objClause.BodyXML))
             Next
