@@ -213,7 +213,13 @@ Public Class SaveListManager
 
         Catch sqle As SQLiteException
 
-            If sqle.ResultCode = SQLiteErrorCode.Busy Then e.Result = TransactionState.Busy
+            If sqle.ResultCode = SQLiteErrorCode.Busy Then
+                e.Result = TransactionState.Busy
+            Else
+                WriteLogEntry(enumItemSeverity.ProductionError,
+                              String.Format("Fatal error occurred during Save Editor - {0}", sqle.StackTrace))
+                e.Result = TransactionState.Failed
+            End If
 
         Catch ex As Exception
 
@@ -310,7 +316,13 @@ Public Class SaveListManager
 
         Catch si As SQLiteException
 
-            If si.ResultCode = SQLiteErrorCode.Busy Then e.Result = TransactionState.Busy
+            If si.ResultCode = SQLiteErrorCode.Busy Then
+                e.Result = TransactionState.Busy
+            Else
+                WriteLogEntry(enumItemSeverity.ProductionError,
+                              String.Format("Fatal error occurred during save all - {0}", si.StackTrace))
+                e.Result = TransactionState.Failed
+            End If
 
         Catch ex As Exception
 
@@ -395,7 +407,11 @@ Public Class SaveListManager
             '
             'As of revision 1686 - begin tranny no longer fails when a save all or save editor is in process.
             ' As such the only time we should see a sql error indicating the db is busy is when doing a full save
-            If sqlEx.ResultCode = 5 Then SaveStructure()
+            If sqlEx.ResultCode = 5 Then
+                SaveStructure()
+            Else
+                Throw
+            End If
 
         Catch ex As Exception
             Throw ex
@@ -588,6 +604,7 @@ Public Class SaveListManager
                         ' here rolls back every item written so far.
                         If listener IsNot Nothing AndAlso listener.Worker.CancellationPending Then
                             trans.Rollback()
+                            m_ProcessedItems.Clear()
                         Else
                             trans.Commit()
                             If listener IsNot Nothing AndAlso isSaveAll Then listener.Worker.ReportProgress(99, New String() {"Saving all unsaved changes...", "Finalising..."})

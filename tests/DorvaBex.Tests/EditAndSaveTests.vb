@@ -197,4 +197,26 @@ Public Class BackgroundSaveTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SaveAll_CancelledByTheUser_KeepsTheChangeQueued_SoALaterSaveWritesIt()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            spec.CacheAccessor.LoadEntityIntoCache(spec.GetEntityByID(TestJob.ClauseID))
+            Dim mortar As Keyword = spec.GetKeywordByID(TestJob.ClauseKeywordID)
+            mortar.KeywordValue = "<Txt>Designation M4</Txt>"
+            mortar.Update()
+
+            Dim listener As New CacheListener()
+            listener.Worker.CancelAsync()
+            spec.SaveListManager.SaveAll(listener)
+
+            Assert.Equal("", job.Scalar("SELECT KeywordValue FROM Keyword WHERE KeywordID = @id", "@id", TestJob.ClauseKeywordID))
+            Assert.True(spec.SaveListManager.HasSaveItems())
+            spec.SaveListManager.SaveAll(New CacheListener())
+            Assert.Equal("<Txt>Designation M4</Txt>", job.Scalar("SELECT KeywordValue FROM Keyword WHERE KeywordID = @id", "@id", TestJob.ClauseKeywordID))
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
 End Class
