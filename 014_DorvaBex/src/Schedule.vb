@@ -448,7 +448,7 @@ Partial Public Class Schedule
 
         If m_strCawsNotation = "" Then Me.m_strCawsNotation = objEntity.CAWSNotation
 
-        If objEntity.GetScheduleLinks.Any(Function(f) f.Excluded = False) Then
+        If objEntity.GetScheduleLinks.Any(Function(f) CType(f, ScheduleLinkInfo).ScheduleID = m_objScheduleID) Then
             For Each objScheduleLink In objEntity.GetScheduleLinks
                 If CType(objScheduleLink, ScheduleLinkInfo).ScheduleID = m_objScheduleID Then
                     objScheduleLink.IsExcluded = False
@@ -527,7 +527,7 @@ Partial Public Class Schedule
                 End If
             End If
         End If
-        Return CType(m_intScheduleType, ScheduleTypes)
+        Return CType(m_intScheduleType.GetValueOrDefault, ScheduleTypes)
 
     End Function
 

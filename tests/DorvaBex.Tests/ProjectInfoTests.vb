@@ -60,4 +60,28 @@ Public Class ProjectInfoTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ScheduledClause_LinkedToASecondSchedule_SaveAll_WritesBothLinks()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim clause As Entity = spec.GetEntityByID(TestJob.ClauseID)
+            spec.CacheAccessor.LoadEntityIntoCache(clause)
+            Dim schedules As New List(Of Schedule)
+            For Each title As String In {"Brick schedule", "Mortar schedule"}
+                Dim objSchedule As Schedule = Schedule.CreateSchedule(spec, CType(0, Schedule.ScheduleTypes))
+                objSchedule.Title = title
+                objSchedule.Add()
+                objSchedule.LinkWithEntities(clause, New List(Of Guid) From {objSchedule.ScheduleID}, SaveListItemType.Editor)
+                schedules.Add(objSchedule)
+            Next
+            spec.SaveListManager.SaveAll(New CacheListener())
+
+            For Each objSchedule As Schedule In schedules
+                Assert.Equal(1L, job.Scalar("SELECT COUNT(*) FROM LinkEntityToSchedule WHERE ScheduleID = @s AND EntityID = @e", "@s", objSchedule.ScheduleID, "@e", TestJob.ClauseID))
+            Next
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
 End Class
