@@ -44,7 +44,8 @@ Public Class SourceDocumentEntityLinkInfo
 
                     Using rep = New SourceDocumentRepository(Me.ParentSpec, conn)
                         objSourceDocument = rep.Get(objSourceDocDB)
-                        ' If Get returns Nothing, this assignment throws.
+                        ' If Get returns Nothing, there is nothing to cache.
+                        If objSourceDocument Is Nothing Then Return Nothing
                         objSourceDocument.ParentSpec = Me.m_objParentSpec
                     End Using
 
