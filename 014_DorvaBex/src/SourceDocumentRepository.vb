@@ -38,16 +38,18 @@ Public Class SourceDocumentRepository
                 End Using
             End If
         Catch ex As System.Data.SQLite.SQLiteException
-            ' Failures are logged, not thrown, so the caller sees no error and may still commit
+            ' Failures are logged and rethrown, so the caller sees the error and does not commit
             ' its transaction.
             If ex.ResultCode = System.Data.SQLite.SQLiteErrorCode.Locked Then
                 WriteLogEntry(Logging.enumItemSeverity.Error, "SourceDocumentRepository.Add() - Database is locked" + Environment.NewLine + ex.StackTrace)
             ElseIf ex.ResultCode = System.Data.SQLite.SQLiteErrorCode.Busy Then
                 WriteLogEntry(Logging.enumItemSeverity.Error, "SourceDocumentRepository.Add() - Database is busy" + Environment.NewLine + ex.StackTrace)
             End If
+            Throw
 
         Catch ex As Exception
             WriteLogEntry(Logging.enumItemSeverity.Error, "SourceDocumentRepository.Add() - Exception thrown" + Environment.NewLine + ex.StackTrace)
+            Throw
         End Try
     End Sub
 #End Region
