@@ -163,6 +163,8 @@ Partial Public Class Space : Inherits QUAVOVEXSpecObject
     ''' </summary>
     Public Overrides Sub Remove(objEditorIDs As List(Of Guid), isStructural As Boolean, Optional hardRemove As Boolean = False, Optional removeFromCache As Boolean = False)
         Dim lstLinks As List(Of SpaceEntityLinkInfo) = GetEntityLinks()
+        ' Excluded links only go when the space row itself is deleted.
+        If hardRemove Then lstLinks.AddRange(GetEntityLinks(True))
 
         For Each link In lstLinks
             link.Remove(objEditorIDs, isStructural, hardRemove, removeFromCache)
