@@ -187,7 +187,7 @@ Partial Public Class Specification
                        Where (String.IsNullOrWhiteSpace(objKeyword.KeywordValue) OrElse
                            String.IsNullOrWhiteSpace(objKeyword.KeywordValue.Trim()) OrElse
                            (objKeyword.KeywordValue.Trim() = "<Txt />")) AndAlso
-                       (IgnoreFilteredKeywordsInReport(objKeyword))).ToArray()
+                       (Not IgnoreFilteredKeywordsInReport(objKeyword))).ToArray()
         intReturn = arrKeywords.Count
 
         Return intReturn
@@ -228,7 +228,7 @@ Partial Public Class Specification
                        Where (String.IsNullOrWhiteSpace(objKeyword.KeywordValue) OrElse
                            String.IsNullOrWhiteSpace(objKeyword.KeywordValue.Trim()) OrElse
                            (objKeyword.KeywordValue.Trim() = "<Txt />")) AndAlso
-                       (IgnoreFilteredKeywordsInReport(objKeyword))).ToArray()
+                       (Not IgnoreFilteredKeywordsInReport(objKeyword))).ToArray()
 
         Return arrKeywords
     End Function
