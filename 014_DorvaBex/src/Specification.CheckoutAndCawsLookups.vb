@@ -248,7 +248,7 @@ Partial Public Class Specification
 			' Notation "X_1_2_3" with Type "type a". The letter is taken from the end of the whole
 			' string.
 			If strTokens.Length > 0 AndAlso strTokens.Length < 5 Then
-				If Char.IsLetter(strTokens(3), strTokens(3).Length() - 1) Then
+				If strTokens.Length = 4 AndAlso Char.IsLetter(strTokens(3), strTokens(3).Length() - 1) Then
 					Dim strPropertyValue As String = strCawsNotation.Substring(0, strCawsNotation.Length() - 1)
 					Dim strSuffix As String = "type " & strCawsNotation.Substring(strCawsNotation.Length() - 1)
 

@@ -18,6 +18,17 @@ Public Class SpecificationJobTests
     End Sub
 
     <Fact>
+    Public Sub Lookups_ListTheKeywordWithNoValue_AndFindTheSystemByItsWorkSectionNotation()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+
+            Assert.Equal({TestJob.ClauseKeywordID}, spec.GetEmptyKeywordValues().Select(Function(k) k.KeywordID).ToArray())
+            Assert.Equal(TestJob.SystemID, spec.GetEntityByCawsNotation("24_67_09").EntityID)
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CreateBackup_CopiesTheJobFile_AndRefusesToOverwrite()
         Using job As New TestJob()
             Dim spec As Specification = job.Open()
