@@ -281,13 +281,13 @@ Partial Public Class Specification
 #Region "Validate"
 
     ''' <summary>
-    ''' Uses the first completed poll the cache yields for this server. If there is none, or its
+    ''' Uses the most recently modified completed poll for this server. If there is none, or its
     ''' date is MinValue, the specification's creation date is returned instead.
     ''' </summary>
     Public Function GetLastSuccessfulPollDate(ByVal strServerID As String) As DateTime
         Dim dtLastPoll As DateTime?
         Try
-            dtLastPoll = Me.CacheAccessor.Read(Of ValidatePolling)().Where(Function(objPoll) objPoll.ServerID = strServerID AndAlso objPoll.Complete.GetValueOrDefault()).Select(Function(objPoll) objPoll.LastModifiedDate).FirstOrDefault()
+            dtLastPoll = Me.CacheAccessor.Read(Of ValidatePolling)().Where(Function(objPoll) objPoll.ServerID = strServerID AndAlso objPoll.Complete.GetValueOrDefault()).OrderByDescending(Function(objPoll) objPoll.LastModifiedDate).Select(Function(objPoll) objPoll.LastModifiedDate).FirstOrDefault()
             If Not dtLastPoll.HasValue Then
                 dtLastPoll = DateCreated
             ElseIf dtLastPoll = DateTime.MinValue Then
