@@ -136,14 +136,12 @@ Partial Public Class Specification
     ''' <remarks></remarks>
     Public Function GetAllSourceIDsInEntityWithOutstandingValidateActions(ByVal objEntityID As Guid, ByRef bIsRenumber As Boolean) As List(Of Guid)
 
-        ' The polling here is the newest incomplete one, even if a newer complete polling exists.
-        ' GetIncompleteValidatePollingIDOrEmpty instead returns empty in that case, so the two can
-        ' pick different pollings. The lookup also goes through ParentSpec.CacheAccessor rather
-        ' than Me.CacheAccessor.
+        ' The polling here is the newest one, and only when it is incomplete, as returned by
+        ' GetIncompleteValidatePollingIDOrEmpty; otherwise the empty Guid is used.
         Try
 
             'only get the most recent validate polling if it is incomplete
-            Dim objValidatePollingID As Guid = (From vp In ParentSpec.CacheAccessor.Read(Of ValidatePolling)() Where vp.Complete = False Order By vp.DateSaved Descending).Select(Function(b) b.ValidatePollingID).FirstOrDefault
+            Dim objValidatePollingID As Guid = Me.GetIncompleteValidatePollingIDOrEmpty()
 
 
             'need to select distinct here, since the Source ID of ValidateAction matches the primary item ID in the entity
