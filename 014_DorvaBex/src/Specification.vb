@@ -142,12 +142,10 @@ Partial Public Class Specification
 
 #Region "Member Variables"
     ''' <summary>
-    ''' This field is Shared, so every Specification in the process reads and writes the same
-    ''' ID. Constructing a second instance with an ID, or setting ID on any instance, changes
-    ''' the value that ID returns on all of them. For example, New(1, a) followed by New(2, b)
-    ''' leaves both instances reporting 2.
+    ''' Each Specification holds its own ID. Constructing a second instance with an ID, or
+    ''' setting ID on one instance, does not change the value that ID returns on the others.
     ''' </summary>
-    Private Shared m_intID As Integer
+    Private m_intID As Integer
 
     Private m_strSuffix As String
     Private m_strDatabaseVersion As String
@@ -231,14 +229,14 @@ Partial Public Class Specification
 
     Public Property ID As Integer
         Get
-            Return Specification.m_intID
+            Return Me.m_intID
         End Get
         Set(ByVal intValue As Integer)
             ' Only a real change reaches OnPropertyChanged, and it receives the previous
             ' value.
-            If intValue = Specification.m_intID Then Exit Property
-            Dim intOldValue As Int32 = Specification.m_intID
-            Specification.m_intID = intValue
+            If intValue = Me.m_intID Then Exit Property
+            Dim intOldValue As Int32 = Me.m_intID
+            Me.m_intID = intValue
             OnPropertyChanged("ID", intOldValue)
         End Set
     End Property
