@@ -38,7 +38,7 @@ Public Class ValidateGuidance
             If value <> m_objValidateGuidanceID Then
                 Dim objOldValidateGuidanceID As Guid = m_objValidateGuidanceID
                 m_objValidateGuidanceID = value
-                OnPropertyChanged("ValidateGuidanceId", objOldValidateGuidanceID)
+                OnPropertyChanged("ValidateGuidanceID", objOldValidateGuidanceID)
             End If
         End Set
     End Property
