@@ -57,8 +57,7 @@ Public Sub ProcessMovement()
         Case MoveType.KEYWORD_CHANGED
             ProcessKeywordChanged(newID)
     End Select
-    ' Rewritten last so ProcessDemoted still reads the old id from the XML; a pure sort order
-    ' change keeps its id.
+    ' Rewritten last, after the descendants are handled; a pure sort order change keeps its id.
     If mtMoveType <> MoveType.SORT_ORDER_CHANGED Then ChangeQUAVOVEXKeywordID(m_xKeyword, newID.ToString())
 End Sub
 Private Sub ProcessPromoted(enmMovementType As MoveType, idOldId As NBSID, idNewId As NBSID)
@@ -96,9 +95,9 @@ Private Sub ProcessPromoted(enmMovementType As MoveType, idOldId As NBSID, idNew
             ActOnSiblingOrNephew(idKeyword, idNewId, xKw, xPrevious)
             blnKeywordGrabbed = True
         End If
-        ' Advances even for untouched keywords so each moved one lands after the one visited
-        ' before it.
-        xPrevious = xKw
+        ' Advances only for keywords directly under the promoted keyword, so each moved one lands
+        ' after the last of them.
+        If ParentKeyword(xKw) Is m_xKeyword Then xPrevious = xKw
         If blnKeywordGrabbed Then ChangeQUAVOVEXKeywordID(xKw, idKeyword.ToString())
     Next
     ' Marked only when keywords were moved beneath it.
@@ -133,7 +132,7 @@ Private Sub ProcessDemoted(enmMovementType As MoveType, idOld As NBSID, idNew As
     ' A materialized list, so ReparentKeyword can move these nodes during the loop.
     Dim lstKeywords As IEnumerable(Of XElement) = GetChildKeywords()
     ' A reference with no id, such as an unmatched parent, throws in the NBSID constructor.
-    Dim idCurrentParent As New NBSID(ExtractQUAVOVEXKeywordID(xReference))
+    Dim idCurrentParent As NBSID = If(xReference Is m_xKeyword, idNew, New NBSID(ExtractQUAVOVEXKeywordID(xReference)))
     For Each xKw As XElement In lstKeywords
         Dim idChild As New NBSID(ExtractQUAVOVEXKeywordID(xKw))
         ' Children take the reference's level plus one, e.g. level 3 under a level 2
@@ -287,9 +286,9 @@ Private Sub ReparentKeyword(xNewChildKeyword As XElement, xNewParentKeyword As X
     'first we have to actually find it though
     MarkParentNotComponentIfOnlyChild(xNewChildKeyword)
     xNewChildKeyword.Remove()
-    ' Reference comparison; previous equal to the new parent makes the keyword its first
-    ' child, otherwise it follows previous wherever that sits.
-    If xPreviousKeyword.Equals(xNewParentKeyword) Then 'handles demotes-to-first-child
+    ' Reference comparison; previous missing or equal to the new parent makes the keyword its
+    ' first child, otherwise it follows previous wherever that sits.
+    If xPreviousKeyword Is Nothing OrElse xPreviousKeyword.Equals(xNewParentKeyword) Then 'handles demotes-to-first-child
         xChild.AddFirst(xNewChildKeyword)
     Else
         xPreviousKeyword.AddAfterSelf(xNewChildKeyword)
