@@ -99,4 +99,41 @@ Public Class EntityTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub CheckoutFromANamedMachineIsReleasedFromIt()
+        Using job As New JobFile
+            Dim lstEntities = EntityRepository.CheckoutEntities(job.Url, New List(Of Entity) From {EntityRepository.GetEntityByID(job.Url, JobFile.ClauseID)}, "ann", "desk1")
+            KeywordRepository.CheckoutKeywords(job.Url, New List(Of Keyword) From {KeywordRepository.GetKeywordByID(job.Url, JobFile.SystemKeywordID)}, "ann", "desk1")
+            Dim objItem = ClassificationItemRepository.Checkout(job.Url, ClassificationItemRepository.GetClassificationItemByID(job.Url, JobFile.WorkSectionID), "ann", "desk1")
+            Dim objDocument = DocumentRepository.CheckoutSpec(job.Url, DocumentRepository.GetDocumentByID(job.Url, 1), "ann", "desk1")
+            Dim objSchedule = Schedule.CreateSchedule(Guid.NewGuid)
+            ScheduleRepository.Add(job.Url, objSchedule)
+            ScheduleRepository.CheckoutSchedule(job.Url, objSchedule, "ann", "desk1")
+
+            EntityRepository.UnCheckoutEntities(job.Url, lstEntities, "ann", "desk1")
+            KeywordRepository.UnCheckoutAllUniversalKeywords(job.Url, "ann", "desk1")
+            ClassificationItemRepository.UnCheckout(job.Url, objItem, "ann", "desk1")
+            DocumentRepository.UnCheckoutSpec(job.Url, objDocument, "ann", "desk1")
+            ScheduleRepository.UnCheckoutSchedule(job.Url, objSchedule, "ann", "desk1")
+            Assert.Empty(EntityRepository.GetAllLockedEntities(job.Url))
+            Assert.Empty(ClassificationItemRepository.GetAllLockedClassificationItems(job.Url))
+            Assert.Null(DocumentRepository.GetDocumentByID(job.Url, 1).CheckedOutUserID)
+            Assert.Empty(ScheduleRepository.GetAllLockedSchedules(job.Url))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnlinkingAClassificationItemKeepsTheEntitysPrimaryItem()
+        Using job As New JobFile
+            Dim objItem = ClassificationItem.CreateClassificationItem(Guid.NewGuid)
+            objItem.Notation = "F11"
+            ClassificationItemRepository.AddClassificationItem(job.Url, objItem)
+            For Each objStep In {("F11", False), ("F10", False), ("F11", True)}
+                ClassificationItemRepository.AssociateRangeOfClassificationItemsWithEntity(job.Url, {New KeyValuePair(Of String, Guid)(objStep.Item1, JobFile.ClauseID)}, objStep.Item2)
+            Next
+            Assert.Equal("F10", EntityRepository.GetEntityByID(job.Url, JobFile.ClauseID).PrimaryClassificationItem.Notation)
+            Assert.Equal(1L, job.Scalar("SELECT count(*) FROM LinkEntityToClassificationItem WHERE EntityID = @p0", JobFile.ClauseID))
+        End Using
+    End Sub
+
 End Class

@@ -70,8 +70,11 @@ Namespace Repositories
                     ' The write lock is taken only right before SaveChanges. All the queries above
                     ' run without holding it.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -135,8 +138,11 @@ Namespace Repositories
                     ' All items in the array are saved in one SaveChanges call, so either all of
                     ' them are written or none are.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -193,8 +199,11 @@ Namespace Repositories
                     End If
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -579,8 +588,11 @@ Namespace Repositories
                     End If
 
                     ConnectionFactory.GetWriteLock(strConnectionURL)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -616,9 +628,9 @@ Namespace Repositories
                         Dim objEntity As Domain.Entity = objContext.Entities.Where("it.EntityID = @id", _
                                                                    New ObjectParameter("id", objMapping.Value)).First
 
-                        ' The primary classification item is set on each mapped entity whether the
-                        ' link is being added or removed.
-                        objEntity.PrimaryClassificationItem = objClassificationItem
+                        ' The primary classification item is set on each mapped entity only when
+                        ' the link is being added.
+                        If Not bRemoveAssociation Then objEntity.PrimaryClassificationItem = objClassificationItem
 
                         If Not bRemoveAssociation Then
                             objClassificationItem.LinkEntityToClassificationItem.Add(objEntity)
@@ -629,8 +641,11 @@ Namespace Repositories
                     Next
 
                     ConnectionFactory.GetWriteLock(strConnectionURL)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -678,8 +693,11 @@ Namespace Repositories
                     Next
 
                     ConnectionFactory.GetWriteLock(strConnectionURL)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -844,7 +862,7 @@ Namespace Repositories
                         If String.IsNullOrEmpty(objClassificationItem.CheckedOutUserID) Then
                             objClassificationItem.CheckedOutUserID = strLoggedInUserID
                             objClassificationItem.CheckedOutDate = dteUpdateTime
-                            objClassificationItem.CheckedOutMachine = Environment.MachineName
+                            objClassificationItem.CheckedOutMachine = strCurrentMachineName
                         ElseIf objClassificationItem.CheckedOutUserID = strLoggedInUserID And objClassificationItem.CheckedOutMachine = strCurrentMachineName Then
                             objClassificationItem.CheckedOutDate = dteUpdateTime
                         End If
@@ -858,8 +876,11 @@ Namespace Repositories
                     End If
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                     Return objClassificationItemDAL
 
@@ -910,8 +931,11 @@ Namespace Repositories
                     End If
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                     Return objClassificationItemDAL
                 End Using
@@ -948,8 +972,11 @@ Namespace Repositories
                     Next
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -1000,8 +1027,8 @@ Namespace Repositories
                         ' SaveChanges writes it.
                         .LastQUAVOVEXValidatedDate = dteLastValidatedDate
                     End With
+                    objContext.ApplyCurrentValues("ClassificationItems", objCI)
                 End If
-                objContext.ApplyCurrentValues("ClassificationItems", objCI)
 
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error UpdateLastValidatedDate " + ex.Message)

@@ -22,8 +22,11 @@ Namespace Repositories
                     objContext.AddToDrawingAndDocuments(objDrawingAndDocument)
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + ex.Message)
@@ -62,8 +65,11 @@ Namespace Repositories
                     ' The write lock is taken only around SaveChanges, after all reads and edits
                     ' are done.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + ex.Message)
@@ -89,8 +95,11 @@ Namespace Repositories
                     ' passed object are not applied.
                     objContext.ApplyCurrentValues("DrawingAndDocuments", objDrawingAndDocument)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + ex.Message)
@@ -254,8 +263,11 @@ Namespace Repositories
                     End If
 
                     ConnectionFactory.GetWriteLock(strConnectionURL)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + ex.Message)

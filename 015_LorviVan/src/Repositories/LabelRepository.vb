@@ -14,8 +14,11 @@ Namespace Repositories
                     ' The write lock is taken only after the change is staged, so it is held just
                     ' around SaveChanges.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -34,8 +37,11 @@ Namespace Repositories
                     Dim objCurrentLabel = context.Labels.Where("it.LabelID = @id", New System.Data.Objects.ObjectParameter("id", objLabel.LabelID)).First()
                     context.DeleteObject(objCurrentLabel)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -52,8 +58,11 @@ Namespace Repositories
                     objCurrentLabel.LinkLabelToEntities.Clear()
                     context.DeleteObject(objCurrentLabel)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -70,8 +79,11 @@ Namespace Repositories
                     Dim objCurrentLabel = context.Labels.Where("it.LabelID = @id", New System.Data.Objects.ObjectParameter("id", objLabel.LabelID)).First()
                     context.ApplyCurrentValues(Of Label)("Labels", objLabel)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

@@ -22,8 +22,11 @@ Namespace Repositories
                     objEntity.LinkEntityToContracts.Add(objLinkEntityToContract)
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -51,8 +54,11 @@ Namespace Repositories
 
                     Next
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -71,8 +77,11 @@ Namespace Repositories
                     Dim objCurrentLinkLabelToEntity = context.LinkEntityToContracts.Where("it.EntityID = @entityID AND it.ContractID = @contractID", New System.Data.Objects.ObjectParameter("entityID", objLinkEntityToContract.EntityID), New System.Data.Objects.ObjectParameter("contractID", objLinkEntityToContract.ContractID)).First()
                     context.DeleteObject(objCurrentLinkLabelToEntity)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -88,8 +97,11 @@ Namespace Repositories
                     Dim objCurrentLinkLabelToEntity = context.LinkEntityToContracts.Where("it.EntityID = @entityID AND it.ContractID = @contractID", New System.Data.Objects.ObjectParameter("entityID", objEntityID), New System.Data.Objects.ObjectParameter("contractID", objContractID)).First()
                     context.DeleteObject(objCurrentLinkLabelToEntity)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -107,8 +119,11 @@ Namespace Repositories
                     Dim objCurrentLinkLabelToEntity = context.LinkEntityToContracts.Where("it.EntityID = @entityID AND it.ContractID = @contractID", New System.Data.Objects.ObjectParameter("entityID", objLinkEntityToContract.EntityID), New System.Data.Objects.ObjectParameter("contractID", objLinkEntityToContract.ContractID)).First()
                     context.ApplyCurrentValues(Of LinkEntityToContract)("LinkEntityToContracts", objLinkEntityToContract)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

@@ -28,8 +28,11 @@ Namespace Repositories
                     ' The write lock is taken only around SaveChanges, and the lookups above run
                     ' without it.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch Ex As Exception
                 ' Every failure, including a missing row, is logged at Error severity and rethrown
@@ -58,8 +61,11 @@ Namespace Repositories
                     ' throws before this point, so none of them are inserted. An empty array still
                     ' takes the lock and saves nothing.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)
@@ -81,8 +87,11 @@ Namespace Repositories
                                                                      New ObjectParameter("scheduleID", objLinkEntityToSchedule.ScheduleID)).First()
                     context.DeleteObject(objLab)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)
@@ -101,8 +110,11 @@ Namespace Repositories
                                                                      New ObjectParameter("scheduleID", objScheduleID)).First()
                     context.DeleteObject(objLab)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)
@@ -126,8 +138,11 @@ Namespace Repositories
                     ' Navigation references on the passed object are not applied.
                     context.ApplyCurrentValues("LinkEntityToSchedules", objLinkEntityToSchedule)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)

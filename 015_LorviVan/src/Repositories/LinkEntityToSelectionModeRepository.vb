@@ -21,8 +21,11 @@ Namespace Repositories
                     Dim objEntity = context.Entities.Where("it.EntityID = @id", New ObjectParameter("id", objEntityID)).First()
                     objEntity.LinkEntityToSelectionModes.Add(objLinkEntityToSelectionMode)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)
@@ -44,8 +47,11 @@ Namespace Repositories
                                                                           New ObjectParameter("entityID", objLinkEntityToSelectionMode.EntityID)).First()
                     context.DeleteObject(objLab)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)
@@ -67,8 +73,11 @@ Namespace Repositories
                     ' that SaveChanges issues the update.
                     objLab.SelectionModeType = objLinkEntityToSelectionMode.SelectionModeType
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)

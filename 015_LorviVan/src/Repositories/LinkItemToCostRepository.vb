@@ -26,8 +26,11 @@ Public MustInherit Class LinkItemToCostRepository
                 ' The write lock is taken only after the lookups and staged changes. The reads
                 ' therefore run outside it.
                 GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             ' The original exception is kept as the inner exception of the one raised.
@@ -47,8 +50,11 @@ Public MustInherit Class LinkItemToCostRepository
                 objEntity.LinkItemToCosts.Add(objLinkItemToCost)
 
                 GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             Call Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -67,8 +73,11 @@ Public MustInherit Class LinkItemToCostRepository
 
                 objContext.DeleteObject(link)
                 GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             Call Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -86,8 +95,11 @@ Public MustInherit Class LinkItemToCostRepository
 
                 objContext.ApplyCurrentValues("LinkItemToCosts", objLinkItemToCost)
                 GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             Call Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

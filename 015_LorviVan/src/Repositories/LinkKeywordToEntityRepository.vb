@@ -39,8 +39,11 @@ Public MustInherit Class LinkKeywordToEntityRepository
 
                     objContext.DeleteObject(link)
                     GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        CloseLockFile()
+                    End Try
                 End If
             End Using
         Catch ex As Exception
@@ -67,8 +70,11 @@ Public MustInherit Class LinkKeywordToEntityRepository
 
                 ' An empty array still takes the lock and calls SaveChanges with nothing to write.
                 GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             Call Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -86,8 +92,11 @@ Public MustInherit Class LinkKeywordToEntityRepository
 
                 objContext.ApplyCurrentValues("LinkKeywordToEntities", objLinkKeywordToEntity)
                 GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             Call Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

@@ -35,8 +35,11 @@ Namespace Repositories
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
                     ' SaveChanges must stay between taking the write lock and CloseLockFile so
                     ' that the edit is made while the lock is held.
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 ' Every failure is logged and rethrown as LorviVanException with the original
@@ -61,8 +64,11 @@ Namespace Repositories
 
                     'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.ERR, "Error receiving notification " & ex.Message)
@@ -90,8 +96,11 @@ Namespace Repositories
 
                     'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.ERR, "Error receiving notification " & ex.Message)

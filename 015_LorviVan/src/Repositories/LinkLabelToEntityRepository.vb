@@ -35,8 +35,11 @@ Namespace Repositories
 
                     'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.ERR, "Error receiving notification " & ex.Message)
@@ -71,8 +74,11 @@ Namespace Repositories
                 ConnectionFactory.GetWriteLock(strUrl)
                 ' A failure in either list throws before this point, so nothing from the batch is
                 ' saved here. Links already added stay pending in the caller's context.
-                objContext.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
 
                 Return intLabelByteSize
             Catch ex As Exception
@@ -163,8 +169,11 @@ Namespace Repositories
 
                     'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.ERR, "Error receiving notification " & ex.Message)
@@ -188,8 +197,11 @@ Namespace Repositories
 
                     'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
 
             Catch ex As Exception
@@ -218,8 +230,11 @@ Namespace Repositories
 
                     'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.ERR, "Error receiving notification " & ex.Message)

@@ -31,10 +31,12 @@ Namespace Repositories
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
                     ' The write lock is taken only after all queries and changes are prepared, so
                     ' it is held just for the save.
-                    objContext.SaveChanges()
-
-                    'Unlock the lock file
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        'Unlock the lock file
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 ' The error is logged and then wrapped, so the original exception stays available
@@ -69,9 +71,12 @@ Namespace Repositories
 
                     'Lock the the lock file
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    'Unlock the lock file
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        'Unlock the lock file
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -89,10 +94,12 @@ Namespace Repositories
 
                     'Lock the the lock file
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-
-                    'Unlock the lock file
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        'Unlock the lock file
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -111,10 +118,12 @@ Namespace Repositories
 
                     'Lock the the lock file
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-
-                    'Unlock the lock file
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        'Unlock the lock file
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -135,10 +144,12 @@ Namespace Repositories
 
                     'Lock the the lock file
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-
-                    'Unlock the lock file
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        'Unlock the lock file
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

@@ -24,8 +24,11 @@ Namespace Repositories
                     ' as an insert.
                     objEntity.LinkEntityToSourceDocuments.Add(objLinkSourceDocumentToEntity)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -79,8 +82,11 @@ Namespace Repositories
                 Next
 
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
                 ' A bare Throw keeps the original stack. The public wrapper logs the failure a
@@ -102,8 +108,11 @@ Namespace Repositories
 
                     context.DeleteObject(linkSourceDocumentToEntity)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -125,8 +134,11 @@ Namespace Repositories
 
                     context.DeleteObject(linkSourceDocumentToEntity)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -147,8 +159,11 @@ Namespace Repositories
 
                     context.ApplyCurrentValues("LinkEntityToSourceDocuments", objLinkSourceDocumentToEntity)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    context.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        context.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

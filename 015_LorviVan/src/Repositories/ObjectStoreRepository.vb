@@ -30,8 +30,11 @@ Namespace Repositories
                     ' The change is staged before the lock is taken, so the lock covers only
                     ' SaveChanges. CloseLockFile is reached only when SaveChanges returns.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
 
@@ -60,8 +63,11 @@ Namespace Repositories
                     objContext.DeleteObject(objCurrency)
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
 

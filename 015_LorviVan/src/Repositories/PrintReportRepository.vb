@@ -31,8 +31,11 @@ Namespace Repositories
                     ' The lock is taken only after the change is staged, so it covers just
                     ' SaveChanges. CloseLockFile is reached only when the save returns.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
 
@@ -56,8 +59,11 @@ Namespace Repositories
                     objContext.DeleteObject(objNewPrintReport)
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
 
@@ -81,8 +87,11 @@ Namespace Repositories
                     objContext.ApplyCurrentValues("PrintReports", objPrintReport)
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
 

@@ -27,8 +27,11 @@ Namespace Repositories
                     ' The lock is taken after the sum is staged, so it covers only SaveChanges.
                     ' CloseLockFile is reached only when SaveChanges returns.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
 
@@ -63,8 +66,11 @@ Namespace Repositories
                     objContext.DeleteObject(objNewProvisionalSum)
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
 
@@ -93,8 +99,11 @@ Namespace Repositories
                     objContext.ApplyCurrentValues("ProvisionalSums", objProvisionalSum)
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
 
@@ -180,8 +189,11 @@ Namespace Repositories
                     End If
 
                     ConnectionFactory.GetWriteLock(strConnectionURL)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
 

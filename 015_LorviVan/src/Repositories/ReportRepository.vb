@@ -29,8 +29,11 @@ Public MustInherit Class ReportRepository
                 ' The write lock is taken only after the context holds its pending changes and
                 ' just before SaveChanges, so it covers the database write and nothing else.
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                context.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    context.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
 
         Catch ex As Exception
@@ -59,8 +62,11 @@ Public MustInherit Class ReportRepository
                 Next
 
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                context.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    context.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
 
             End Using
 
@@ -98,8 +104,11 @@ Public MustInherit Class ReportRepository
 
                 context.DeleteObject(objReportDAL)
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                context.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    context.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
 
 
@@ -135,8 +144,11 @@ Public MustInherit Class ReportRepository
                 context.ApplyCurrentValues("Reports", objReport)
 
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                context.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    context.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
 
             End Using
 
@@ -234,8 +246,11 @@ Public MustInherit Class ReportRepository
                 End If
 
                 ConnectionFactory.GetWriteLock(strConnectionURL)
-                context.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    context.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
 
         Catch ex As Exception
@@ -288,8 +303,11 @@ Public MustInherit Class ReportRepository
 
 
                 ConnectionFactory.GetWriteLock(strConnectionURL)
-                context.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    context.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
 
         Catch ex As Exception

@@ -27,8 +27,11 @@ Public MustInherit Class ScheduleRepository
                 context.AddToSchedules(objSchedule)
 
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                context.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    context.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
 
         Catch ex As Exception
@@ -65,8 +68,11 @@ Public MustInherit Class ScheduleRepository
 
                 context.DeleteObject(objScheduleDAL)
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                context.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    context.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
 
         Catch ex As Exception
@@ -100,8 +106,11 @@ Public MustInherit Class ScheduleRepository
                 context.ApplyCurrentValues("Schedules", objSchedule)
 
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                context.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    context.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
 
         Catch ex As Exception
@@ -174,7 +183,7 @@ Public MustInherit Class ScheduleRepository
                         ' once before the query.
                         existingSchedule.CheckedOutUserID = strLoggedInUserID
                         existingSchedule.CheckedOutDate = dtCurrentDateTime
-                        existingSchedule.CheckedOutMachine = Environment.MachineName
+                        existingSchedule.CheckedOutMachine = strCurrentMachineName
                     ElseIf existingSchedule.CheckedOutUserID = strLoggedInUserID And _
                                                 existingSchedule.CheckedOutMachine = strCurrentMachineName Then
                         '  If checked out by the logged in user, on the same machine
@@ -192,8 +201,11 @@ Public MustInherit Class ScheduleRepository
 
 
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                context.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    context.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
 
                 Return objScheduleDAL
 
@@ -248,8 +260,11 @@ Public MustInherit Class ScheduleRepository
                 End If
 
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                context.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    context.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
 
                 Return objScheduleDAL
 
@@ -286,8 +301,11 @@ Public MustInherit Class ScheduleRepository
                 End If
 
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                context.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    context.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
 
             End Using
 
@@ -322,8 +340,11 @@ Public MustInherit Class ScheduleRepository
 
 
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                context.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    context.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
 
             End Using
 

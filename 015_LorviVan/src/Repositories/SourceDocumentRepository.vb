@@ -15,8 +15,11 @@ Namespace Repositories
                     ' The entity is queued before the write lock is taken, so the lock covers only
                     ' the database write.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    emSpecification.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        emSpecification.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -57,8 +60,11 @@ Namespace Repositories
                 ' All new documents are written in one SaveChanges. An empty list, or one whose
                 ' documents all exist already, still takes the lock and saves nothing.
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
                 ' Rethrown unwrapped, so the public caller logs it a second time and wraps it.
@@ -81,8 +87,11 @@ Namespace Repositories
                     If objSourceDocumentToRemove IsNot Nothing Then
                         emSpecification.DeleteObject(objSourceDocumentToRemove)
                         Call ConnectionFactory.GetWriteLock(strConnectionUrl)
-                        emSpecification.SaveChanges()
-                        Call ConnectionFactory.CloseLockFile()
+                        Try
+                            emSpecification.SaveChanges()
+                        Finally
+                            Call ConnectionFactory.CloseLockFile()
+                        End Try
                     End If
                 Finally
                     If (emSpecification IsNot Nothing) Then
@@ -110,8 +119,11 @@ Namespace Repositories
                     If objSourceDocumentToUpdate IsNot Nothing Then
                         emSpecification.ApplyCurrentValues("SourceDocuments", objSourceDocument)
                         Call ConnectionFactory.GetWriteLock(strConnectionUrl)
-                        emSpecification.SaveChanges()
-                        Call ConnectionFactory.CloseLockFile()
+                        Try
+                            emSpecification.SaveChanges()
+                        Finally
+                            Call ConnectionFactory.CloseLockFile()
+                        End Try
                     End If
                 Finally
                     If (emSpecification IsNot Nothing) Then

@@ -25,8 +25,11 @@ Namespace Repositories
                     objSpaceToRemove = emSpecification.Spaces.Where("it.SpaceID = @id", New ObjectParameter("id", objSpaceID)).First()
                     emSpecification.DeleteObject(objSpaceToRemove)
                     Call ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    emSpecification.SaveChanges()
-                    Call ConnectionFactory.CloseLockFile()
+                    Try
+                        emSpecification.SaveChanges()
+                    Finally
+                        Call ConnectionFactory.CloseLockFile()
+                    End Try
                 Finally
                     If (emSpecification IsNot Nothing) Then
                         emSpecification.Dispose()
@@ -51,8 +54,11 @@ Namespace Repositories
                     objSpaceToUpdate = emSpecification.Spaces.Where("it.SpaceID = @id", New ObjectParameter("id", objSpace.SpaceID)).First()
                     emSpecification.ApplyCurrentValues("Spaces", objSpace)
                     Call ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    emSpecification.SaveChanges()
-                    Call ConnectionFactory.CloseLockFile()
+                    Try
+                        emSpecification.SaveChanges()
+                    Finally
+                        Call ConnectionFactory.CloseLockFile()
+                    End Try
                 Finally
                     If (emSpecification IsNot Nothing) Then
                         emSpecification.Dispose()

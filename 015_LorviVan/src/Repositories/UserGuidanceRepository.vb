@@ -28,8 +28,11 @@ Public MustInherit Class UserGuidanceRepository
                 ' The write lock is taken only after the lookup and the change, so the save is the
                 ' only step that runs under it.
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             ' Any failure is logged and rethrown wrapped, with the original as the inner
@@ -54,8 +57,11 @@ Public MustInherit Class UserGuidanceRepository
                                              First()
                 objEntityNew.UserGuidances.Add(objUserGuidance)
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -85,8 +91,11 @@ Public MustInherit Class UserGuidanceRepository
                 objUserGuidance.Entity = objEntity
                 objKeywordNew.UserGuidances.Add(objUserGuidance)
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -110,8 +119,11 @@ Public MustInherit Class UserGuidanceRepository
                 ' loaded first rather than using the caller's object.
                 objContext.DeleteObject(objUserGuidanceNew)
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -136,8 +148,11 @@ Public MustInherit Class UserGuidanceRepository
                 ' entity set name.
                 objContext.ApplyCurrentValues("UserGuidances", objUserGuidance)
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)

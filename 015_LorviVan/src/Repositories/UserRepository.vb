@@ -14,8 +14,11 @@ Public MustInherit Class UserRepository
             Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                 objContext.AddToUsers(objUser)
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -35,8 +38,11 @@ Public MustInherit Class UserRepository
                                          First()
                 objContext.DeleteObject(objUserNew)
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -57,8 +63,11 @@ Public MustInherit Class UserRepository
                                          First()
                 objContext.ApplyCurrentValues("Users", objUser)
                 ConnectionFactory.GetWriteLock(strConnectionUrl)
-                objContext.SaveChanges()
-                ConnectionFactory.CloseLockFile()
+                Try
+                    objContext.SaveChanges()
+                Finally
+                    ConnectionFactory.CloseLockFile()
+                End Try
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)

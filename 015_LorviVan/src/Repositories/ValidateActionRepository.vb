@@ -56,8 +56,11 @@ Namespace Repositories
                     ' The write lock is taken only after the change is staged, so it is held just
                     ' for SaveChanges.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -77,8 +80,11 @@ Namespace Repositories
                     Dim objValidateAction As ValidateAction = objContext.ValidateActions.Where("it.ValidateActionID = @id", New ObjectParameter("id", objValidateActionID)).First()
                     objContext.DeleteObject(objValidateAction)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -100,8 +106,11 @@ Namespace Repositories
                     Dim objResultsValidateAction As ValidateAction = objContext.ValidateActions.Where("it.ValidateActionID = @id", New ObjectParameter("id", objValidateAction.ValidateActionID)).First()
                     objContext.ApplyCurrentValues("ValidateActions", objValidateAction)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

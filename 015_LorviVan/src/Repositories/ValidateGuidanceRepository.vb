@@ -95,8 +95,11 @@ Namespace Repositories
 
                     ' The write lock is taken only around the save, after the records are staged.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
             Catch excData As Exception
@@ -119,8 +122,11 @@ Namespace Repositories
                                                  New ObjectParameter("id", objValidateGuidanceID)).First
                     objContext.DeleteObject(objRetrievedValidateGuidance)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 Finally
                     ' Runs whether the lookup or the save threw, so the context is always
                     ' disposed.
@@ -148,8 +154,11 @@ Namespace Repositories
                     objContext.ApplyCurrentValues(Of ValidateGuidance) _
                       ("ValidateGuidances", objValidateGuidance)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 Finally
                     objContext?.Dispose()
                 End Try

@@ -37,8 +37,11 @@ Namespace Repositories
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
                     ' Only this call touches the store, so the write lock from the line above is
                     ' held just for the write.
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
             Catch ex As Exception
@@ -70,8 +73,11 @@ Namespace Repositories
 
                     '-- Save changes.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
             Catch ex As Exception
@@ -93,8 +99,11 @@ Namespace Repositories
 
                     '-- Save changes.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
             Catch ex As Exception
@@ -120,8 +129,11 @@ Namespace Repositories
 
                     '-- Save changes.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
             Catch ex As Exception
@@ -175,8 +187,11 @@ Namespace Repositories
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
                     ' With an empty dictionary nothing is staged, yet the lock is still taken and
                     ' SaveChanges still runs.
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
             Catch ex As Exception
