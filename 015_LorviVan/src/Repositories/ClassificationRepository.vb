@@ -18,15 +18,18 @@ Namespace Repositories
 					' An empty or missing name skips the duplicate check, so such classifications
 					' are always added.
 					If Not String.IsNullOrEmpty(objClassification.ClassificationName) Then
-						' A matching name returns without adding or raising. The name is the LIKE
-						' pattern, so % or _ in it act as wildcards.
-						If context.Classifications.Where("it.ClassificationName LIKE @name", New System.Data.Objects.ObjectParameter("name", objClassification.ClassificationName)).Any Then Return
+						' A matching name returns without adding or raising. The name is compared
+						' for equality, so % or _ in it are plain characters.
+						If context.Classifications.Where("it.ClassificationName = @name", New System.Data.Objects.ObjectParameter("name", objClassification.ClassificationName)).Any Then Return
 					End If
 					context.AddToClassifications(objClassification)
 					' The lock is taken only around SaveChanges, after the entity is staged.
 					GetWriteLock(strConnectionUrl)
-					context.SaveChanges()
-					CloseLockFile()
+					Try
+						context.SaveChanges()
+					Finally
+						CloseLockFile()
+					End Try
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)
@@ -46,8 +49,11 @@ Namespace Repositories
 
 					context.DeleteObject(objClass)
 					GetWriteLock(strConnectionUrl)
-					context.SaveChanges()
-					CloseLockFile()
+					Try
+						context.SaveChanges()
+					Finally
+						CloseLockFile()
+					End Try
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)
@@ -69,8 +75,11 @@ Namespace Repositories
 
 					context.ApplyCurrentValues("Classifications", objClassification)
 					GetWriteLock(strConnectionUrl)
-					context.SaveChanges()
-					CloseLockFile()
+					Try
+						context.SaveChanges()
+					Finally
+						CloseLockFile()
+					End Try
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)
@@ -113,7 +122,7 @@ Namespace Repositories
 				Using context = GetObjectContext(strConnectionUrl)
 					' Returns Nothing for an unknown name, except "CAWS", which is created and
 					' saved on first request.
-					Dim objClassification = context.Classifications.Where("it.ClassificationName LIKE @name", New System.Data.Objects.ObjectParameter("name", strName)).Execute(Objects.MergeOption.NoTracking).FirstOrDefault
+					Dim objClassification = context.Classifications.Where("it.ClassificationName = @name", New System.Data.Objects.ObjectParameter("name", strName)).Execute(Objects.MergeOption.NoTracking).FirstOrDefault
 
 					If objClassification Is Nothing AndAlso strName = "CAWS" Then
 						'Create the New CAWS Classification
@@ -127,8 +136,11 @@ Namespace Repositories
 						End With
 						context.Classifications.AddObject(objClassification)
 						GetWriteLock(strConnectionUrl)
-						context.SaveChanges()
-						CloseLockFile()
+						Try
+							context.SaveChanges()
+						Finally
+							CloseLockFile()
+						End Try
 					End If
 
 
