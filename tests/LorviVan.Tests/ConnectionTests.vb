@@ -1,4 +1,7 @@
+Imports System.Data.EntityClient
+Imports System.Data.SQLite
 Imports System.IO
+Imports LorviVan.Domain
 Imports LorviVan.Repositories
 Imports Xunit
 
@@ -51,6 +54,31 @@ Public Class ConnectionTests
                 ConnectionFactory.CloseLockFile()
             End Try
             File.Open(strLock, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Dispose()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NetworkWriteLockSitsBesideTheJobFileAndIsFreedWhenASaveFails()
+        Using job As New JobFile(Path.Combine(Path.GetTempPath(), "LorviVanTests", "Site's job " & Guid.NewGuid().ToString("N")))
+            Dim strJob As String = Path.Combine(job.Folder, "JOB.SPEX")
+            File.Move(job.Url, strJob)
+            Dim strNetworkUrl As String = "/" & strJob
+            Dim strLock As String = Path.Combine(job.Folder, "JOB.lock")
+            ContractRepository.AddContract(strNetworkUrl, Contract.CreateContract(Guid.NewGuid, "C1", "Main works"))
+            Assert.True(File.Exists(strLock))
+
+            ' Another client is writing the job file, so this save fails after a second.
+            Using objContext = ConnectionFactory.GetObjectContext(strNetworkUrl)
+                CType(CType(objContext.Connection, EntityConnection).StoreConnection, SQLiteConnection).DefaultTimeout = 1
+            End Using
+            Using conn As New SQLiteConnection("Data Source=" & strJob)
+                conn.Open()
+                JobFile.Execute(conn, "BEGIN EXCLUSIVE")
+                Assert.Throws(Of LorviVanException)(Sub() ContractRepository.AddContract(strNetworkUrl, Contract.CreateContract(Guid.NewGuid, "C2", "Fit-out")))
+            End Using
+            File.Open(strLock, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Dispose()
+
+            Assert.True(ConnectionFactory.RemoveConnection(strNetworkUrl))
         End Using
     End Sub
 

@@ -76,29 +76,31 @@ Namespace Repositories
 		End Function
 
 		Private Shared Function GetConnectionString(ByVal strUrl As String) As String
-			If m_objConnectionStrings Is Nothing Then m_objConnectionStrings = New Dictionary(Of String, String)
-			Dim strConnectionString As String
-			If m_objConnectionStrings.ContainsKey(strUrl.ToLower) Then
-				strConnectionString = m_objConnectionStrings.Item(strUrl.ToLower)
-			Else
-				' Any URL containing '|' ends in ArgumentException; only SQLite file paths get a
-				' connection string.
-				If strUrl.Contains("|") Then
-					'Is Sql Server Url
-					Dim strFields() As String = strUrl.Split("|"c)
-
-					strConnectionString = _
-						String.Format("metadata=res://*/Domain.emSpecification.ssdl|res://*/Domain.emSpecification.csdl|res://*/Domain.emSpecification.msl;provider=System.Data.SqlClient;provider connection string='Data Source={0};Initial Catalog=""{1}"";User ID={2};Password={3}'", strFields(0), strFields(1), strFields(2), strFields(3))
-
-					Throw New ArgumentException("Sql Server connection no longer supported")
+			SyncLock (GetType(ConnectionFactory))
+				If m_objConnectionStrings Is Nothing Then m_objConnectionStrings = New Dictionary(Of String, String)
+				Dim strConnectionString As String
+				If m_objConnectionStrings.ContainsKey(strUrl.ToLower) Then
+					strConnectionString = m_objConnectionStrings.Item(strUrl.ToLower)
 				Else
-					' FailIfMissing makes opening fail when the file does not exist instead of
-					' creating an empty database.
-					strConnectionString = String.Format("metadata=res://*/Domain.emSpecification.ssdl|res://*/Domain.emSpecification.csdl|res://*/Domain.emSpecification.msl;provider=System.Data.SQLite;provider connection string='Data Source=""{0}"";FailIfMissing=True'", strUrl)
-					If Not m_objConnectionStrings.ContainsKey(strUrl.ToLower) Then m_objConnectionStrings.Add(strUrl.ToLower, strConnectionString)
+					' Any URL containing '|' ends in ArgumentException; only SQLite file paths get a
+					' connection string.
+					If strUrl.Contains("|") Then
+						'Is Sql Server Url
+						Dim strFields() As String = strUrl.Split("|"c)
+
+						strConnectionString = _
+							String.Format("metadata=res://*/Domain.emSpecification.ssdl|res://*/Domain.emSpecification.csdl|res://*/Domain.emSpecification.msl;provider=System.Data.SqlClient;provider connection string='Data Source={0};Initial Catalog=""{1}"";User ID={2};Password={3}'", strFields(0), strFields(1), strFields(2), strFields(3))
+
+						Throw New ArgumentException("Sql Server connection no longer supported")
+					Else
+						' FailIfMissing makes opening fail when the file does not exist instead of
+						' creating an empty database.
+						strConnectionString = String.Format("metadata=res://*/Domain.emSpecification.ssdl|res://*/Domain.emSpecification.csdl|res://*/Domain.emSpecification.msl;provider=System.Data.SQLite;provider connection string='Data Source=""{0}"";FailIfMissing=True'", strUrl)
+						If Not m_objConnectionStrings.ContainsKey(strUrl.ToLower) Then m_objConnectionStrings.Add(strUrl.ToLower, strConnectionString)
+					End If
 				End If
-			End If
-			Return strConnectionString
+				Return strConnectionString
+			End SyncLock
 
 		End Function
 
@@ -117,19 +119,21 @@ Namespace Repositories
 		Private Shared Function RemoveConnectionFromCache(ByVal strUrl As String, ByVal objConnections As Dictionary(Of String, EntityConnection)) As Boolean
 			Dim bResult As Boolean = False
 			If String.IsNullOrEmpty(strUrl) Then Throw New ArgumentException("Connection string cannot be blank")
-			Dim strKey As String = strUrl.ToLower
-			If objConnections IsNot Nothing AndAlso objConnections.ContainsKey(strKey) Then
-				Dim objConnection As EntityConnection = objConnections.Item(strKey)
-				If objConnection.State = ConnectionState.Open Then
-					objConnection.Close()
+			SyncLock (GetType(ConnectionFactory))
+				Dim strKey As String = strUrl.Replace("'", "''").ToLower
+				If objConnections IsNot Nothing AndAlso objConnections.ContainsKey(strKey) Then
+					Dim objConnection As EntityConnection = objConnections.Item(strKey)
+					If objConnection.State = ConnectionState.Open Then
+						objConnection.Close()
+					End If
+					objConnection.Dispose()
+					objConnection = Nothing
+					objConnections.Remove(strKey)
 				End If
-				objConnection.Dispose()
-				objConnection = Nothing
-				objConnections.Remove(strKey)
-			End If
-			If m_objConnectionStrings IsNot Nothing AndAlso m_objConnectionStrings.ContainsKey(strKey) Then
-				bResult = m_objConnectionStrings.Remove(strKey)
-			End If
+				If m_objConnectionStrings IsNot Nothing AndAlso m_objConnectionStrings.ContainsKey(strKey) Then
+					bResult = m_objConnectionStrings.Remove(strKey)
+				End If
+			End SyncLock
 			Return bResult
 		End Function
 
@@ -148,6 +152,7 @@ Namespace Repositories
 						' e.g. Job.spex gives Job.lock beside it. Replace is case-sensitive and
 						' changes every ".spex" in the path.
 						Dim strLockFile As String = strUrl.Replace(".spex", ".lock")
+						If String.Equals(Path.GetExtension(strLockFile), ".spex", StringComparison.OrdinalIgnoreCase) Then strLockFile = Path.ChangeExtension(strLockFile, ".lock")
 
 						' Waits up to one minute; Nothing means the lock file could not be opened.
 						m_objLockFile = TryOpenFile.WaitAndOpenFileForWriting(strLockFile, TimeSpan.FromMinutes(1))
