@@ -19,8 +19,11 @@ Namespace Repositories
 				Using context = GetObjectContext(strConnectionUrl)
 					context.AddToContracts(objContract)
 					GetWriteLock(strConnectionUrl)
-					context.SaveChanges()
-					CloseLockFile()
+					Try
+						context.SaveChanges()
+					Finally
+						CloseLockFile()
+					End Try
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)
@@ -39,8 +42,11 @@ Namespace Repositories
 						context.AddToContracts(objContract)
 					Next
 					GetWriteLock(strConnectionUrl)
-					context.SaveChanges()
-					CloseLockFile()
+					Try
+						context.SaveChanges()
+					Finally
+						CloseLockFile()
+					End Try
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)
@@ -66,8 +72,11 @@ Namespace Repositories
 
 					context.DeleteObject(objReport)
 					GetWriteLock(strConnectionUrl)
-					context.SaveChanges()
-					CloseLockFile()
+					Try
+						context.SaveChanges()
+					Finally
+						CloseLockFile()
+					End Try
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)
@@ -88,8 +97,11 @@ Namespace Repositories
 					Dim objReport = context.Contracts.Where("it.ContractID = @id", New System.Data.Objects.ObjectParameter("id", objContract.ContractID)).First
 					context.ApplyCurrentValues("Contracts", objContract)
 					GetWriteLock(strConnectionUrl)
-					context.SaveChanges()
-					CloseLockFile()
+					Try
+						context.SaveChanges()
+					Finally
+						CloseLockFile()
+					End Try
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)
