@@ -20,8 +20,11 @@ Namespace Repositories
                     ' The write lock is taken only after the change is staged, so it is held just
                     ' for SaveChanges and is released straight after it.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objSpecEntities.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objSpecEntities.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As System.Exception
                 WriteLogEntry(enumItemSeverity.eError, "Error receiving notification " & ex.Message)
@@ -41,8 +44,11 @@ Namespace Repositories
                     objToRemove = objSpecEntities.Documents.Where("it.ID = @id", New ObjectParameter("id", objDocument.ID)).First()
                     objSpecEntities.DeleteObject(objToRemove)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objSpecEntities.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objSpecEntities.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As System.Exception
                 WriteLogEntry(enumItemSeverity.eError, "Error receiving notification " & ex.Message)
@@ -62,8 +68,11 @@ Namespace Repositories
                     ' The query above loads it, and if no document matches, First throws.
                     objSpecEntities.ApplyCurrentValues("Documents", objDocument)
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objSpecEntities.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objSpecEntities.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As System.Exception
                 WriteLogEntry(enumItemSeverity.eError, "Error receiving notification " & ex.Message)
@@ -218,7 +227,7 @@ Namespace Repositories
                         If String.IsNullOrEmpty(objResult.CheckedOutUserID) Then
                             objResult.CheckedOutUserID = strLoggedInUserID
                             objResult.CheckedOutTime = checkoutTime
-                            objResult.CheckedOutMachine = System.Environment.MachineName
+                            objResult.CheckedOutMachine = strCurrentMachineName
                             objResult.CheckedOutLockCount = 1
                         ElseIf objResult.CheckedOutUserID = strLoggedInUserID And _
                                objResult.CheckedOutMachine = strCurrentMachineName Then
@@ -232,8 +241,11 @@ Namespace Repositories
                         objSpecDAL.CheckedOutLockCount = objResult.CheckedOutLockCount
                     End If
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objSpecEntities.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objSpecEntities.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                     Return objSpecDAL
                 End Using
             Catch ex As Exception
@@ -286,8 +298,11 @@ Namespace Repositories
                         objSpecDAL.CheckedOutLockCount = objResult.CheckedOutLockCount
                     End If
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objSpecEntities.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objSpecEntities.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                     Return objSpecDAL
                 End Using
             Catch ex As Exception
@@ -321,8 +336,11 @@ Namespace Repositories
                         objSpecDAL.CheckedOutLockCount = objResult.CheckedOutLockCount
                     End If
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    objSpecEntities.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objSpecEntities.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
                 Return objSpecDAL
             Catch ex As Exception
