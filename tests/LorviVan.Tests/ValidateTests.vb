@@ -60,4 +60,15 @@ Public Class ValidateTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ValidatingAnEntityWithoutAnOfficeMasterIDDatesBothChecks()
+        Using job As New JobFile
+            Using objContext = ConnectionFactory.GetObjectContext(job.Url)
+                EntityRepository.UpdateLastValidatedDate(objContext, JobFile.ClauseID, #6/7/2026#)
+                objContext.SaveChanges()
+            End Using
+            Assert.Equal(New Date?(#6/7/2026#), EntityRepository.GetEntityByID(job.Url, JobFile.ClauseID).LastOMValidatedDate)
+        End Using
+    End Sub
+
 End Class

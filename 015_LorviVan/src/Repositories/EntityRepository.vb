@@ -59,8 +59,11 @@ Namespace Repositories
                     ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
                     ' The write lock is only held around the save. All reads and changes before it
                     ' run without the lock.
-                    objcontext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objcontext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
 
@@ -95,8 +98,11 @@ Namespace Repositories
 
                     'save changes
                     ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
-                    objcontext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objcontext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
 
@@ -157,8 +163,11 @@ Namespace Repositories
                     ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
                     ' One save covers both the removal and the validate actions, so either both
                     ' are written or neither is.
-                    objcontext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objcontext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                     Return bResponse
 
@@ -473,8 +482,11 @@ Namespace Repositories
 
                     'save changes
                     ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
-                    objcontext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objcontext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
 
@@ -525,11 +537,7 @@ Namespace Repositories
 
                                 objCurrententity.CheckedOutUserId = strLoggedInUserID
                                 objCurrententity.CheckedOutTime = objCheckoutTime
-                                ' The machine stored here is Environment.MachineName, while
-                                ' re-entry below compares against strCurrentMachineName. The
-                                ' nested count only grows when the caller passes that same machine
-                                ' name.
-                                objCurrententity.CheckedOutMachine = Environment.MachineName
+                                objCurrententity.CheckedOutMachine = strCurrentMachineName
                                 objCurrententity.CheckedOutLockCount = 1
 
                                 'if already checked out, but by this user on this machine and keep current checkout and just update
@@ -556,8 +564,11 @@ Namespace Repositories
                     'save changes
                     ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
                     ' All checkouts in the batch are saved together under the write lock.
-                    objcontext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objcontext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                     Return lstEntity
                 End Using
@@ -633,8 +644,11 @@ Namespace Repositories
 
                     'save changes
                     ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
-                    objcontext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objcontext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                     Return lstEntity
                 End Using
@@ -712,8 +726,11 @@ Namespace Repositories
 
                     'save changes
                     ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
-                    objcontext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objcontext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
 
@@ -2080,8 +2097,11 @@ Namespace Repositories
 
                     'save changes
                     ConnectionFactory.GetWriteLock(strConnectionURL) '---> WAIT UNTIL FILE IS AVAILABLE
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
 
@@ -2135,8 +2155,11 @@ Namespace Repositories
 
                     'save changes
                     ConnectionFactory.GetWriteLock(strConnectionURL) '---> WAIT UNTIL FILE IS AVAILABLE
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
 
@@ -2246,8 +2269,11 @@ Namespace Repositories
 
                     'save changes
                     ConnectionFactory.GetWriteLock(strConnectionURL) '---> WAIT UNTIL FILE IS AVAILABLE
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
 
@@ -2446,6 +2472,7 @@ Namespace Repositories
 
                     'get this entity
                     Dim objEntity As Entity = objLink.Keyword.Entity
+                    If objEntity Is Nothing Then Continue For
                     If objAllEntities.ContainsKey(objEntity.EntityID) Then
                         'do nothing
                     Else
@@ -2524,6 +2551,7 @@ Namespace Repositories
 
                     'for each of the found entities parented to keywords
                     For Each objFoundEntity As Entity In lstContestedEntities
+                        If objFoundEntity Is Nothing Then Continue For
 
                         'for each of the entities already fetched by entities
                         Dim lockedByEntityQuery = From e In lstEntities Where e.EntityID = objFoundEntity.EntityID
@@ -2569,7 +2597,7 @@ Namespace Repositories
                     With objEntity
                         .LastQUAVOVEXValidatedDate = dteLastValidatedDate
                         'If OfficeMaster GUID is either empty or null then update omv date too
-                        If .OfficeMasterID = Guid.Empty OrElse .OfficeMasterID = Nothing Then
+                        If .OfficeMasterID.GetValueOrDefault = Guid.Empty Then
                             .LastOMValidatedDate = dteLastValidatedDate
                         End If
                     End With
@@ -2678,8 +2706,11 @@ Namespace Repositories
 
                     'save changes
                     ConnectionFactory.GetWriteLock(strConnectionURL) '---> WAIT UNTIL FILE IS AVAILABLE
-                    objContext.SaveChanges()
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
             Catch ex As Exception
