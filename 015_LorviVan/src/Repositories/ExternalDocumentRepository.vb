@@ -26,10 +26,11 @@ Namespace Repositories
 
                     'Write synchronization changes
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-
-                    myContext.SaveChanges()
-
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        myContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 ' Only the message is logged; the full exception stays available as the inner
@@ -59,9 +60,11 @@ Namespace Repositories
                     ' One SaveChanges for the whole array, so the documents are written together
                     ' after the lock is taken once. An empty array still takes and releases the
                     ' lock.
-                    myContext.SaveChanges()
-
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        myContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -86,10 +89,11 @@ Namespace Repositories
 
                     'Write synchronization changes
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-
-                    myContext.SaveChanges()
-
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        myContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -114,10 +118,11 @@ Namespace Repositories
 
                     'Write synchronization changes
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
-
-                    myContext.SaveChanges()
-
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        myContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
