@@ -110,9 +110,11 @@ Namespace Repositories
                     ' while the database is written.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
 
-                    objContext.SaveChanges()
-
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
 
@@ -210,9 +212,11 @@ Namespace Repositories
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
 
-                    objContext.SaveChanges()
-
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
                 End Using
             Catch ex As Exception
 
@@ -320,9 +324,11 @@ Namespace Repositories
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
 
-                    objContext.SaveChanges()
-
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
 
@@ -486,9 +492,11 @@ Namespace Repositories
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
 
-                    objContext.SaveChanges()
-
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
 
@@ -569,9 +577,11 @@ Namespace Repositories
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
 
-                    objContext.SaveChanges()
-
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
 
@@ -1190,7 +1200,7 @@ Namespace Repositories
                             If String.IsNullOrEmpty(objKeywordFromDatabaseInContext.CheckedOutUserId) Then
                                 objKeywordFromDatabaseInContext.CheckedOutUserId = strLoggedInUserID
                                 objKeywordFromDatabaseInContext.CheckedOutTime = dteCurrentDate
-                                objKeywordFromDatabaseInContext.CheckedOutMachine = Environment.MachineName()
+                                objKeywordFromDatabaseInContext.CheckedOutMachine = strCurrentMachineName
                                 objKeywordFromDatabaseInContext.CheckedOutLockCount = 1
                             ElseIf objKeywordFromDatabaseInContext.CheckedOutUserId = strLoggedInUserID And objKeywordFromDatabaseInContext.CheckedOutMachine = strCurrentMachineName Then
                                 objKeywordFromDatabaseInContext.CheckedOutTime = dteCurrentDate
@@ -1207,9 +1217,11 @@ Namespace Repositories
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
 
-                    objContext.SaveChanges()
-
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
 
@@ -1281,9 +1293,11 @@ Namespace Repositories
 
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
 
-                    objContext.SaveChanges()
-
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                 End Using
 
@@ -1410,6 +1424,8 @@ Namespace Repositories
                                     bCanDemote = False
                                 End If
                                 Exit Sub
+                            Else
+                                bCanDemote = False
                             End If
                         Else
 
@@ -1725,9 +1741,11 @@ Namespace Repositories
                     ' levels below are then read from the in-memory objects.
                     ConnectionFactory.GetWriteLock(strConnectionUrl)
 
-                    objContext.SaveChanges()
-
-                    ConnectionFactory.CloseLockFile()
+                    Try
+                        objContext.SaveChanges()
+                    Finally
+                        ConnectionFactory.CloseLockFile()
+                    End Try
 
                     ' The rule here is that when a keyword is promoted or demoted, indent all the child properties 
                     ' contained below the selected keyword.  Other processing to extend to bullets that originally
