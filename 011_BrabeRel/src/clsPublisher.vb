@@ -289,11 +289,11 @@ Public Class clsPublisher
                 Select Case enumExportType
                     Case ExportType.PDF
                         objExport = New PdfExport
-                        objExport.ShowBookmarks = True
+                        objExport.ExportBookmarks = True
                         objExport.ConvertMetaToPng = True
                     Case ExportType.PDFPasswordProtected
                         objExport = New PdfExport
-                        objExport.ShowBookmarks = True
+                        objExport.ExportBookmarks = True
                         objExport.ConvertMetaToPng = True
                         ' Encryption is applied only when a password was entered; with an
                         ' empty password the file is a plain bookmarked PDF.
@@ -730,6 +730,11 @@ Public Class clsPublisher
                 GetProductName(), _
                 MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
+            If Not objDatabase Is Nothing Then
+                objDatabase.Close()
+                objDatabase = Nothing
+            End If
+
             'Clean up the progress bar
             If Not frmProgress Is Nothing Then
                 frmProgress.Close()
@@ -1014,8 +1019,7 @@ Public Class clsPublisher
 
     ''' <summary>
     ''' This prints through the shell "Print" verb of the file's association, then blocks until
-    ''' that process exits so the caller can delete the file afterwards. Every failure is
-    ''' swallowed, so a schedule that cannot be printed gives no message.
+    ''' that process exits so the caller can delete the file afterwards. A failure is reported.
     ''' </summary>
     Private Sub PrintTempExcelFile(ByVal strTempFileName As String)
         Try
@@ -1032,12 +1036,14 @@ Public Class clsPublisher
             End With
 
             ' start process
-            objProcess.Start()
             ' If the shell hands the file to a process that is already running, Start returns
-            ' False and WaitForExit throws; the empty Catch absorbs this.
-            objProcess.WaitForExit()
+            ' False and there is no process to wait for.
+            If objProcess.Start() Then
+                objProcess.WaitForExit()
+            End If
 
         Catch exError As Exception
+            MsgBox("There was a problem printing the schedule." & vbNewLine & vbNewLine & exError.Message, MsgBoxStyle.Exclamation, modPublicValues.GetProductName())
         End Try
     End Sub
 

@@ -464,19 +464,21 @@ Public Class arSchedule
 
         Me.srTitlePage.Report = tmpTitle
 
-
-        ' This covers the page after the title: the TOC rule applies if a TOC follows, otherwise
-        ' headers and footers show.
-        If Me.ghTOC.Visible Then
-            If Not Me.m_printStyleSheet.DisplayTOCHeadersFooters Then
-                m_boolHideHFonThisPage = True
+    End Sub
+    Private Sub PageFooter_AfterPrint(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageFooter.AfterPrint
+        ' Once the last title page's footer has printed, this covers the page after the title:
+        ' the TOC rule applies if a TOC follows, otherwise headers and footers show.
+        If Me.ghTitle.Visible AndAlso m_intPageNumber = m_intTocStart Then
+            If Me.ghTOC.Visible Then
+                If Not Me.m_printStyleSheet.DisplayTOCHeadersFooters Then
+                    m_boolHideHFonThisPage = True
+                Else
+                    m_boolHideHFonThisPage = False
+                End If
             Else
                 m_boolHideHFonThisPage = False
             End If
-        Else
-            m_boolHideHFonThisPage = False
         End If
-
     End Sub
     Private Sub SetHeadersFooters()
         m_strRTFHeaderLeft = CheckHeaderFooter(Me.m_printStyleSheet.HeaderLeft)
@@ -887,7 +889,7 @@ Public Class arSchedule
         With pageToDrawOn
             .ForeColor = Color.Black
             .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
             Dim sngLeft As Single
             Dim sngTop As Single
             Dim sngWidth As Single
@@ -919,7 +921,7 @@ Public Class arSchedule
             .DrawLine(.Margins.Left, sngTop, .Width - m_singPseudoRightMargin, sngTop)
             'Add the next line if necessary
 
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             'Total brought forward from previous page........................  total sum upto that page   each page takes
 
             If boolIsLastPage Then
@@ -928,7 +930,7 @@ Public Class arSchedule
                 .DrawText("Total carried to next page  " & m_printStyleSheet.CurrencySymbol, 0, sngTop - 0.18, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 0.25)
             End If
 
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
 
             'Add as many lines as we need to refelc the subsections
             sngTop -= 0.25
@@ -976,7 +978,7 @@ Public Class arSchedule
             End If
             sngTop -= 0.25
             .DrawLine(.Margins.Left, sngTop, .Width - m_singPseudoRightMargin, sngTop)
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             .DrawText("Tender Summary (page " & intCurrentPage & " of " & intTotalPages & ") ", 0, sngTop - 0.18, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 0.25)
             'Add the Column Header at the very end
             sngLeft = .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39) + 0.05
@@ -994,7 +996,7 @@ Public Class arSchedule
             Dim strLegend As String = ""
 
             ' The font is 8 point bold here, so the legend is 10 point.
-            .Font = New Font(m_cashColmStyle.FontFamily, .Font.Size + 2, FontStyle.Bold)
+            .Font = CashColumnFont(.Font.Size + 2, FontStyle.Bold)
             strLegend = m_printStyleSheet.GetSelectedStyle("Title").GetExtraOption("TitleText")
             .DrawText(strLegend, .Margins.Left, .Margins.Top + Me.PageHeader.Height + 0.15, .Width - (.Margins.Left + m_singPseudoRightMargin), 1)
 
@@ -1015,7 +1017,7 @@ Public Class arSchedule
             Dim sngWidth As Single
             Dim sngHeight As Single
             sngLeft = .Width - (m_singPseudoRightMargin + 2.34)
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
             sngTop = .Height - (.Margins.Bottom + Me.PageFooter.Height)
             Dim sngBottomLine As Single
             .DrawLine(sngLeft, sngTop, .Width - m_singPseudoRightMargin, sngTop)
@@ -1033,11 +1035,11 @@ Public Class arSchedule
             'Add the next line if necessary
 
 
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             'Total brought forward from previous page........................  total sum upto that page   each page takes
             .DrawText("Total  " & m_printStyleSheet.CurrencySymbol, 0, sngTop - 0.18, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 0.25)
 
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
 
             'Add as many lines as we need to refelc the subsections
             sngTop -= 0.25
@@ -1071,12 +1073,12 @@ Public Class arSchedule
 
             sngTop -= 0.25
             .DrawLine(.Margins.Left, sngTop, .Width - m_singPseudoRightMargin, sngTop)
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             .DrawText("Preliminaries", 0, sngTop - 0.18, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 0.25)
 
             sngTop -= 0.25
             .DrawLine(.Margins.Left, sngTop, .Width - m_singPseudoRightMargin, sngTop)
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             .DrawText("Tender Summary", 0, sngTop - 0.18, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 0.25)
             'Add the Column Header
 
@@ -1094,7 +1096,7 @@ Public Class arSchedule
             .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
             Dim strLegend As String = ""
 
-            .Font = New Font(m_cashColmStyle.FontFamily, .Font.Size + 2, FontStyle.Bold)
+            .Font = CashColumnFont(.Font.Size + 2, FontStyle.Bold)
             strLegend = m_printStyleSheet.GetSelectedStyle("Title").GetExtraOption("TitleText")
             .DrawText(strLegend, .Margins.Left, .Margins.Top + Me.PageHeader.Height + 0.15, .Width - (.Margins.Left + m_singPseudoRightMargin), 1)
 
@@ -1200,7 +1202,7 @@ Public Class arSchedule
 
         With pageToDrawOn
             .ForeColor = Color.Black
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+            .Font = CashColumnFont(8, FontStyle.Bold)
             .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
             dblBottomPageStart = .Height - (.Margins.Bottom + Me.PageFooter.Height)
             ' Both lines sit just below the footer-top rule, at 0.05 and 0.25, left of the
@@ -1208,7 +1210,7 @@ Public Class arSchedule
             .DrawText(strTotalText, _
               0, dblBottomPageStart + 0.05, _
               .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
-            .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+            .Font = CashColumnFont(8, FontStyle.Regular)
 
             .DrawText(strCarryForwardText, _
               0, dblBottomPageStart + 0.25, _
@@ -1236,8 +1238,8 @@ Public Class arSchedule
         intCountOfSectionPages = 1
         If Not intStartPage = intEndPage Then 'src same page
             'src label on the one page
-            intCountOfSectionPages = (intEndPage - intStartPage) \ 33
-            If (intEndPage - intStartPage) Mod 33 > 0 Then
+            intCountOfSectionPages = (intEndPage - intStartPage + 1) \ 33
+            If (intEndPage - intStartPage + 1) Mod 33 > 0 Then
                 intCountOfSectionPages += 1
             End If
 
@@ -1248,15 +1250,15 @@ Public Class arSchedule
 
 
                 If i > 0 Then
-                    intStartPage = intEndPage
-                    If (objSectTmp.LastPage - intEndPage) > 33 Then
-                        intEndPage = (intStartPage + 33)
+                    intStartPage = intEndPage + 1
+                    If (objSectTmp.LastPage - intStartPage) >= 33 Then
+                        intEndPage = (intStartPage + 32)
                     Else
                         intEndPage = objSectTmp.LastPage
                     End If
                 Else
-                    If (objSectTmp.LastPage - intStartPage) > 33 Then
-                        intEndPage = (intStartPage + 33)
+                    If (objSectTmp.LastPage - intStartPage) >= 33 Then
+                        intEndPage = (intStartPage + 32)
                     Else
                         intEndPage = objSectTmp.LastPage
                     End If
@@ -1295,7 +1297,7 @@ Public Class arSchedule
                     DrawCashColumnTotalText(pgTMp, objSectTmp, True, False, False)
                 End If
 
-                .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Regular)
+                .Font = CashColumnFont(8, FontStyle.Regular)
 
 
                 ' Rows are drawn from the bottom up, highest page first, so they read ascending
@@ -1339,7 +1341,7 @@ Public Class arSchedule
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Center
                 .DrawText(m_printStyleSheet.GetCashColumnTitle(m_printStyleSheet.CashColumnTotal - 1), sngLeft, sngTop, sngWidth, sngHeight)
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
-                .Font = New Font(m_cashColmStyle.FontFamily, 8, FontStyle.Bold)
+                .Font = CashColumnFont(8, FontStyle.Bold)
                 .DrawText(strCollectionText, _
                   0, dblBottomPageStart + 0.05, _
                   .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
@@ -1533,5 +1535,10 @@ Public Class arSchedule
         End If
 
     End Sub
+
+    Private Function CashColumnFont(ByVal sngSize As Single, ByVal fsStyle As FontStyle) As Font
+        If m_cashColmStyle Is Nothing Then Return New Font(SystemFonts.DefaultFont.FontFamily, sngSize, fsStyle)
+        Return New Font(m_cashColmStyle.FontFamily, sngSize, fsStyle)
+    End Function
 
 End Class

@@ -178,6 +178,69 @@ Public Class PrintWizardTests
     End Sub
 
     <Fact>
+    Public Sub IncompleteInserts_WarnOfTheDefaultValueText()
+        Dim doc As clsScheduleDocument = MakeSchedule()
+        doc.GetHeadings()(1).GetConstructions(True)(0).WorkItems(0).Props(0).Value = "???"
+        Dim strWarning As String = ""
+        Using pm As New PublishManager(doc, Nothing)
+            InWizard(pm, PrintDocumentType.ScheduleOfWork, Sub(w) w.btnPrintPreview.PerformClick(),
+                Sub(f)
+                    If MessageText(f) <> "" Then strWarning = MessageText(f)
+                    ClickButton(f, "No", "OK")
+                End Sub)
+        End Using
+        Assert.Contains("""???"" is used once", strWarning)
+    End Sub
+
+    ''' <summary>Previews the document in the wizard and returns the report the viewer shows.</summary>
+    Private Shared Function PreviewOf(ByVal doc As iQUAVOVEXDocument, ByVal docType As PrintDocumentType) As DataDynamics.ActiveReports.Document.Document
+        Dim report As DataDynamics.ActiveReports.Document.Document = Nothing
+        Using pm As New PublishManager(doc, Nothing)
+            InWizard(pm, docType, Sub(w) w.btnPrintPreview.PerformClick(),
+                Sub(f)
+                    If TypeOf f Is frmPreview Then
+                        report = DirectCast(f, frmPreview).Viewer1.Document
+                        f.Close()
+                    End If
+                End Sub)
+        End Using
+        Return report
+    End Function
+
+    <Fact>
+    Public Sub Preview_OfASheetWithoutACashColumnStyle_StillDrawsTheSummary()
+        For Each doc As iQUAVOVEXDocument In New iQUAVOVEXDocument() {MakePrelims(), MakeSchedule()}
+            Dim strName As String = If(TypeOf doc Is clsPrelimDocument, "Prelims", "ScheduleOfWork")
+            Dim xmlSheet As Xml.XmlDocument = doc.GetNamedPrintStyleSheet(strName).GetStyleSheetForSaving()
+            Dim xnCash As Xml.XmlNode = xmlSheet.SelectSingleNode("//StyleElement[@id='Cash Column']")
+            xnCash.ParentNode.RemoveChild(xnCash)
+            Dim sheet As New clsPrintStyleSheet(xmlSheet, strName)
+            sheet.CashColumnTotal = 1
+            sheet.StartSectionOnNewPage = True
+            doc.ReplaceNamedPrintStyleSheet(strName, sheet)
+            Dim report = PreviewOf(doc, If(TypeOf doc Is clsPrelimDocument, PrintDocumentType.Prelims, PrintDocumentType.ScheduleOfWork))
+            Assert.Contains("For and on behalf of", report.Text)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Preview_OfATitlePageWithoutHeadersAndFooters_HidesOnlyItsFooter()
+        For Each doc As iQUAVOVEXDocument In New iQUAVOVEXDocument() {MakeSchedule(), MakePrelims()}
+            Dim bPrelims As Boolean = TypeOf doc Is clsPrelimDocument
+            With doc.GetNamedPrintStyleSheet(If(bPrelims, "Prelims", "ScheduleOfWork"))
+                .DisplayTitlePage = 1
+                .DisplayTitlePageHeadersFooters = False
+                .DisplayTOC = True
+                .DisplayTOCHeadersFooters = True
+                .FooterCentre = "{\rtf1\ansi Footer text\par}"
+            End With
+            Dim report = PreviewOf(doc, If(bPrelims, PrintDocumentType.Prelims, PrintDocumentType.ScheduleOfWork))
+            Assert.DoesNotContain("Footer text", report.Pages(0).Text)
+            Assert.Contains("Footer text", report.Pages(1).Text)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub Apply_PutsTheEditedStyleSheetIntoTheDocument()
         Dim doc As clsScheduleDocument = MakeSchedule()
         Dim intOffset As Integer

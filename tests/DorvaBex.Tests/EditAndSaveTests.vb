@@ -46,6 +46,26 @@ Public Class EditAndSaveTests
     End Sub
 
     <Fact>
+    Public Sub CreateSystem_SaveAll_InsertsRow()
+        Using job As New TestJob()
+            Dim workSectionID As Guid = Guid.NewGuid()
+            job.Scalar("INSERT INTO ClassificationItem (ClassificationItemID, ParentID, Notation, Title, Type, ClassificationID, Excluded) SELECT @id, @p, '24_67_12', 'Blockwork walls', 3, ClassificationID, 0 FROM Classification",
+                       "@id", workSectionID, "@p", TestJob.SubGroupID)
+            Dim spec As Specification = job.Open()
+            Dim objSystem As SystemEntity = SystemEntity.CreateNewEntity(spec)
+            objSystem.Title = "Blockwork wall system"
+            objSystem.PrimaryClassificationItemID = workSectionID
+            objSystem.Add()
+
+            spec.SaveListManager.SaveAll(New CacheListener())
+
+            Assert.Equal("Blockwork wall system", job.Scalar("SELECT Title FROM Entity WHERE EntityID = @id", "@id", objSystem.EntityID))
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RemoveSystem_SaveStructure_ExcludesSystemItsKeywordAndLink_SoReopenedJobLeavesItOut()
         Using job As New TestJob()
             Dim spec As Specification = job.Open()
@@ -173,6 +193,28 @@ Public Class BackgroundSaveTests
 
             Assert.Equal(SaveListManager.TransactionState.Success, result)
             Assert.Equal("Engineering brickwork", job.Scalar("SELECT Title FROM Entity WHERE EntityID = @id", "@id", TestJob.ClauseID))
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveAll_CancelledByTheUser_KeepsTheChangeQueued_SoALaterSaveWritesIt()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            spec.CacheAccessor.LoadEntityIntoCache(spec.GetEntityByID(TestJob.ClauseID))
+            Dim mortar As Keyword = spec.GetKeywordByID(TestJob.ClauseKeywordID)
+            mortar.KeywordValue = "<Txt>Designation M4</Txt>"
+            mortar.Update()
+
+            Dim listener As New CacheListener()
+            listener.Worker.CancelAsync()
+            spec.SaveListManager.SaveAll(listener)
+
+            Assert.Equal("", job.Scalar("SELECT KeywordValue FROM Keyword WHERE KeywordID = @id", "@id", TestJob.ClauseKeywordID))
+            Assert.True(spec.SaveListManager.HasSaveItems())
+            spec.SaveListManager.SaveAll(New CacheListener())
+            Assert.Equal("<Txt>Designation M4</Txt>", job.Scalar("SELECT KeywordValue FROM Keyword WHERE KeywordID = @id", "@id", TestJob.ClauseKeywordID))
+            job.AssertNoProblems()
             spec.Close()
         End Using
     End Sub

@@ -44,6 +44,36 @@ Public Class KeywordAndClassificationTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub LastSubKeyword_CanBePromoted()
+        Using job As New TestJob()
+            Dim childID As Guid = Guid.NewGuid()
+            job.Scalar("INSERT INTO Keyword (KeywordID, ParentEntityID, ParentKeywordID, KeywordName, KeywordValue, KeywordType, GuidanceID, SortOrder, Excluded) VALUES (@id, @e, @p, 'Colour', '<Txt>Red</Txt>', 2, 'K_Colour', 2, 0)",
+                       "@id", childID, "@e", TestJob.ClauseID, "@p", TestJob.ClauseKeywordID)
+            Dim spec As Specification = job.Open()
+            spec.CacheAccessor.LoadEntityIntoCache(spec.GetEntityByID(TestJob.ClauseID))
+
+            Dim bCanMoveUp, bCanMoveDown, bCanPromote, bCanDemote As Boolean
+            spec.GetKeywordByID(childID).CanMoveKeyword(bCanMoveUp, bCanMoveDown, bCanPromote, bCanDemote)
+
+            Assert.True(bCanPromote)
+            job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClassificationItemInfoText_NamesTheUserWhoLastModifiedItsClause()
+        Using job As New TestJob()
+            job.Scalar("UPDATE Entity SET CreatedUserID = 'author', LastModifiedUserID = 'editor', LastModifiedDate = @d WHERE EntityID = @id", "@d", New Date(2021, 3, 1), "@id", TestJob.ClauseID)
+            Dim spec As Specification = job.Open()
+            Dim clauseItem As ClassificationItem = spec.CacheAccessor.Read(Of ClassificationItem)().Single(Function(c) c.ClassificationItemID = TestJob.ClauseItemID)
+
+            Assert.EndsWith(Environment.NewLine & "editor", clauseItem.UpdateInfoText)
+            spec.Close()
+        End Using
+    End Sub
+
 End Class
 
 Public Class RetypeTests
@@ -65,6 +95,21 @@ Public Class RetypeTests
             Assert.Equal(0, job.Scalar("SELECT Status01 FROM Keyword WHERE KeywordID = @id", "@id", typeKeywordID))
             Assert.Equal(True, job.Scalar("SELECT IsIdentifier FROM Keyword WHERE KeywordID = @id", "@id", typeKeywordID))
             job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TypeKeywordOfAClause_ShowsOnlyThatClausesSuffix()
+        Using job As New TestJob()
+            job.Scalar("INSERT INTO Keyword (KeywordID, ParentEntityID, KeywordName, KeywordValue, KeywordType, GuidanceID, SortOrder, Excluded, Status01, IsIdentifier) VALUES (@id, @e, 'Type', '<Txt>A</Txt>', 2, 'U_Tpe', 2, 0, 0, 0)",
+                       "@id", Guid.NewGuid(), "@e", TestJob.ClauseID)
+            Dim spec As Specification = job.Open()
+            Dim clause As Entity = spec.GetEntityByID(TestJob.ClauseID)
+            spec.CacheAccessor.LoadEntityIntoCache(clause)
+
+            Assert.True(clause.ShowSuffix)
+            Assert.False(spec.GetEntityByID(TestJob.SystemID).ShowSuffix)
             spec.Close()
         End Using
     End Sub

@@ -103,6 +103,12 @@ Public Class MelreRixTests
     End Sub
 
     <Fact>
+    Public Sub TextValidation_ChecksEveryLine()
+        Assert.True(TextIsValid("Walls" & vbCrLf & "Cost £5"))
+        Assert.False(TextIsValid("Walls" & vbCrLf & "Cost ≈ £5"))
+    End Sub
+
+    <Fact>
     Public Sub TextAndTitleValidation()
         Assert.True(TextIsValid("Clause 10: Walls (external) £5"))
         Assert.False(TextIsValid("Line one" & vbLf & "line two"))
@@ -185,6 +191,19 @@ Public Class MelreRixTests
         Assert.Contains("Tests.Run()" & vbTab, strLog)
         Assert.Contains(vbTab & "Warning" & vbTab & "disk nearly full", strLog)
         Assert.DoesNotContain("after unregister", strLog)
+    End Sub
+
+    <Fact>
+    Public Sub TraceLog_RegistersAgainAfterUnregistering()
+        LibraryLocation = m_strTemp & Path.DirectorySeparatorChar
+        modTraceLog.RegisterTraceListener()
+        modTraceLog.UnregisterTraceListener()
+        modTraceLog.RegisterTraceListener()
+        modTraceLog.WriteTraceMessage(modTraceLog.TraceLevel.Warning, "second session", "Tests.Run")
+        modTraceLog.UnregisterTraceListener()
+
+        Dim strLogs As String = String.Concat(Directory.GetFiles(Path.Combine(m_strTemp, "Log"), "TraceLog_*.log").Select(AddressOf File.ReadAllText))
+        Assert.Contains("second session", strLogs)
     End Sub
 
     <Fact>

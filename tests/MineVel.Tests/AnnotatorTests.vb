@@ -52,9 +52,14 @@ Public Class AnnotatorTests
 
     <Fact>
     Public Sub OpensAScheduleAsItsHeadingsAndConstructions()
-        Using h As New Host
-            h.Control.OpenFile(MakeSchedule())
-            Assert.Equal({"10 Groundworks", "10 Groundworks\1 Walls", "10 Groundworks\2 Drains"}, h.Paths())
+        ' The extension is matched in any case.
+        Dim strUpper As String = Path.Combine(NewFolder(), "WORKS.SDL")
+        File.Copy(MakeSchedule(), strUpper)
+        Using h As New Host, d As New Dialogs
+            For Each strFile As String In {strUpper, MakeSchedule()}
+                h.Control.OpenFile(strFile)
+                Assert.Equal({"10 Groundworks", "10 Groundworks\1 Walls", "10 Groundworks\2 Drains"}, h.Paths())
+            Next
         End Using
     End Sub
 
@@ -65,6 +70,49 @@ Public Class AnnotatorTests
             Assert.Empty(d.Shown)
             Assert.Contains("24 Structures\67 Walls\09 Masonry walls\Facing brickwork (24-67-09/310)", h.Paths())
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub AJobOfANewerDatabaseAsksForANewerAnnotator()
+        Dim strJob As String = MakeJob()
+        Using conn As New System.Data.SQLite.SQLiteConnection("Data Source=" & strJob)
+            conn.Open()
+            Using cmd As New System.Data.SQLite.SQLiteCommand("UPDATE Document SET DatabaseVersion = '1.10' WHERE ID = 1", conn)
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Dim lstTexts As New List(Of String)
+        Try
+            Using h As New Host, d As New Dialogs
+                d.AnswerNamed("MessageBoxForm", Sub(f)
+                                                    lstTexts.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                                                    f.DialogResult = DialogResult.OK
+                                                End Sub)
+                h.Control.OpenFile(strJob)
+            End Using
+        Finally
+            GlobalOptions.SuppressVersionError = False
+        End Try
+        Assert.Contains(lstTexts, Function(t) t.Contains("Upgrade to the latest version of QUAVOVEX Annotator"))
+    End Sub
+
+    <Fact>
+    Public Sub AJobWithCreateGuidanceGivesItsManufacturerTabBackToTheNextFile()
+        Const TOOLS As String = "SOFTWARE\QUAVABEX Ltd.\QUAVOVEX Tools"
+        Using reg = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(TOOLS & "\QUAVOVEX Annotator")
+            reg.SetValue("QUAVOVEXCreateGuidanceURL", "http://guidance.example/")
+        End Using
+        Try
+            Using h As New Host, d As New Dialogs
+                h.Control.OpenFile(MakeJob())
+                Assert.DoesNotContain(h.Control.tpManuf, h.Control.tcMain.TabPages.Cast(Of TabPage)())
+                h.Control.OpenFile(Write("Office.spec", SPEC))
+                h.Control.tsbManuf.PerformClick()
+                Assert.Same(h.Control.tpManuf, h.Control.tcMain.SelectedTab)
+            End Using
+        Finally
+            Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(TOOLS, False)
+        End Try
     End Sub
 
     <Fact>

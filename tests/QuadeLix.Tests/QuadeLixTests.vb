@@ -18,6 +18,10 @@ Public Class UpdateCheckTests
             Assert.Equal("42", objUpdates.Data_DataNumber)
             Assert.Equal(clsQUAVOVEXOnlineUpdates.enUpdate.Available, CType(objUpdates.SoftwareUpdateAvailable, clsQUAVOVEXOnlineUpdates.enUpdate))
         End Using
+        ' A product the server lists without a required version is still compared by its version.
+        Using New UpdateServerFixture("<Versions><Product><ID>CostTracking</ID><Version>99.0.0.0</Version><URLDownload/><URLInfo/></Product></Versions>")
+            Assert.Equal(1, New clsQUAVOVEXOnlineUpdates(False, "CostTracking").SoftwareUpdateAvailable)
+        End Using
     End Sub
 
     <Fact>
@@ -94,7 +98,8 @@ Public Class CrashReportTests
     Public Sub ViewTheReport_WritesItAsTextWithTheExceptionsAndProduct()
         Using frm As frmCrashReport = NewReport()
             Dim datStart As Date = Now.AddSeconds(-1)
-            CallPrivate(frm, "llViewData_LinkClicked", Nothing, Nothing)
+            ' Where no program opens .txt files (as under Mono here), the viewer's failure shows a box.
+            CloseMessageBoxes(Sub() CallPrivate(frm, "llViewData_LinkClicked", Nothing, Nothing))
             Dim strFile As String = Directory.GetFiles(Path.GetTempPath(), "Annotator_*_error_report_*.txt").
                 Where(Function(f) File.GetLastWriteTime(f) >= datStart).Single()
             Dim strText As String = File.ReadAllText(strFile).Replace(vbCrLf, vbLf)
@@ -169,6 +174,9 @@ Public Class ProxyTests
                 Ctl(Of TextBox)(uc, "txtPassword2").Text = "password2"
                 Assert.False(uc.SaveProxySettings())
                 Ctl(Of TextBox)(uc, "txtPassword2").Text = "password1"
+                Ctl(Of TextBox)(uc, "txtPort").Text = "80a"
+                Assert.False(uc.SaveProxySettings())
+                Ctl(Of TextBox)(uc, "txtPort").Text = "8080"
                 Assert.True(uc.SaveProxySettings())
             End Using
             Assert.NotEqual("password1", Registry.CurrentUser.OpenSubKey(clsRegistry.REGLOC_SETTINGS).GetValue(clsRegistry.REGNAME_PROXY_PASS))

@@ -193,6 +193,10 @@ Public Class PrintAndMailTests
             For Each strPair As String() In {({"Amount certified to date", "dtPPactd1"}), ({"Total for progress period", "dtPPtpp1"}), ({"Total", "dtPPft1"})}
                 Assert.Equal(lstItems.Single(Function(i) i.Name = strPair(1)).Bounds.Top, lstItems.Single(Function(i) i.Text = strPair(0)).Bounds.Top)
             Next
+            ' The instruction items and additional payments each head their period column.
+            For Each strSection As String In {"Instruction items (1)", "Addional payments (1)"}
+                Assert.Contains(lstItems, Function(i) i.Text = "Month 1" AndAlso i.Bounds.Top = lstItems.Single(Function(h) h.Text = strSection).Bounds.Top)
+            Next
             Assert.Contains(Application.OpenForms.Cast(Of Form)(), Function(f) TypeOf f Is frmPrintPreview)
             For Each frm As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot p.Host).ToList()
                 frm.Close()
@@ -309,6 +313,45 @@ Public Class EditTests
 
             AfterRedraw(Sub() p.Manager.OFS_DeleteContractItem("03"))
             Assert.Null(p.Sheet.Constructions("03"))
+        End Using
+    End Sub
+
+    ' Removing an item and renaming the sheet or a contract item are changes: closing asks to save them.
+    <Fact>
+    Public Sub RemoveAndRenames_AskToBeSavedOnClose()
+        Dim lstEdits As New List(Of Action(Of Program, Dialogs)) From {
+            Sub(p, d) p.Manager.RemoveItem(SchedulerPriceableItemType.Construction, "2"),
+            Sub(p, d)
+                d.Fill(Of frmNewTitle)(Sub(f) f.txtNewTitle.Text = "Block B")
+                AfterRedraw(Sub() p.Manager.OFS_RenameTitle())
+            End Sub,
+            Sub(p, d)
+                d.Fill(Of frmNewContractItem)(Sub(f) f.Title = "Roof tiles")
+                AfterRedraw(Sub() p.Manager.OFS_RenameConstructionItem("2"))
+            End Sub}
+        For Each edit As Action(Of Program, Dialogs) In lstEdits
+            Using p As New Program, d As New Dialogs
+                p.Open(SampleSheet())
+                edit(p, d)
+                d.MessageAnswer = DialogResult.No
+                Assert.True(p.Main.CloseSpreadSheet())
+                Assert.Contains(d.Shown, Function(s) s.Contains("Do you want to save the changes?"))
+            End Using
+        Next
+    End Sub
+
+    ' A negative cost written in brackets passes the payment's number check and is taken.
+    <Fact>
+    Public Sub AdditionalPayment_WithACostInBrackets_IsAdded()
+        Using p As New Program, d As New Dialogs
+            p.Open(SampleSheet(1))
+            d.Fill(Of frmNewAdditionalPayment)(Sub(f)
+                                                   f.txtTitle.Text = "Omission"
+                                                   f.txtCost.Text = "(250)"
+                                                   f.btnOK.PerformClick()
+                                               End Sub)
+            p.Manager.OFS_AddAdditionalPayment()
+            Assert.Equal(-250.0, p.Sheet.AdditionalPayments("pay00001").AgreedCost)
         End Using
     End Sub
 
