@@ -69,12 +69,7 @@ Namespace Repositories
 
                     ' The write lock is taken only right before SaveChanges. All the queries above
                     ' run without holding it.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -137,12 +132,7 @@ Namespace Repositories
 
                     ' All items in the array are saved in one SaveChanges call, so either all of
                     ' them are written or none are.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -198,12 +188,7 @@ Namespace Repositories
                         objClassificationItemDB.ParentClassificationItem = Nothing
                     End If
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -587,12 +572,7 @@ Namespace Repositories
                         objClassificationItem.LinkEntityToClassificationItem.Remove(objEntity)
                     End If
 
-                    ConnectionFactory.GetWriteLock(strConnectionURL)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionURL, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -640,12 +620,7 @@ Namespace Repositories
 
                     Next
 
-                    ConnectionFactory.GetWriteLock(strConnectionURL)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionURL, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -692,12 +667,7 @@ Namespace Repositories
                         Next
                     Next
 
-                    ConnectionFactory.GetWriteLock(strConnectionURL)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionURL, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -875,12 +845,7 @@ Namespace Repositories
                         objClassificationItemDAL.CheckedOutMachine = objClassificationItem.CheckedOutMachine
                     End If
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                     Return objClassificationItemDAL
 
@@ -930,12 +895,7 @@ Namespace Repositories
                         objClassificationItemDAL.CheckedOutMachine = objClassificationItem.CheckedOutMachine
                     End If
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                     Return objClassificationItemDAL
                 End Using
@@ -971,12 +931,7 @@ Namespace Repositories
                         End If
                     Next
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)

@@ -24,12 +24,7 @@ Namespace Repositories
 					End If
 					context.AddToClassifications(objClassification)
 					' The lock is taken only around SaveChanges, after the entity is staged.
-					GetWriteLock(strConnectionUrl)
-					Try
-						context.SaveChanges()
-					Finally
-						CloseLockFile()
-					End Try
+					context.SaveChanges(strConnectionUrl, True)
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)
@@ -48,12 +43,7 @@ Namespace Repositories
 					Dim objClass = context.Classifications.Where("it.ClassificationID = @id", New System.Data.Objects.ObjectParameter("id", objClassification.ClassificationID)).First
 
 					context.DeleteObject(objClass)
-					GetWriteLock(strConnectionUrl)
-					Try
-						context.SaveChanges()
-					Finally
-						CloseLockFile()
-					End Try
+					context.SaveChanges(strConnectionUrl, True)
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)
@@ -74,12 +64,7 @@ Namespace Repositories
 					Dim objClass = context.Classifications.Where("it.ClassificationID = @id", New System.Data.Objects.ObjectParameter("id", objClassification.ClassificationID)).First
 
 					context.ApplyCurrentValues("Classifications", objClassification)
-					GetWriteLock(strConnectionUrl)
-					Try
-						context.SaveChanges()
-					Finally
-						CloseLockFile()
-					End Try
+					context.SaveChanges(strConnectionUrl, True)
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)
@@ -135,12 +120,7 @@ Namespace Repositories
 							.Source = "Construction Project Information Committee (CPIC)"
 						End With
 						context.Classifications.AddObject(objClassification)
-						GetWriteLock(strConnectionUrl)
-						Try
-							context.SaveChanges()
-						Finally
-							CloseLockFile()
-						End Try
+						context.SaveChanges(strConnectionUrl, True)
 					End If
 
 

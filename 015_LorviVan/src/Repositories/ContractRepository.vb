@@ -18,12 +18,7 @@ Namespace Repositories
 			Try
 				Using context = GetObjectContext(strConnectionUrl)
 					context.AddToContracts(objContract)
-					GetWriteLock(strConnectionUrl)
-					Try
-						context.SaveChanges()
-					Finally
-						CloseLockFile()
-					End Try
+					context.SaveChanges(strConnectionUrl, True)
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)
@@ -41,12 +36,7 @@ Namespace Repositories
 					For Each objContract As Domain.Contract In objContracts
 						context.AddToContracts(objContract)
 					Next
-					GetWriteLock(strConnectionUrl)
-					Try
-						context.SaveChanges()
-					Finally
-						CloseLockFile()
-					End Try
+					context.SaveChanges(strConnectionUrl, True)
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)
@@ -71,12 +61,7 @@ Namespace Repositories
 					objReport.LinkEntityToContracts.Clear()
 
 					context.DeleteObject(objReport)
-					GetWriteLock(strConnectionUrl)
-					Try
-						context.SaveChanges()
-					Finally
-						CloseLockFile()
-					End Try
+					context.SaveChanges(strConnectionUrl, True)
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)
@@ -96,12 +81,7 @@ Namespace Repositories
 					' entity with the same key.
 					Dim objReport = context.Contracts.Where("it.ContractID = @id", New System.Data.Objects.ObjectParameter("id", objContract.ContractID)).First
 					context.ApplyCurrentValues("Contracts", objContract)
-					GetWriteLock(strConnectionUrl)
-					Try
-						context.SaveChanges()
-					Finally
-						CloseLockFile()
-					End Try
+					context.SaveChanges(strConnectionUrl, True)
 				End Using
 			Catch ex As Exception
 				Logging.WriteLogEntry(Logging.enumItemSeverity.Critical, "Error receiving notification " & ex.Message)

@@ -19,12 +19,7 @@ Namespace Repositories
                     objSpecEntities.AddToDocuments(objDocument)
                     ' The write lock is taken only after the change is staged, so it is held just
                     ' for SaveChanges and is released straight after it.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objSpecEntities.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objSpecEntities.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As System.Exception
                 WriteLogEntry(enumItemSeverity.eError, "Error receiving notification " & ex.Message)
@@ -43,12 +38,7 @@ Namespace Repositories
                     ' If the ID no longer exists, First throws before anything is deleted.
                     objToRemove = objSpecEntities.Documents.Where("it.ID = @id", New ObjectParameter("id", objDocument.ID)).First()
                     objSpecEntities.DeleteObject(objToRemove)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objSpecEntities.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objSpecEntities.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As System.Exception
                 WriteLogEntry(enumItemSeverity.eError, "Error receiving notification " & ex.Message)
@@ -67,12 +57,7 @@ Namespace Repositories
                     ' ApplyCurrentValues needs an entity with the same key already in the context.
                     ' The query above loads it, and if no document matches, First throws.
                     objSpecEntities.ApplyCurrentValues("Documents", objDocument)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objSpecEntities.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objSpecEntities.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As System.Exception
                 WriteLogEntry(enumItemSeverity.eError, "Error receiving notification " & ex.Message)
@@ -240,12 +225,7 @@ Namespace Repositories
                         objSpecDAL.CheckedOutMachine = objResult.CheckedOutMachine
                         objSpecDAL.CheckedOutLockCount = objResult.CheckedOutLockCount
                     End If
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objSpecEntities.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objSpecEntities.SaveChanges(strConnectionUrl, True)
                     Return objSpecDAL
                 End Using
             Catch ex As Exception
@@ -297,12 +277,7 @@ Namespace Repositories
                         objSpecDAL.CheckedOutMachine = objResult.CheckedOutMachine
                         objSpecDAL.CheckedOutLockCount = objResult.CheckedOutLockCount
                     End If
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objSpecEntities.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objSpecEntities.SaveChanges(strConnectionUrl, True)
                     Return objSpecDAL
                 End Using
             Catch ex As Exception
@@ -335,12 +310,7 @@ Namespace Repositories
                         objSpecDAL.CheckedOutMachine = objResult.CheckedOutMachine
                         objSpecDAL.CheckedOutLockCount = objResult.CheckedOutLockCount
                     End If
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objSpecEntities.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objSpecEntities.SaveChanges(strConnectionUrl, True)
                 End Using
                 Return objSpecDAL
             Catch ex As Exception

@@ -21,12 +21,7 @@ Namespace Repositories
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     objContext.AddToDrawingAndDocuments(objDrawingAndDocument)
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + ex.Message)
@@ -64,12 +59,7 @@ Namespace Repositories
                     objContext.DeleteObject(objDocumentToDelete)
                     ' The write lock is taken only around SaveChanges, after all reads and edits
                     ' are done.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + ex.Message)
@@ -94,12 +84,7 @@ Namespace Repositories
                     ' Only scalar values are copied onto the loaded entity. Keyword links on the
                     ' passed object are not applied.
                     objContext.ApplyCurrentValues("DrawingAndDocuments", objDrawingAndDocument)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + ex.Message)
@@ -262,12 +247,7 @@ Namespace Repositories
                         objDocument.Keywords.Remove(objKeyword)
                     End If
 
-                    ConnectionFactory.GetWriteLock(strConnectionURL)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionURL, True)
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + ex.Message)

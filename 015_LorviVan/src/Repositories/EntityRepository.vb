@@ -56,14 +56,9 @@ Namespace Repositories
                     Next
 
                     'save changes
-                    ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
                     ' The write lock is only held around the save. All reads and changes before it
                     ' run without the lock.
-                    Try
-                        objcontext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objcontext.SaveChanges(strConnectionUrl, True) '---> WAIT UNTIL FILE IS AVAILABLE
 
                 End Using
 
@@ -97,12 +92,7 @@ Namespace Repositories
                     Next
 
                     'save changes
-                    ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
-                    Try
-                        objcontext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objcontext.SaveChanges(strConnectionUrl, True) '---> WAIT UNTIL FILE IS AVAILABLE
 
                 End Using
 
@@ -160,14 +150,9 @@ Namespace Repositories
                     End If
 
                     'save changes
-                    ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
                     ' One save covers both the removal and the validate actions, so either both
                     ' are written or neither is.
-                    Try
-                        objcontext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objcontext.SaveChanges(strConnectionUrl, True) '---> WAIT UNTIL FILE IS AVAILABLE
 
                     Return bResponse
 
@@ -481,12 +466,7 @@ Namespace Repositories
                     Next
 
                     'save changes
-                    ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
-                    Try
-                        objcontext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objcontext.SaveChanges(strConnectionUrl, True) '---> WAIT UNTIL FILE IS AVAILABLE
 
                 End Using
 
@@ -562,13 +542,8 @@ Namespace Repositories
                     Next
 
                     'save changes
-                    ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
                     ' All checkouts in the batch are saved together under the write lock.
-                    Try
-                        objcontext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objcontext.SaveChanges(strConnectionUrl, True) '---> WAIT UNTIL FILE IS AVAILABLE
 
                     Return lstEntity
                 End Using
@@ -643,12 +618,7 @@ Namespace Repositories
                     Next
 
                     'save changes
-                    ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
-                    Try
-                        objcontext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objcontext.SaveChanges(strConnectionUrl, True) '---> WAIT UNTIL FILE IS AVAILABLE
 
                     Return lstEntity
                 End Using
@@ -725,12 +695,7 @@ Namespace Repositories
                     Next
 
                     'save changes
-                    ConnectionFactory.GetWriteLock(strConnectionUrl) '---> WAIT UNTIL FILE IS AVAILABLE
-                    Try
-                        objcontext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objcontext.SaveChanges(strConnectionUrl, True) '---> WAIT UNTIL FILE IS AVAILABLE
 
                 End Using
 
@@ -2096,12 +2061,7 @@ Namespace Repositories
                     End If
 
                     'save changes
-                    ConnectionFactory.GetWriteLock(strConnectionURL) '---> WAIT UNTIL FILE IS AVAILABLE
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionURL, True) '---> WAIT UNTIL FILE IS AVAILABLE
 
                 End Using
 
@@ -2154,12 +2114,7 @@ Namespace Repositories
                     Next
 
                     'save changes
-                    ConnectionFactory.GetWriteLock(strConnectionURL) '---> WAIT UNTIL FILE IS AVAILABLE
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionURL, True) '---> WAIT UNTIL FILE IS AVAILABLE
 
                 End Using
 
@@ -2268,12 +2223,7 @@ Namespace Repositories
                     End If
 
                     'save changes
-                    ConnectionFactory.GetWriteLock(strConnectionURL) '---> WAIT UNTIL FILE IS AVAILABLE
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionURL, True) '---> WAIT UNTIL FILE IS AVAILABLE
 
                 End Using
 
@@ -2705,12 +2655,7 @@ Namespace Repositories
                     Next
 
                     'save changes
-                    ConnectionFactory.GetWriteLock(strConnectionURL) '---> WAIT UNTIL FILE IS AVAILABLE
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionURL, True) '---> WAIT UNTIL FILE IS AVAILABLE
 
                 End Using
             Catch ex As Exception

@@ -25,12 +25,7 @@ Namespace Repositories
                     myContext.AddToExternalDocuments(objExternalDocument)
 
                     'Write synchronization changes
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        myContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    myContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 ' Only the message is logged; the full exception stays available as the inner
@@ -55,16 +50,10 @@ Namespace Repositories
                     Next
 
                     'Write synchronization changes
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-
                     ' One SaveChanges for the whole array, so the documents are written together
                     ' after the lock is taken once. An empty array still takes and releases the
                     ' lock.
-                    Try
-                        myContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    myContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -88,12 +77,7 @@ Namespace Repositories
                     myContext.DeleteObject(objReturned)
 
                     'Write synchronization changes
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        myContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    myContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -117,12 +101,7 @@ Namespace Repositories
                     myContext.ApplyCurrentValues(Of ExternalDocument)("ExternalDocuments", objExternalDocument)
 
                     'Write synchronization changes
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        myContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    myContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)

@@ -108,13 +108,7 @@ Namespace Repositories
 
                     ' The write lock is taken just before SaveChanges so that it is held only
                     ' while the database is written.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
 
@@ -210,13 +204,7 @@ Namespace Repositories
 
                     Next
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
 
@@ -322,13 +310,7 @@ Namespace Repositories
                     ' in the same SaveChanges.
                     objContext.DeleteObject(objKeywordToDelete)
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                 End Using
 
@@ -490,13 +472,7 @@ Namespace Repositories
                         ValidateGuidanceRepository.AddValidateGuidance(objContext, objVaidateGuidance, False, True)
                     Next
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                 End Using
 
@@ -575,13 +551,7 @@ Namespace Repositories
 
                     Next
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                 End Using
 
@@ -1215,13 +1185,7 @@ Namespace Repositories
 
                     Next
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                 End Using
 
@@ -1291,13 +1255,7 @@ Namespace Repositories
 
                     Next
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                 End Using
 
@@ -1739,13 +1697,7 @@ Namespace Repositories
 
                     ' Guidances and hierarchy changes are saved in one SaveChanges. The bullet
                     ' levels below are then read from the in-memory objects.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                     ' The rule here is that when a keyword is promoted or demoted, indent all the child properties 
                     ' contained below the selected keyword.  Other processing to extend to bullets that originally

@@ -13,12 +13,7 @@ Namespace Repositories
                     context.AddToLabels(objLabel)
                     ' The write lock is taken only after the change is staged, so it is held just
                     ' around SaveChanges.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -36,12 +31,7 @@ Namespace Repositories
                 Using context = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     Dim objCurrentLabel = context.Labels.Where("it.LabelID = @id", New System.Data.Objects.ObjectParameter("id", objLabel.LabelID)).First()
                     context.DeleteObject(objCurrentLabel)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -57,12 +47,7 @@ Namespace Repositories
                     Dim objCurrentLabel = context.Labels.Where("it.LabelID = @id", New System.Data.Objects.ObjectParameter("id", objLabelID)).Include("LinkLabelToEntities").First()
                     objCurrentLabel.LinkLabelToEntities.Clear()
                     context.DeleteObject(objCurrentLabel)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -78,12 +63,7 @@ Namespace Repositories
                     ' copies only scalar values onto it, not related collections.
                     Dim objCurrentLabel = context.Labels.Where("it.LabelID = @id", New System.Data.Objects.ObjectParameter("id", objLabel.LabelID)).First()
                     context.ApplyCurrentValues(Of Label)("Labels", objLabel)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

@@ -21,12 +21,7 @@ Namespace Repositories
                     objLinkEntityToContract.Contract = objContract
                     objEntity.LinkEntityToContracts.Add(objLinkEntityToContract)
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -53,12 +48,7 @@ Namespace Repositories
                         objEntity.LinkEntityToContracts.Add(objLinkKeywordToEntity)
 
                     Next
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -76,12 +66,7 @@ Namespace Repositories
                 Using context = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     Dim objCurrentLinkLabelToEntity = context.LinkEntityToContracts.Where("it.EntityID = @entityID AND it.ContractID = @contractID", New System.Data.Objects.ObjectParameter("entityID", objLinkEntityToContract.EntityID), New System.Data.Objects.ObjectParameter("contractID", objLinkEntityToContract.ContractID)).First()
                     context.DeleteObject(objCurrentLinkLabelToEntity)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -96,12 +81,7 @@ Namespace Repositories
                 Using context = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     Dim objCurrentLinkLabelToEntity = context.LinkEntityToContracts.Where("it.EntityID = @entityID AND it.ContractID = @contractID", New System.Data.Objects.ObjectParameter("entityID", objEntityID), New System.Data.Objects.ObjectParameter("contractID", objContractID)).First()
                     context.DeleteObject(objCurrentLinkLabelToEntity)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -118,12 +98,7 @@ Namespace Repositories
                     ' to apply values to.
                     Dim objCurrentLinkLabelToEntity = context.LinkEntityToContracts.Where("it.EntityID = @entityID AND it.ContractID = @contractID", New System.Data.Objects.ObjectParameter("entityID", objLinkEntityToContract.EntityID), New System.Data.Objects.ObjectParameter("contractID", objLinkEntityToContract.ContractID)).First()
                     context.ApplyCurrentValues(Of LinkEntityToContract)("LinkEntityToContracts", objLinkEntityToContract)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

@@ -27,12 +27,7 @@ Namespace Repositories
                     objEntity.LinkEntityToSchedules.Add(objLinkEntityToSchedule)
                     ' The write lock is taken only around SaveChanges, and the lookups above run
                     ' without it.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch Ex As Exception
                 ' Every failure, including a missing row, is logged at Error severity and rethrown
@@ -60,12 +55,7 @@ Namespace Repositories
                     ' All links go through one SaveChanges call. A failed lookup for any item
                     ' throws before this point, so none of them are inserted. An empty array still
                     ' takes the lock and saves nothing.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)
@@ -86,12 +76,7 @@ Namespace Repositories
                                                                      New ObjectParameter("entityID", objLinkEntityToSchedule.EntityID),
                                                                      New ObjectParameter("scheduleID", objLinkEntityToSchedule.ScheduleID)).First()
                     context.DeleteObject(objLab)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)
@@ -109,12 +94,7 @@ Namespace Repositories
                                                                      New ObjectParameter("entityID", objEntityID),
                                                                      New ObjectParameter("scheduleID", objScheduleID)).First()
                     context.DeleteObject(objLab)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)
@@ -137,12 +117,7 @@ Namespace Repositories
                     ' Copies the scalar values of the passed object onto the tracked link.
                     ' Navigation references on the passed object are not applied.
                     context.ApplyCurrentValues("LinkEntityToSchedules", objLinkEntityToSchedule)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)

@@ -20,12 +20,7 @@ Namespace Repositories
                     ' collection attaches it, so SaveChanges inserts it.
                     Dim objEntity = context.Entities.Where("it.EntityID = @id", New ObjectParameter("id", objEntityID)).First()
                     objEntity.LinkEntityToSelectionModes.Add(objLinkEntityToSelectionMode)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)
@@ -46,12 +41,7 @@ Namespace Repositories
                                                                           New ObjectParameter("selectionModeID", objLinkEntityToSelectionMode.SelectionModeID),
                                                                           New ObjectParameter("entityID", objLinkEntityToSelectionMode.EntityID)).First()
                     context.DeleteObject(objLab)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)
@@ -72,12 +62,7 @@ Namespace Repositories
                     ' change on it is ignored. The stored link is changed inside this context so
                     ' that SaveChanges issues the update.
                     objLab.SelectionModeType = objLinkEntityToSelectionMode.SelectionModeType
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)

@@ -25,12 +25,7 @@ Public MustInherit Class LinkItemToCostRepository
 
                 ' The write lock is taken only after the lookups and staged changes. The reads
                 ' therefore run outside it.
-                GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             ' The original exception is kept as the inner exception of the one raised.
@@ -49,12 +44,7 @@ Public MustInherit Class LinkItemToCostRepository
                 objLinkItemToCost.Cost = cost
                 objEntity.LinkItemToCosts.Add(objLinkItemToCost)
 
-                GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             Call Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -72,12 +62,7 @@ Public MustInherit Class LinkItemToCostRepository
 
 
                 objContext.DeleteObject(link)
-                GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             Call Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -94,12 +79,7 @@ Public MustInherit Class LinkItemToCostRepository
                                    New ObjectParameter("CostID", objLinkItemToCost.CostID)).First()
 
                 objContext.ApplyCurrentValues("LinkItemToCosts", objLinkItemToCost)
-                GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             Call Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

@@ -38,12 +38,7 @@ Public MustInherit Class LinkKeywordToEntityRepository
 
 
                     objContext.DeleteObject(link)
-                    GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End If
             End Using
         Catch ex As Exception
@@ -69,12 +64,7 @@ Public MustInherit Class LinkKeywordToEntityRepository
                 Next
 
                 ' An empty array still takes the lock and calls SaveChanges with nothing to write.
-                GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             Call Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -91,12 +81,7 @@ Public MustInherit Class LinkKeywordToEntityRepository
                                    New ObjectParameter("entityID", objLinkKeywordToEntity.ChildEntityID)).First()
 
                 objContext.ApplyCurrentValues("LinkKeywordToEntities", objLinkKeywordToEntity)
-                GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             Call Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

@@ -32,14 +32,8 @@ Namespace Repositories
                     objKeyword.LinkKeywordToManufacturers.Add(objLinkKeywordToManufacturer)
 
                     'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    ' SaveChanges must stay between taking the write lock and CloseLockFile so
-                    ' that the edit is made while the lock is held.
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    ' SaveChanges holds the write lock while the edit is made.
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 ' Every failure is logged and rethrown as LorviVanException with the original
@@ -63,12 +57,7 @@ Namespace Repositories
                     objContext.DeleteObject(objLinkKeywordToManufacturer)
 
                     'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.ERR, "Error receiving notification " & ex.Message)
@@ -95,12 +84,7 @@ Namespace Repositories
                     objContext.ApplyCurrentValues("LinkKeywordToManufacturers", objLinkKeywordToManufacturer)
 
                     'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.ERR, "Error receiving notification " & ex.Message)

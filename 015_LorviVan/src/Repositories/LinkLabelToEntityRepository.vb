@@ -34,12 +34,7 @@ Namespace Repositories
                     objEntity.LinkLabelToEntities.Add(objLinkLabelToEntity)
 
                     'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.ERR, "Error receiving notification " & ex.Message)
@@ -71,14 +66,9 @@ Namespace Repositories
                 BuildupLinkLabelForEntities(objContext, objLabelID, objLabelFromDB, lstPrelimEntityXML, intLabelByteSize)
 
                 'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
-                ConnectionFactory.GetWriteLock(strUrl)
                 ' A failure in either list throws before this point, so nothing from the batch is
                 ' saved here. Links already added stay pending in the caller's context.
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                objContext.SaveChanges(strUrl, True)
 
                 Return intLabelByteSize
             Catch ex As Exception
@@ -168,12 +158,7 @@ Namespace Repositories
                     objContext.DeleteObject(objLinkLabelToEntityFromDB)
 
                     'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.ERR, "Error receiving notification " & ex.Message)
@@ -196,12 +181,7 @@ Namespace Repositories
                     objContext.DeleteObject(objLinkLabelToEntity)
 
                     'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
 
             Catch ex As Exception
@@ -229,12 +209,7 @@ Namespace Repositories
                     objContext.ApplyCurrentValues("LinkLabelToEntities", objLinkLabelToEntity)
 
                     'Use the WriteLock string to get a lock and a WriteLock is needed to edit.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.ERR, "Error receiving notification " & ex.Message)

@@ -28,15 +28,9 @@ Namespace Repositories
                     objClassificationItem.LinkClassificationItemToSourceDocuments.Add(objLinkSourceDocumentToClassificationItem)
 
                     'Lock the the lock file
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
                     ' The write lock is taken only after all queries and changes are prepared, so
                     ' it is held just for the save.
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        'Unlock the lock file
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 ' The error is logged and then wrapped, so the original exception stays available
@@ -70,13 +64,7 @@ Namespace Repositories
                     Next
 
                     'Lock the the lock file
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        'Unlock the lock file
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -93,13 +81,7 @@ Namespace Repositories
                     objContext.DeleteObject(objDeleteLink)
 
                     'Lock the the lock file
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        'Unlock the lock file
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -117,13 +99,7 @@ Namespace Repositories
                     objContext.DeleteObject(objDeleteLink)
 
                     'Lock the the lock file
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        'Unlock the lock file
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -143,13 +119,7 @@ Namespace Repositories
                     objContext.ApplyCurrentValues("LinkClassificationItemToSourceDocuments", objLinkSourceDocumentToClassificationItem)
 
                     'Lock the the lock file
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        'Unlock the lock file
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

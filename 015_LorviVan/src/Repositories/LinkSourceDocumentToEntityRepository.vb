@@ -23,12 +23,7 @@ Namespace Repositories
                     ' Adding to a tracked entity's collection puts the new link into the context
                     ' as an insert.
                     objEntity.LinkEntityToSourceDocuments.Add(objLinkSourceDocumentToEntity)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -81,12 +76,7 @@ Namespace Repositories
                     End If
                 Next
 
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
                 ' A bare Throw keeps the original stack. The public wrapper logs the failure a
@@ -107,12 +97,7 @@ Namespace Repositories
                                               New ObjectParameter("SourceID", objLinkSourceDocumentToEntity.SourceID)).First()
 
                     context.DeleteObject(linkSourceDocumentToEntity)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -133,12 +118,7 @@ Namespace Repositories
                                               New ObjectParameter("SourceID", objSourceID)).First()
 
                     context.DeleteObject(linkSourceDocumentToEntity)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -158,12 +138,7 @@ Namespace Repositories
                                               New ObjectParameter("SourceID", objLinkSourceDocumentToEntity.SourceID)).First()
 
                     context.ApplyCurrentValues("LinkEntityToSourceDocuments", objLinkSourceDocumentToEntity)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

@@ -15,12 +15,7 @@ Namespace Repositories
                     context.AddToManufacturers(objManufacturer)
                     ' The lock is taken only after the change is staged, so it is held just across
                     ' SaveChanges and released right after it.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -39,12 +34,7 @@ Namespace Repositories
                     ' fails instead of doing nothing.
                     objItem = context.Manufacturers.Where("it.ManufacturerID = @id", New ObjectParameter("id", objManufacturerID)).First()
                     context.DeleteObject(objItem)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -64,12 +54,7 @@ Namespace Repositories
                     ' "Manufacturers" must match the entity set name. Only scalar values are
                     ' copied, not related objects.
                     context.ApplyCurrentValues("Manufacturers", objManufacturer)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        context.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

@@ -28,13 +28,8 @@ Namespace Repositories
                     objContext.AddToObjectStores(objObjectStore)
 
                     ' The change is staged before the lock is taken, so the lock covers only
-                    ' SaveChanges. CloseLockFile is reached only when SaveChanges returns.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    ' SaveChanges.
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
 
@@ -62,12 +57,7 @@ Namespace Repositories
 
                     objContext.DeleteObject(objCurrency)
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
 

@@ -26,13 +26,8 @@ Namespace Repositories
                     objContext.AddToOptions(objOptions)
 
                     ' The lock is taken only after the option is staged, so it covers just
-                    ' SaveChanges. CloseLockFile runs only when the save returns.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    ' SaveChanges.
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
 
@@ -52,12 +47,7 @@ Namespace Repositories
 
                     objContext.DeleteObject(objOptions)
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
 
@@ -81,12 +71,7 @@ Namespace Repositories
                     ' must be the entity set name. Relationships are not changed.
                     objContext.ApplyCurrentValues("Options", objOptions)
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
 

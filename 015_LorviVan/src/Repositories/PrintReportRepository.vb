@@ -29,13 +29,8 @@ Namespace Repositories
                     objContext.AddToPrintReports(objPrintReport)
 
                     ' The lock is taken only after the change is staged, so it covers just
-                    ' SaveChanges. CloseLockFile is reached only when the save returns.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    ' SaveChanges.
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
 
@@ -58,12 +53,7 @@ Namespace Repositories
 
                     objContext.DeleteObject(objNewPrintReport)
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
 
@@ -86,12 +76,7 @@ Namespace Repositories
                     ' match the entity set name.
                     objContext.ApplyCurrentValues("PrintReports", objPrintReport)
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
 

@@ -25,13 +25,7 @@ Namespace Repositories
                     objContext.AddToProvisionalSums(objProvisionalSum)
 
                     ' The lock is taken after the sum is staged, so it covers only SaveChanges.
-                    ' CloseLockFile is reached only when SaveChanges returns.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
 
@@ -65,12 +59,7 @@ Namespace Repositories
                     objNewProvisionalSum.Keywords.Clear()
                     objContext.DeleteObject(objNewProvisionalSum)
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
 
@@ -98,12 +87,7 @@ Namespace Repositories
                     ' AssociateProvisionalSumIDWithKeywordID, not here.
                     objContext.ApplyCurrentValues("ProvisionalSums", objProvisionalSum)
 
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
 
@@ -188,12 +172,7 @@ Namespace Repositories
                         objProvisionalSum.Keywords.Remove(objKeyword)
                     End If
 
-                    ConnectionFactory.GetWriteLock(strConnectionURL)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionURL, True)
                 End Using
             Catch ex As Exception
 

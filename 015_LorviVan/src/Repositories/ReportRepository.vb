@@ -28,12 +28,7 @@ Public MustInherit Class ReportRepository
 
                 ' The write lock is taken only after the context holds its pending changes and
                 ' just before SaveChanges, so it covers the database write and nothing else.
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    context.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                context.SaveChanges(strConnectionUrl, True)
             End Using
 
         Catch ex As Exception
@@ -61,12 +56,7 @@ Public MustInherit Class ReportRepository
                     context.AddToReports(objReport)
                 Next
 
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    context.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                context.SaveChanges(strConnectionUrl, True)
 
             End Using
 
@@ -103,12 +93,7 @@ Public MustInherit Class ReportRepository
 
 
                 context.DeleteObject(objReportDAL)
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    context.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                context.SaveChanges(strConnectionUrl, True)
             End Using
 
 
@@ -143,12 +128,7 @@ Public MustInherit Class ReportRepository
                 ' copied. An unknown ReportID makes First throw before anything is applied.
                 context.ApplyCurrentValues("Reports", objReport)
 
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    context.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                context.SaveChanges(strConnectionUrl, True)
 
             End Using
 
@@ -245,12 +225,7 @@ Public MustInherit Class ReportRepository
                     objReport.Entities.Remove(objEntity)
                 End If
 
-                ConnectionFactory.GetWriteLock(strConnectionURL)
-                Try
-                    context.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                context.SaveChanges(strConnectionURL, True)
             End Using
 
         Catch ex As Exception
@@ -302,12 +277,7 @@ Public MustInherit Class ReportRepository
                 Next
 
 
-                ConnectionFactory.GetWriteLock(strConnectionURL)
-                Try
-                    context.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                context.SaveChanges(strConnectionURL, True)
             End Using
 
         Catch ex As Exception

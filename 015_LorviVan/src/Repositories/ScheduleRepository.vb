@@ -26,12 +26,7 @@ Public MustInherit Class ScheduleRepository
 
                 context.AddToSchedules(objSchedule)
 
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    context.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                context.SaveChanges(strConnectionUrl, True)
             End Using
 
         Catch ex As Exception
@@ -67,12 +62,7 @@ Public MustInherit Class ScheduleRepository
                 objScheduleDAL.LinkEntityToSchedules.Clear()
 
                 context.DeleteObject(objScheduleDAL)
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    context.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                context.SaveChanges(strConnectionUrl, True)
             End Using
 
         Catch ex As Exception
@@ -105,12 +95,7 @@ Public MustInherit Class ScheduleRepository
                 ' caller read the schedule.
                 context.ApplyCurrentValues("Schedules", objSchedule)
 
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    context.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                context.SaveChanges(strConnectionUrl, True)
             End Using
 
         Catch ex As Exception
@@ -200,12 +185,7 @@ Public MustInherit Class ScheduleRepository
                 End If
 
 
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    context.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                context.SaveChanges(strConnectionUrl, True)
 
                 Return objScheduleDAL
 
@@ -259,12 +239,7 @@ Public MustInherit Class ScheduleRepository
 
                 End If
 
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    context.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                context.SaveChanges(strConnectionUrl, True)
 
                 Return objScheduleDAL
 
@@ -300,12 +275,7 @@ Public MustInherit Class ScheduleRepository
                     existingScheduleDAL.CheckedOutMachine = Nothing
                 End If
 
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    context.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                context.SaveChanges(strConnectionUrl, True)
 
             End Using
 
@@ -339,12 +309,7 @@ Public MustInherit Class ScheduleRepository
                 Next
 
 
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    context.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                context.SaveChanges(strConnectionUrl, True)
 
             End Using
 

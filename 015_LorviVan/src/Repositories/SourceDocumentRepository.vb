@@ -14,12 +14,7 @@ Namespace Repositories
                     emSpecification.AddToSourceDocuments(objSourceDocument)
                     ' The entity is queued before the write lock is taken, so the lock covers only
                     ' the database write.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        emSpecification.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    emSpecification.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -59,12 +54,7 @@ Namespace Repositories
                 Next
                 ' All new documents are written in one SaveChanges. An empty list, or one whose
                 ' documents all exist already, still takes the lock and saves nothing.
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             Catch ex As Exception
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
                 ' Rethrown unwrapped, so the public caller logs it a second time and wraps it.
@@ -86,12 +76,7 @@ Namespace Repositories
                     ' A document that is not in the store is a silent no-op, and no lock is taken.
                     If objSourceDocumentToRemove IsNot Nothing Then
                         emSpecification.DeleteObject(objSourceDocumentToRemove)
-                        Call ConnectionFactory.GetWriteLock(strConnectionUrl)
-                        Try
-                            emSpecification.SaveChanges()
-                        Finally
-                            Call ConnectionFactory.CloseLockFile()
-                        End Try
+                        emSpecification.SaveChanges(strConnectionUrl, True)
                     End If
                 Finally
                     If (emSpecification IsNot Nothing) Then
@@ -118,12 +103,7 @@ Namespace Repositories
                     objSourceDocumentToUpdate = emSpecification.SourceDocuments.Where("it.SourceID = @id", New ObjectParameter("id", objSourceDocument.SourceID)).FirstOrDefault()
                     If objSourceDocumentToUpdate IsNot Nothing Then
                         emSpecification.ApplyCurrentValues("SourceDocuments", objSourceDocument)
-                        Call ConnectionFactory.GetWriteLock(strConnectionUrl)
-                        Try
-                            emSpecification.SaveChanges()
-                        Finally
-                            Call ConnectionFactory.CloseLockFile()
-                        End Try
+                        emSpecification.SaveChanges(strConnectionUrl, True)
                     End If
                 Finally
                     If (emSpecification IsNot Nothing) Then

@@ -24,12 +24,7 @@ Namespace Repositories
                     ' LorviVanException.
                     objSpaceToRemove = emSpecification.Spaces.Where("it.SpaceID = @id", New ObjectParameter("id", objSpaceID)).First()
                     emSpecification.DeleteObject(objSpaceToRemove)
-                    Call ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        emSpecification.SaveChanges()
-                    Finally
-                        Call ConnectionFactory.CloseLockFile()
-                    End Try
+                    emSpecification.SaveChanges(strConnectionUrl, True)
                 Finally
                     If (emSpecification IsNot Nothing) Then
                         emSpecification.Dispose()
@@ -53,12 +48,7 @@ Namespace Repositories
                     ' with the same key to copy the scalar values onto. An unknown ID throws here.
                     objSpaceToUpdate = emSpecification.Spaces.Where("it.SpaceID = @id", New ObjectParameter("id", objSpace.SpaceID)).First()
                     emSpecification.ApplyCurrentValues("Spaces", objSpace)
-                    Call ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        emSpecification.SaveChanges()
-                    Finally
-                        Call ConnectionFactory.CloseLockFile()
-                    End Try
+                    emSpecification.SaveChanges(strConnectionUrl, True)
                 Finally
                     If (emSpecification IsNot Nothing) Then
                         emSpecification.Dispose()

@@ -27,12 +27,7 @@ Public MustInherit Class UserGuidanceRepository
                 objClassificationItemNew.UserGuidances.Add(objUserGuidance)
                 ' The write lock is taken only after the lookup and the change, so the save is the
                 ' only step that runs under it.
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             ' Any failure is logged and rethrown wrapped, with the original as the inner
@@ -56,12 +51,7 @@ Public MustInherit Class UserGuidanceRepository
                                                    New ObjectParameter("id", objEntityID)). _
                                              First()
                 objEntityNew.UserGuidances.Add(objUserGuidance)
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -90,12 +80,7 @@ Public MustInherit Class UserGuidanceRepository
                 ' The saved row references both the entity and the keyword, not the keyword alone.
                 objUserGuidance.Entity = objEntity
                 objKeywordNew.UserGuidances.Add(objUserGuidance)
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -118,12 +103,7 @@ Public MustInherit Class UserGuidanceRepository
                 ' DeleteObject needs an instance tracked by this context, which is why the note is
                 ' loaded first rather than using the caller's object.
                 objContext.DeleteObject(objUserGuidanceNew)
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -147,12 +127,7 @@ Public MustInherit Class UserGuidanceRepository
                 ' ClassificationItem or Keyword are not applied. "UserGuidances" must match the
                 ' entity set name.
                 objContext.ApplyCurrentValues("UserGuidances", objUserGuidance)
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)

@@ -13,12 +13,7 @@ Public MustInherit Class UserRepository
         Try
             Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                 objContext.AddToUsers(objUser)
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -37,12 +32,7 @@ Public MustInherit Class UserRepository
                                                New ObjectParameter("id", objUser.UserID)). _
                                          First()
                 objContext.DeleteObject(objUserNew)
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -62,12 +52,7 @@ Public MustInherit Class UserRepository
                                                New ObjectParameter("id", objUser.UserID)). _
                                          First()
                 objContext.ApplyCurrentValues("Users", objUser)
-                ConnectionFactory.GetWriteLock(strConnectionUrl)
-                Try
-                    objContext.SaveChanges()
-                Finally
-                    ConnectionFactory.CloseLockFile()
-                End Try
+                objContext.SaveChanges(strConnectionUrl, True)
             End Using
         Catch ex As Exception
             WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " & ex.Message)

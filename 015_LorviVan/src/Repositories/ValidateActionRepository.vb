@@ -55,12 +55,7 @@ Namespace Repositories
                     objContext.AddToValidateActions(objValidateAction)
                     ' The write lock is taken only after the change is staged, so it is held just
                     ' for SaveChanges.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -79,12 +74,7 @@ Namespace Repositories
                     ' LorviVanException.
                     Dim objValidateAction As ValidateAction = objContext.ValidateActions.Where("it.ValidateActionID = @id", New ObjectParameter("id", objValidateActionID)).First()
                     objContext.DeleteObject(objValidateAction)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -105,12 +95,7 @@ Namespace Repositories
                     ' throws if none is attached, so this query must stay before that call.
                     Dim objResultsValidateAction As ValidateAction = objContext.ValidateActions.Where("it.ValidateActionID = @id", New ObjectParameter("id", objValidateAction.ValidateActionID)).First()
                     objContext.ApplyCurrentValues("ValidateActions", objValidateAction)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)

@@ -94,12 +94,7 @@ Namespace Repositories
                     Next
 
                     ' The write lock is taken only around the save, after the records are staged.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                 End Using
             Catch excData As Exception
@@ -121,12 +116,7 @@ Namespace Repositories
                       objContext.ValidateGuidances.Where("it.ValidateGuidanceID = @id", _
                                                  New ObjectParameter("id", objValidateGuidanceID)).First
                     objContext.DeleteObject(objRetrievedValidateGuidance)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 Finally
                     ' Runs whether the lookup or the save threw, so the context is always
                     ' disposed.
@@ -153,12 +143,7 @@ Namespace Repositories
                                                  New ObjectParameter("id", objValidateGuidance.ValidateGuidanceID)).First
                     objContext.ApplyCurrentValues(Of ValidateGuidance) _
                       ("ValidateGuidances", objValidateGuidance)
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
                 Finally
                     objContext?.Dispose()
                 End Try

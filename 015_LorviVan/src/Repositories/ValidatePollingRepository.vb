@@ -34,14 +34,9 @@ Namespace Repositories
                     objContext.AddToValidatePollings(objValidatePolling)
 
                     '-- Save changes.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
                     ' Only this call touches the store, so the write lock from the line above is
                     ' held just for the write.
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                 End Using
             Catch ex As Exception
@@ -72,12 +67,7 @@ Namespace Repositories
                     objContext.AddToValidatePollings(objCloudValidatePollingDAL)
 
                     '-- Save changes.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                 End Using
             Catch ex As Exception
@@ -98,12 +88,7 @@ Namespace Repositories
                     objContext.DeleteObject(objValidatePolling)
 
                     '-- Save changes.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                 End Using
             Catch ex As Exception
@@ -128,12 +113,7 @@ Namespace Repositories
                     objContext.ApplyCurrentValues("ValidatePollings", objValidatePolling)
 
                     '-- Save changes.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                 End Using
             Catch ex As Exception
@@ -184,14 +164,9 @@ Namespace Repositories
                     Next
 
                     '-- Save changes.
-                    ConnectionFactory.GetWriteLock(strConnectionUrl)
                     ' With an empty dictionary nothing is staged, yet the lock is still taken and
                     ' SaveChanges still runs.
-                    Try
-                        objContext.SaveChanges()
-                    Finally
-                        ConnectionFactory.CloseLockFile()
-                    End Try
+                    objContext.SaveChanges(strConnectionUrl, True)
 
                 End Using
             Catch ex As Exception
