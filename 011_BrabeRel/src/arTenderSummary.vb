@@ -413,7 +413,7 @@ Public Class arTenderSummary
                                             ' without its symbol, because the symbol already
                                             ' heads the column. For example, £1,234.50 becomes
                                             ' 1,234.50. A zero cost leaves the cell blank.
-                                            .DrawText(FormatAmount(objItem.Cost), sngSideExternal - SINGLE_SMALL_CELL_WIDTH + 0.05, sngTop, 0.75, SINGLE_ROW_HEIGHT)
+                                            .DrawText(FormatCostWithoutSymbol(objItem.Cost), sngSideExternal - SINGLE_SMALL_CELL_WIDTH + 0.05, sngTop, 0.75, SINGLE_ROW_HEIGHT)
                                         End If
                                     End If
                                 End If
@@ -553,7 +553,7 @@ Public Class arTenderSummary
                 End If
 
                 If objItem.Cost <> 0 Then
-                    objDocumentPage.DrawText(FormatAmount(objItem.Cost), sngSideExternal - SINGLE_SMALL_CELL_WIDTH + 0.05, sngTop, 0.75, SINGLE_ROW_HEIGHT)
+                    objDocumentPage.DrawText(FormatCostWithoutSymbol(objItem.Cost), sngSideExternal - SINGLE_SMALL_CELL_WIDTH + 0.05, sngTop, 0.75, SINGLE_ROW_HEIGHT)
                 End If
             End If
             sngTop = sngTop - SINGLE_ROW_HEIGHT
@@ -575,12 +575,6 @@ Public Class arTenderSummary
         objDocumentPage.DrawText(m_strCurrencySymbol, sngSideExternal - SINGLE_SMALL_CELL_WIDTH + 0.05, sngTop, 0.75, SINGLE_ROW_HEIGHT)
 
     End Sub
-
-    Private Shared Function FormatAmount(ByVal objAmount As IFormattable) As String
-        Dim objFormat As Globalization.NumberFormatInfo = CType(Globalization.NumberFormatInfo.CurrentInfo.Clone(), Globalization.NumberFormatInfo)
-        objFormat.CurrencySymbol = String.Empty
-        Return objAmount.ToString("c", objFormat).Trim()
-    End Function
 #End Region
 
 End Class

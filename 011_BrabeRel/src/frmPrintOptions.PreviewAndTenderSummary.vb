@@ -441,12 +441,6 @@ Partial Public Class frmPrintOptions
         Return liItem
     End Function
 
-    Private Function FormatCostWithoutSymbol(ByVal dblCost As Double) As String
-        Dim nfi As Globalization.NumberFormatInfo = CType(Globalization.NumberFormatInfo.CurrentInfo.Clone(), Globalization.NumberFormatInfo)
-        nfi.CurrencySymbol = ""
-        Return dblCost.ToString("c", nfi).Trim()
-    End Function
-
     ''' <summary>
     ''' Double-clicking a section goes through the same path as the Add button.
     ''' </summary>

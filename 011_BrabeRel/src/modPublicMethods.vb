@@ -530,6 +530,16 @@ Public Module modPublicMethods
         Return True
     End Function
 
+    ''' <summary>
+    ''' The current culture's currency format without its symbol, e.g. 1234.5 under en-GB gives
+    ''' "1,234.50". The tender summary prints its symbol separately.
+    ''' </summary>
+    Friend Function FormatCostWithoutSymbol(ByVal dblCost As Double) As String
+        Dim nfi As Globalization.NumberFormatInfo = CType(Globalization.NumberFormatInfo.CurrentInfo.Clone(), Globalization.NumberFormatInfo)
+        nfi.CurrencySymbol = ""
+        Return dblCost.ToString("c", nfi).Trim()
+    End Function
+
     Public Function GetWorksectionFindID(ByVal WorksectionID As String, ByVal GroupID As String) As String
         GetWorksectionFindID = WorksectionID.Substring(GroupID.Length, WorksectionID.Length - GroupID.Length)
     End Function
