@@ -12,8 +12,7 @@ Friend Class ClauseNumberItemComparer
         Dim intX As Integer
         Dim intY As Integer
 
-        ' If anything below throws, such as a body that isn't numeric, unparseable clauses sort
-        ' after parseable ones and are ordered among themselves as strings.
+        ' Stays 0 if anything below throws.
         Compare = 0
 
         Try
@@ -23,18 +22,12 @@ Friend Class ClauseNumberItemComparer
                 Exit Function
             End If
 
-            If IsNumeric(Right(x, 1)) = True Then
-                intX = x
-            Else
-                ' Drops only the last character, so a suffix must be exactly one character long.
-                intX = Left(x, x.Length - 1)
-            End If
-
-            If IsNumeric(Right(y, 1)) = True Then
-                intY = y
-            Else
-                intY = Left(y, y.Length - 1)
-            End If
+            ' A clause whose body isn't numeric sorts after parseable ones, and such clauses are
+            ' ordered among themselves as strings.
+            Dim okX As Boolean = TryClauseBody(x, intX)
+            Dim okY As Boolean = TryClauseBody(y, intY)
+            If okX <> okY Then Return If(okX, -1, 1)
+            If Not okX Then Return String.Compare(x, y)
 
             If intX = intY Then
                 If IsNumeric(Right(x, 1)) = True Then
@@ -63,10 +56,7 @@ Friend Class ClauseNumberItemComparer
             End If
             Return Decimal.Compare(intX, intY)
         Catch ex As Exception
-            Dim okX As Boolean = TryClauseBody(x, intX)
-            Dim okY As Boolean = TryClauseBody(y, intY)
-            If okX <> okY Then Return If(okX, -1, 1)
-            Return String.Compare(x, y)
+
         End Try
     End Function
 
@@ -75,6 +65,7 @@ Friend Class ClauseNumberItemComparer
             If IsNumeric(Right(s, 1)) = True Then
                 body = s
             Else
+                ' Drops only the last character, so a suffix must be exactly one character long.
                 body = Left(s, s.Length - 1)
             End If
             Return True
