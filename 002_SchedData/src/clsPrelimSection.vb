@@ -214,7 +214,11 @@ Public Class clsPrelimSection
         Return CType(sib, XmlElement)
     End Function
 
-    Private Shared Function XPathLiteral(ByVal strValue As String) As String
+    ''' <summary>
+    ''' The value as an XPath string literal, in the quotes it does not contain; a value holding
+    ''' both kinds is built with concat(). Also used by clsRefSpecSectionLite.
+    ''' </summary>
+    Friend Shared Function XPathLiteral(ByVal strValue As String) As String
         If Not strValue.Contains("'") Then
             Return "'" & strValue & "'"
         End If

@@ -95,19 +95,13 @@ Public Class clsRefSpecSectionLite
         End If
     End Sub
 
-    Private Shared Function XPathLiteral(ByVal strValue As String) As String
-        If Not strValue.Contains("'") Then Return "'" & strValue & "'"
-        If Not strValue.Contains("""") Then Return """" & strValue & """"
-        Return "concat('" & strValue.Replace("'", "',""'"",'") & "')"
-    End Function
-
     Public Function GetNamedSubSection(ByVal strSubSectionTitle As String) As XmlDocument
         Dim xmlReturn As New XmlDocument
 
         ' The title is written into the XPath as a quoted literal suited to the quotes it
         ' contains.
         Dim xpQuery As String = "//SubSection[@Title=%1]"
-        xpQuery = xpQuery.Replace("%1", XPathLiteral(strSubSectionTitle))
+        xpQuery = xpQuery.Replace("%1", clsPrelimSection.XPathLiteral(strSubSectionTitle))
         Dim StyleSheet As String = m_xmlDoc.SelectSingleNode("//StyleSheet").OuterXml
         ' Only the first subsection with that title is used. The title must exist, or OuterXml is
         ' read from Nothing.
@@ -126,7 +120,7 @@ Public Class clsRefSpecSectionLite
         Dim xmlReturn As New XmlDocument
 
         Dim xpQuery As String = "//SubSection[@Title=%1]/Clause"
-        xpQuery = xpQuery.Replace("%1", XPathLiteral(strSubSectionTitle))
+        xpQuery = xpQuery.Replace("%1", clsPrelimSection.XPathLiteral(strSubSectionTitle))
         Dim StyleSheet As String = m_xmlDoc.SelectSingleNode("//StyleSheet").OuterXml
         Dim xmlNodes As XmlNodeList = m_xmlDoc.SelectNodes(xpQuery)
         Dim xmlNode As XmlElement
