@@ -466,19 +466,20 @@ Public Class arSchedule
 
     End Sub
     Private Sub PageFooter_AfterPrint(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageFooter.AfterPrint
-        ' Once the last title page's footer has printed, this covers the page after the title:
-        ' the TOC rule applies if a TOC follows, otherwise headers and footers show.
-        If Me.ghTitle.Visible AndAlso m_intPageNumber = m_intTocStart Then
-            If Me.ghTOC.Visible Then
-                If Not Me.m_printStyleSheet.DisplayTOCHeadersFooters Then
-                    m_boolHideHFonThisPage = True
-                Else
-                    m_boolHideHFonThisPage = False
-                End If
+        ' Runs once the last title page's footer has printed, so that footer keeps the title setting.
+        If Not (Me.ghTitle.Visible AndAlso m_intPageNumber = m_intTocStart) Then Exit Sub
+        ' This covers the page after the title: the TOC rule applies if a TOC follows, otherwise
+        ' headers and footers show.
+        If Me.ghTOC.Visible Then
+            If Not Me.m_printStyleSheet.DisplayTOCHeadersFooters Then
+                m_boolHideHFonThisPage = True
             Else
                 m_boolHideHFonThisPage = False
             End If
+        Else
+            m_boolHideHFonThisPage = False
         End If
+
     End Sub
     Private Sub SetHeadersFooters()
         m_strRTFHeaderLeft = CheckHeaderFooter(Me.m_printStyleSheet.HeaderLeft)
