@@ -222,17 +222,13 @@ Public Class frmCrashReport
     End Sub
 
     Private Sub LaunchExternalApp(ByVal path As String)
-        Try
-            Dim prgView As New Process
+        Dim prgView As New Process
 
-            prgView.StartInfo.FileName = path
-            ' Shell execute opens the .txt in whatever program is associated with text files.
-            prgView.StartInfo.UseShellExecute = True
-            prgView.StartInfo.CreateNoWindow = False
-            prgView.Start()
-        Catch ex As Exception
-            Throw
-        End Try
+        prgView.StartInfo.FileName = path
+        ' Shell execute opens the .txt in whatever program is associated with text files.
+        prgView.StartInfo.UseShellExecute = True
+        prgView.StartInfo.CreateNoWindow = False
+        prgView.Start()
     End Sub
 
     Private Sub WriteReportToDisk()
