@@ -614,10 +614,12 @@ Public Class clsDocumentPreviewView
     ''' </summary>
     Private Function IsFileHandlerInstalled(ByVal strFileExtension As String) As Boolean
         Try
-            Dim strRegistryValue As String = CStr(Registry.ClassesRoot.OpenSubKey(strFileExtension, False).GetValue(""))
-            If Not String.IsNullOrEmpty(strRegistryValue) Then
-                Return True
-            End If
+            Using objRegistryKey As RegistryKey = Registry.ClassesRoot.OpenSubKey(strFileExtension, False)
+                Dim strRegistryValue As String = CStr(objRegistryKey.GetValue(""))
+                If Not String.IsNullOrEmpty(strRegistryValue) Then
+                    Return True
+                End If
+            End Using
         Catch ex As Exception
             Return False
         End Try
