@@ -46,6 +46,7 @@ Option Explicit On
         m_strDocumentTitle = ""
         ' The Begin/EndUpdate pairs below bracket the whole rebuild, so each control redraws once.
         m_objTreeView.BeginUpdate()
+        Try
         m_objTreeView.Nodes.Clear()
         m_objListView.BeginUpdate()
         m_objListView.Items.Clear()
@@ -66,8 +67,10 @@ Option Explicit On
             Case clsQUAVOVEXDocument.FileTypes.Unknown
             Case clsQUAVOVEXDocument.FileTypes.RecognisedOther
         End Select
-        m_objTreeView.EndUpdate()
-        m_objListView.EndUpdate()
+        Finally
+            m_objTreeView.EndUpdate()
+            m_objListView.EndUpdate()
+        End Try
     End Sub
 
     Public ReadOnly Property DocumentTitle() As String
@@ -583,6 +586,10 @@ Option Explicit On
     ' IDisposable
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not Me.disposedValue Then
+            If disposing Then
+                m_objTreeView = Nothing
+                m_objListView = Nothing
+            End If
         End If
         Me.disposedValue = True
     End Sub
