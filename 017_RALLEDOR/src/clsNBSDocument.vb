@@ -274,12 +274,13 @@ Imports Desaware.StorageTools.dwStg
                 Dim strSummaryXml As String
                 ' A read-only summary path means the summary is generated in memory and nothing is
                 ' written.
-                If Not (di.Attributes And FileAttributes.ReadOnly) = 0 Then
+                If File.Exists(strXmlSummaryFile) AndAlso Not (di.Attributes And FileAttributes.ReadOnly) = 0 Then
 
                     strSummaryXml = GetSpeciferSummaryFromSpecData(strXmlSummaryFile, True)
 
                 Else
 
+                    Try
                     strSummaryXml = GetSpeciferSummaryFromSpecData(strXmlSummaryFile, False)
 
                     Dim fiSpecFile = New FileInfo(m_strFilename)
@@ -287,6 +288,11 @@ Imports Desaware.StorageTools.dwStg
                     ' Must follow the write. Otherwise the cache's own write time would never
                     ' match the document's, and it would be regenerated on every call.
                     fiSummaryFile.LastWriteTimeUtc = fiSpecFile.LastWriteTimeUtc
+                    Catch exWrite As Exception
+                        ' A folder that can't be written, such as a read-only share, gets the
+                        ' summary in memory.
+                        strSummaryXml = GetSpeciferSummaryFromSpecData(strXmlSummaryFile, True)
+                    End Try
                 End If
 
 
@@ -342,14 +348,17 @@ Imports Desaware.StorageTools.dwStg
                 File.Delete(strXmlSummaryPath)
             End If
             swXmlSummary = New StreamWriter(strXmlSummaryPath)
-            strDocumentInfo = m_objPerspective.GenerateDocumentPreview(m_strFilename, GetSpecDataPwd)
-            ' An empty preview still leaves an empty .din file on disk.
-            If Not strDocumentInfo = "" Then
-                swXmlSummary.Write(strDocumentInfo)
-            End If
-            swXmlSummary.Flush()
-            swXmlSummary.Close()
-            swXmlSummary.Dispose()
+            Try
+                strDocumentInfo = m_objPerspective.GenerateDocumentPreview(m_strFilename, GetSpecDataPwd)
+                ' An empty preview still leaves an empty .din file on disk.
+                If Not strDocumentInfo = "" Then
+                    swXmlSummary.Write(strDocumentInfo)
+                End If
+                swXmlSummary.Flush()
+            Finally
+                swXmlSummary.Close()
+                swXmlSummary.Dispose()
+            End Try
             Dim fi As New FileInfo(strXmlSummaryPath)
             ' Assigning Attributes replaces them all, so the file ends up with only Hidden set.
             fi.Attributes = FileAttributes.Hidden
@@ -471,10 +480,10 @@ Imports Desaware.StorageTools.dwStg
 
         Dim objStorage As New dwStorage
 
-        Dim iStorage As dStorage
-        Dim schedStor As dStorage
+        Dim iStorage As dStorage = Nothing
+        Dim schedStor As dStorage = Nothing
         Dim primeStor As dStorage = Nothing
-        Dim schedStm As dStream
+        Dim schedStm As dStream = Nothing
         Dim svLength As Object
         Dim strLength As String
         Dim strBuffer As String = ""
@@ -482,6 +491,8 @@ Imports Desaware.StorageTools.dwStg
         ' Opened for direct read without denying sharing, so a file that is already open elsewhere
         ' can still be read.
         iStorage = objStorage.OpenStorageFile(m_strFilename, stgOpen.STGM_DIRECTREAD Or stgOpen.STGM_SHARE_DENY_NONE)
+
+        Try
 
         Select Case m_objFileType
             Case FileTypes.SchedulerSchedule
@@ -507,6 +518,12 @@ Imports Desaware.StorageTools.dwStg
 
         strBuffer = strLength.ToString
 
+        Finally
+        If Not schedStm Is Nothing Then
+            schedStm.Finalize()
+            schedStm = Nothing
+        End If
+
         If Not primeStor Is Nothing Then
             primeStor.Finalize()
             primeStor = Nothing
@@ -519,9 +536,12 @@ Imports Desaware.StorageTools.dwStg
             primeStor.Finalize()
             primeStor = Nothing
         End If
-        iStorage.Finalize()
-        iStorage = Nothing
+        If Not iStorage Is Nothing Then
+            iStorage.Finalize()
+            iStorage = Nothing
+        End If
         GC.Collect()
+        End Try
 
         Return strBuffer
 
