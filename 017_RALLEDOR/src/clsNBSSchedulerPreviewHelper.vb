@@ -89,9 +89,13 @@ Friend Class clsQUAVOVEXSchedulerPreviewHelper
         Dim objRootStorage As dStorage = objStorageClass.OpenStorageFile(m_objNBSDocument.FileName, 16)
         ' The storages open nested under the root and are finalized from the innermost outward
         ' after the transform.
-        Dim objSchedsStorage As dStorage = objRootStorage.OpenStorage("Schedules", 16)
-        Dim objSchedGroupStorage As dStorage = objSchedsStorage.OpenStorage("default", 16)
-        Dim objConstructionStore As dStorage = objSchedGroupStorage.OpenStorage("ConstructionStore", 16)
+        Dim objSchedsStorage As dStorage = Nothing
+        Dim objSchedGroupStorage As dStorage = Nothing
+        Dim objConstructionStore As dStorage = Nothing
+        Try
+        objSchedsStorage = objRootStorage.OpenStorage("Schedules", 16)
+        objSchedGroupStorage = objSchedsStorage.OpenStorage("default", 16)
+        objConstructionStore = objSchedGroupStorage.OpenStorage("ConstructionStore", 16)
 
         'get the Construction attribute key in the Xml
         Dim varValue As Object
@@ -103,9 +107,10 @@ Friend Class clsQUAVOVEXSchedulerPreviewHelper
         ' missing or no stream has that name, the empty Catch leaves the node's summary content as
         ' it is.
         For Each ojbXmlNode As XmlNode In objDOMSourceNBSDoc.SelectNodes("//Construction")
+            Dim objStream As dStream = Nothing
             Try
                 strKey = ojbXmlNode.Attributes.GetNamedItem("ID").InnerText
-                Dim objStream As dStream = objConstructionStore.OpenStream(strKey, 16)
+                objStream = objConstructionStore.OpenStream(strKey, 16)
 
                 Dim lngStaticNull As New Long
 
@@ -123,9 +128,10 @@ Friend Class clsQUAVOVEXSchedulerPreviewHelper
                 strConstructionValue = strConstructionValue.Replace("</Construction>", "")
                 ojbXmlNode.InnerXml = strConstructionValue
 
-                objStream.Finalize()
             Catch ex As Exception
 
+            Finally
+                If objStream IsNot Nothing Then objStream.Finalize()
             End Try
         Next
 
@@ -144,19 +150,20 @@ Friend Class clsQUAVOVEXSchedulerPreviewHelper
         memStreamXML.Seek(0, SeekOrigin.Begin)
 
 
-        'Close storage
-        objConstructionStore.Finalize()
-        objConstructionStore = Nothing
-        objSchedGroupStorage.Finalize()
-        objSchedGroupStorage = Nothing
-        objSchedsStorage.Finalize()
-        objSchedsStorage = Nothing
-        objRootStorage.Finalize()
-        objRootStorage = Nothing
-
-        GC.Collect()
-
         Return memStreamXML
+        Finally
+            'Close storage
+            If objConstructionStore IsNot Nothing Then objConstructionStore.Finalize()
+            objConstructionStore = Nothing
+            If objSchedGroupStorage IsNot Nothing Then objSchedGroupStorage.Finalize()
+            objSchedGroupStorage = Nothing
+            If objSchedsStorage IsNot Nothing Then objSchedsStorage.Finalize()
+            objSchedsStorage = Nothing
+            objRootStorage.Finalize()
+            objRootStorage = Nothing
+
+            GC.Collect()
+        End Try
 
     End Function
 
@@ -177,8 +184,12 @@ Friend Class clsQUAVOVEXSchedulerPreviewHelper
 
         ' open the existing schedule document
         Dim objRootStorage As dStorage = objStorageClass.OpenStorageFile(m_objNBSDocument.FileName, 16)
-        Dim objPrelimGroupStorage As dStorage = objRootStorage.OpenStorage("Prelims", 16)
-        Dim objSummaryStream As dStream = objPrelimGroupStorage.OpenStream("summaryStream", 16)
+        Dim objPrelimGroupStorage As dStorage = Nothing
+        Dim objSummaryStream As dStream = Nothing
+        Dim objLoadStream As dStream = Nothing
+        Try
+        objPrelimGroupStorage = objRootStorage.OpenStorage("Prelims", 16)
+        objSummaryStream = objPrelimGroupStorage.OpenStream("summaryStream", 16)
 
         'read the summary stream
         Dim values As Object
@@ -191,17 +202,19 @@ Friend Class clsQUAVOVEXSchedulerPreviewHelper
         strBuffer = New String(" "c, CInt(values))
         objSummaryStream.Get(-1, strBuffer)
         objSummaryStream.Finalize()
+        objSummaryStream = Nothing
 
         objSummaryDoc.LoadXml(strBuffer.ToString)                 'Summary Document
 
         'read the data stream
-        Dim objLoadStream As dStream = objPrelimGroupStorage.OpenStream("default", 16)
+        objLoadStream = objPrelimGroupStorage.OpenStream("default", 16)
         lngNull = New Long
         values = lngNull
         objLoadStream.VariantGet(0, values)
         strBuffer = New String(" "c, CInt(values))
         objLoadStream.Get(-1, strBuffer)
         objLoadStream.Finalize()
+        objLoadStream = Nothing
 
         'load the main xml document
         Dim strData As String
@@ -216,9 +229,13 @@ Friend Class clsQUAVOVEXSchedulerPreviewHelper
         'Load the remaining data
         objLoadDoc.LoadXml(strData)                'Actual Data
 
-        'Close the document
-        objPrelimGroupStorage.Finalize()
-        objRootStorage.Finalize()
+        Finally
+            If objSummaryStream IsNot Nothing Then objSummaryStream.Finalize()
+            If objLoadStream IsNot Nothing Then objLoadStream.Finalize()
+            'Close the document
+            If objPrelimGroupStorage IsNot Nothing Then objPrelimGroupStorage.Finalize()
+            objRootStorage.Finalize()
+        End Try
         GC.Collect()
         Dim objNode As XmlElement
         ' Clauses with no match keep their summary content. A key containing an apostrophe makes
