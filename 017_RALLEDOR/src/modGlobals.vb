@@ -253,7 +253,9 @@ Module modGlobals
 
         If strVolString <> "" Then
             Try
-                strExePath = CStr(My.Computer.Registry.LocalMachine.OpenSubKey(strVolString, False).GetValue(REGNAME_INSTALL_LOCATION))
+                Using objKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey(strVolString, False)
+                    strExePath = CStr(objKey.GetValue(REGNAME_INSTALL_LOCATION))
+                End Using
                 If File.Exists(strExePath) = False Then strExePath = ""
 
             Catch ex As Exception
@@ -289,7 +291,9 @@ Module modGlobals
 
         If strVolString <> "" Then
             Try
-                strExePath = CStr(My.Computer.Registry.LocalMachine.OpenSubKey(strVolString, False).GetValue(modGlobals.REGNAME_SCHED_INSTALLPATH)) & strExe
+                Using objKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey(strVolString, False)
+                    strExePath = CStr(objKey.GetValue(modGlobals.REGNAME_SCHED_INSTALLPATH)) & strExe
+                End Using
                 If File.Exists(strExePath) = False Then strExePath = ""
 
             Catch ex As Exception
@@ -315,7 +319,9 @@ Module modGlobals
         strExe = "QUAVOVEX Contract Administrator\QUAVOVEXContractAdministrator.exe"
 
         Try
-            strExePath = CStr(My.Computer.Registry.LocalMachine.OpenSubKey(strVolString, False).GetValue(modGlobals.REGNAME_CA_INSTALLPATH)) & strExe
+            Using objKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey(strVolString, False)
+                strExePath = CStr(objKey.GetValue(modGlobals.REGNAME_CA_INSTALLPATH)) & strExe
+            End Using
             If File.Exists(strExePath) = False Then strExePath = ""
 
         Catch ex As Exception

@@ -275,10 +275,11 @@ Partial Public Class ucDocumentViewer
                     ' If the key is missing, the path stays empty and Process.Start throws. The
                     ' Catch swallows that and any other launch failure, and the document is closed
                     ' either way.
-                    Dim ctKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\QUAVABEX Ltd.\NBS Tools")
+                    Using ctKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\QUAVABEX Ltd.\NBS Tools")
                     Dim strCTExe As String = ""
                     If ctKey IsNot Nothing Then strCTExe = My.Computer.FileSystem.CombinePath(ctKey.GetValue("InstallLocation"), "TalnoVel.exe")
                     System.Diagnostics.Process.Start(strCTExe, strFilename)
+                    End Using
                 Catch ex As Exception
                     ' do nothing
                 End Try
