@@ -228,6 +228,7 @@ Partial Public Class ucDocumentViewer
     Public Sub ShowAbout()
         Dim objAbout As New QuadeLix.frmAbout("Viewer", My.Application.Info.Version.ToString)
         objAbout.ShowDialog(Me)
+        objAbout.Dispose()
         ' The whole control is repainted after the modal About box closes.
         Invalidate(True)
     End Sub
@@ -371,6 +372,7 @@ Partial Public Class ucDocumentViewer
                 clsQUAVOVEXDocument.FileTypes.SpecifierStdPrelims
                 If m_objDocument.IsError Then
                     MessageBox.Show("Error opening specification")
+                    Cursor = System.Windows.Forms.Cursors.Default
                     Exit Sub
                 End If
 
@@ -384,6 +386,7 @@ Partial Public Class ucDocumentViewer
                         End While
                     End If
                 Catch ex As Exception
+                    Cursor = System.Windows.Forms.Cursors.Default
                     Exit Sub
                 End Try
 

@@ -307,6 +307,7 @@ Partial Public Class ucDocumentViewer
         Dim objfrmOptions As New frmOptions
 
         objfrmOptions.ShowDialog()
+        objfrmOptions.Dispose()
 
     End Sub
     ''' <summary>
