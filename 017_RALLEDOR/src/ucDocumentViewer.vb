@@ -104,7 +104,7 @@ Partial Public Class ucDocumentViewer
                 ' completion back to the UI thread before IsBusy is checked again.
                 Application.DoEvents()
 
-                If m_objWorker.IsBusy Then
+                If m_objWorker IsNot Nothing AndAlso m_objWorker.IsBusy Then
                     ' If the worker is still busy after one message pump, there is no waiting. The
                     ' reference is dropped and its handlers detached, and the background work may
                     ' still be running.
