@@ -389,9 +389,9 @@ Namespace Repositories
 
                 Return bResult
             Catch ex As Exception
-                ' Any failure, including AdditionalInfo that is not well-formed XML, is reported
-                ' as False, so no outstanding action blocks the flag.
-                Return False
+                ' Any failure, including AdditionalInfo that is not well-formed XML, is passed on
+                ' to the caller.
+                Throw
             End Try
         End Function
 
@@ -1048,9 +1048,12 @@ Namespace Repositories
                     Return 0
                 End If
 
-                ' Every action for the entity and its children is copied, whatever its status or
-                ' parked state. This includes copies already made for other parents.
-                Dim lstValidateAction = objContext.ValidateActions.Where(Function(a) (a.ItemID = objEntityID Or a.ParentEntityID = objEntityID))
+                ' Only pending, non-parked actions for the entity and its children are copied,
+                ' once for each item, guidance and parent entity, so copies already made for other
+                ' parents add no further copies.
+                Dim lstValidateAction = objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID Or a.ParentEntityID = objEntityID) And a.ActionStatus = 0 And a.IsParked = False)).ToList() _
+                                        .GroupBy(Function(a) New With {Key a.ItemID, Key a.ValidateGuidanceID, Key a.ParentEntityID}) _
+                                        .Select(Function(g) g.First()).ToList()
                 ' All copies made in one call share the same creation and modification timestamp.
                 Dim objTimeNow As Date = Date.Now
 
