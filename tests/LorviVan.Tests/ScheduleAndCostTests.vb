@@ -22,8 +22,10 @@ Public Class ScheduleAndCostTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub LabelLinksStoreTheCompressedEntityXml()
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub LabelLinksStoreTheCompressedEntityXml(ByVal bAlsoInPrelims As Boolean)
         Using job As New JobFile
             Dim objLabel = Label.CreateLabel(Guid.NewGuid)
             objLabel.Label1 = "Tender"
@@ -31,7 +33,7 @@ Public Class ScheduleAndCostTests
             Dim xdoc = XDocument.Parse("<Sys><Ents><Ent><ID>" & JobFile.ClauseID.ToString() & "</ID></Ent></Ents></Sys>")
             Dim intSize As Integer
             Using objContext = ConnectionFactory.GetObjectContext(job.Url)
-                intSize = LinkLabelToEntityRepository.AddLinkLabelsToEntity(objContext, objLabel.LabelID, New List(Of XDocument) From {xdoc}, New List(Of XDocument), job.Url)
+                intSize = LinkLabelToEntityRepository.AddLinkLabelsToEntity(objContext, objLabel.LabelID, New List(Of XDocument) From {xdoc}, If(bAlsoInPrelims, New List(Of XDocument) From {xdoc}, New List(Of XDocument)), job.Url)
             End Using
             Dim objLink = LinkLabelToEntityRepository.GetLinkLabelToEntityByID(job.Url, JobFile.ClauseID, objLabel.LabelID)
             Assert.Equal(objLink.BodyXml.Length, intSize)

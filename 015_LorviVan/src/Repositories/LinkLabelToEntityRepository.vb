@@ -91,8 +91,8 @@ Namespace Repositories
 
             Try
                 ' Duplicates are tracked per call. An entity repeated within one list gets one
-                ' link, but an entity present in both the system and the prelim list is added once
-                ' from each.
+                ' link, and an entity that the system list has already linked is not added again
+                ' from the prelim list.
                 Dim dctStoredEnts As New Dictionary(Of Guid, Entity)
                 For Each objXDocument As XDocument In lstEntityXML
                     ' Picks Ent elements at any depth below Ents children of the root, and Ent
@@ -110,7 +110,7 @@ Namespace Repositories
                             Dim objEntityFromDB As Entity = objContext.Entities.Where("it.EntityID = @id", _
                                                                                        New ObjectParameter("id", objEntityID)).First()
                             ' The first occurrence of an entity is the one whose XML is stored.
-                            If dctStoredEnts.ContainsKey(objEntityID) Then
+                            If dctStoredEnts.ContainsKey(objEntityID) OrElse objLabelFromDB.LinkLabelToEntities.Any(Function(l) l.EntityID = objEntityID) Then
                                 Continue For
                             Else
                                 dctStoredEnts.Add(objEntityID, objEntityFromDB)
