@@ -21,6 +21,19 @@ Public Class ReportAndLinkTests
     End Sub
 
     <Fact>
+    Public Sub SourceDocumentIsLinkedToAnEntityOnce()
+        Using job As New JobFile
+            Dim objSourceDocument = SourceDocument.CreateSourceDocument(Guid.NewGuid)
+            objSourceDocument.Title = "Site survey"
+            SourceDocumentRepository.AddSourceDocument(job.Url, objSourceDocument)
+            Dim lstDocuments As New List(Of SourceDocument) From {objSourceDocument}
+            LinkSourceDocumentToEntityRepository.AddLinkSourceDocumentsToEntity(job.Url, JobFile.ClauseID, lstDocuments, JobFile.SystemID, 1, Nothing)
+            LinkSourceDocumentToEntityRepository.AddLinkSourceDocumentsToEntity(job.Url, JobFile.ClauseID, lstDocuments, JobFile.SystemID, 1, Nothing)
+            Assert.Equal(objSourceDocument.SourceID, Assert.Single(LinkSourceDocumentToEntityRepository.GetLinkSourceDocumentToEntityByEntityID(job.Url, JobFile.ClauseID)).SourceID)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub KeywordLinkToAnEntityIsRemoved()
         Using job As New JobFile
             Assert.Equal(1, LinkKeywordToEntityRepository.CountKeywordLinksForEntityID(job.Url, JobFile.ClauseID))

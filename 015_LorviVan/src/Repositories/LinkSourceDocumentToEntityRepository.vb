@@ -57,7 +57,7 @@ Namespace Repositories
             Dim objEntity As Domain.Entity
 
             Try
-                ' Include loads the existing links so the Contains check below compares against
+                ' Include loads the existing links so the checks below compare against
                 ' them. First throws if the entity does not exist.
                 objEntity = objContext.Entities.Where("it.EntityID = @id", New ObjectParameter("id", objEntityID)).Include("LinkEntityToSourceDocuments").First()
 
@@ -65,7 +65,7 @@ Namespace Repositories
                     ' Source documents not found in the database are skipped without error. An
                     ' empty list still reaches SaveChanges, with nothing to save.
                     Dim objDbSourceDoc = objContext.SourceDocuments.Where("it.SourceID = @id", New ObjectParameter("id", objSourceDocument.SourceID)).FirstOrDefault()
-                    If objDbSourceDoc IsNot Nothing Then
+                    If objDbSourceDoc IsNot Nothing AndAlso Not objEntity.LinkEntityToSourceDocuments.Any(Function(l) l.SourceID = objSourceDocument.SourceID) Then
                         ' Every link added in one call gets the same parent entity and level.
                         Dim objLinkSourceDocumentToEntity As New Domain.LinkEntityToSourceDocument With {.SourceID = objSourceDocument.SourceID, _
                             .EntityID = objEntityID, .ParentEntityID = objParentEntityID, .Level = intLevel}
