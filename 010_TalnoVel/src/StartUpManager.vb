@@ -129,6 +129,8 @@ Public Class StartUpManager
 
                         ' Filename.
                         Dim strAnchor As String = fiMRU.FullName
+                        strAnchor = strAnchor.Replace("\", "\\")
+                        strAnchor = strAnchor.Replace("'", "\'")
                         ' Percent-encoded so the path fits inside the JavaScript string
                         ' literal, and OFS_OpenSpreadSheet decodes it. For example, a space
                         ' travels as %20.

@@ -82,8 +82,12 @@ Public Class StartUpManager
                         nothingAdded = False
                         .Append("<tr><td style='width: 25px; padding-left:1px; vertical-align: top; padding-top: 1px;'><img style='width:16px; height:16px;' src='" + QuadeLix.modMakeResource.MakeResource(QuadeLix.modMakeResource.enResType.Images, objFileItem.Image) + "' /></td>")
                         Dim strEncode As String = objInfo.FullName
-                        ' Percent-escaping keeps quotes, spaces and backslashes from breaking the
-                        ' href. For example, C:\a b.doc becomes C%3A%5Ca%20b.doc.
+                        ' The browser percent-decodes the script link before running it, so
+                        ' backslashes are doubled and apostrophes escaped for the JavaScript string
+                        ' literal. Percent-escaping keeps quotes and spaces from breaking the href.
+                        ' For example, C:\a b.doc becomes C%3A%5C%5Ca%20b.doc.
+                        strEncode = strEncode.Replace("\", "\\")
+                        strEncode = strEncode.Replace("'", "\'")
                         strEncode = Uri.EscapeDataString(strEncode)
                         .Append("<td style='width: 250px; padding-top: 3px;'><a title=""" + "Click to view document " + objFileItem.ShortName + """ href=""javascript:OpenFile('" + strEncode _
                                 + "')"" class=""aMRU"">" + objFileItem.ShortName + "</a></td>")
