@@ -211,15 +211,9 @@ Public Class SaveListManager
 
             e.Result = TransactionState.Success
 
-        Catch sqle As SQLiteException
+        Catch sqle As SQLiteException When sqle.ResultCode = SQLiteErrorCode.Busy
 
-            If sqle.ResultCode = SQLiteErrorCode.Busy Then
-                e.Result = TransactionState.Busy
-            Else
-                WriteLogEntry(enumItemSeverity.ProductionError,
-                              String.Format("Fatal error occurred during Save Editor - {0}", sqle.StackTrace))
-                e.Result = TransactionState.Failed
-            End If
+            e.Result = TransactionState.Busy
 
         Catch ex As Exception
 
@@ -314,15 +308,9 @@ Public Class SaveListManager
 
             e.Result = TransactionState.Success
 
-        Catch si As SQLiteException
+        Catch si As SQLiteException When si.ResultCode = SQLiteErrorCode.Busy
 
-            If si.ResultCode = SQLiteErrorCode.Busy Then
-                e.Result = TransactionState.Busy
-            Else
-                WriteLogEntry(enumItemSeverity.ProductionError,
-                              String.Format("Fatal error occurred during save all - {0}", si.StackTrace))
-                e.Result = TransactionState.Failed
-            End If
+            e.Result = TransactionState.Busy
 
         Catch ex As Exception
 
