@@ -19,7 +19,7 @@ Public Class clsScheduleDocument
     ' The list of headings in the outline, in document order. 
     ' This provides a quick way of generating the outline structure a lot quicker than
     ' reading folders from the file.
-    Private m_lstHeadings As Dictionary(Of String, SDHeading)
+    Private m_dictHeadings As Dictionary(Of String, SDHeading)
 
     ''' <summary>
     ''' Distinct trade names, in the order they are first met. Names are compared exactly, so case
@@ -52,7 +52,7 @@ Public Class clsScheduleDocument
         m_objRefSpec = New clsRefSpec(xmlRawSchedule.SelectSingleNode("//RefSpecRoot/Specification"))
 
         ' Headings
-        m_lstHeadings = New Dictionary(Of String, SDHeading)
+        m_dictHeadings = New Dictionary(Of String, SDHeading)
 
         Dim objHeading As SDHeading
         Dim xmlNode As XmlElement
@@ -63,7 +63,7 @@ Public Class clsScheduleDocument
         For Each xmlNode In xmlRawSchedule.SelectNodes("Outline/Heading")
             objHeading = New SDHeading(xmlNode)
             ' A repeated heading ID throws here.
-            m_lstHeadings.Add(objHeading.ID, objHeading)
+            m_dictHeadings.Add(objHeading.ID, objHeading)
         Next
 
         m_lstTrades = New List(Of String)
@@ -103,7 +103,7 @@ Public Class clsScheduleDocument
         Dim xmlDoc As New XmlDocument
 
         ' Schedule heading structure
-        m_lstHeadings = New Dictionary(Of String, SDHeading)
+        m_dictHeadings = New Dictionary(Of String, SDHeading)
 
         ' An empty stream leaves the headings empty and Trades as Nothing.
         xmlString = m_objFileAccessor.StreamLoad("Schedules/default", "SchedulePropertiesXML")
@@ -138,7 +138,7 @@ Public Class clsScheduleDocument
             ' from the expanded nodes.
             For Each xmlNode As XmlElement In xmlDoc.SelectNodes("Root/Outline/Heading")
                 objHeading = New SDHeading(xmlNode)
-                m_lstHeadings.Add(objHeading.ID, objHeading)
+                m_dictHeadings.Add(objHeading.ID, objHeading)
             Next
 
             'get List of Trades
@@ -163,7 +163,7 @@ Public Class clsScheduleDocument
         m_objRefSpec = New clsRefSpec(xmlRawSchedule.SelectSingleNode("//RefSpecRoot/Specification"))
 
         ' Headings
-        m_lstHeadings = New Dictionary(Of String, SDHeading)
+        m_dictHeadings = New Dictionary(Of String, SDHeading)
 
         Dim objHeading As SDHeading
         Dim xmlNode As XmlElement
@@ -171,7 +171,7 @@ Public Class clsScheduleDocument
 
         For Each xmlNode In xmlRawSchedule.SelectNodes("Outline/Heading")
             objHeading = New SDHeading(xmlNode)
-            m_lstHeadings.Add(objHeading.ID, objHeading)
+            m_dictHeadings.Add(objHeading.ID, objHeading)
         Next
 
         m_lstTrades = New List(Of String)
@@ -482,7 +482,7 @@ Public Class clsScheduleDocument
     Public Function GetHeadings() As List(Of SDHeading)
         Dim lstReturn As New List(Of SDHeading)
 
-        lstReturn.AddRange(m_lstHeadings.Values)
+        lstReturn.AddRange(m_dictHeadings.Values)
         Return lstReturn
     End Function
 
@@ -492,11 +492,11 @@ Public Class clsScheduleDocument
     ''' </summary>
     Public Function GetTotalNumberOfHeadings(Optional ByVal bDeep As Boolean = False) As Integer
         If bDeep = False Then
-            Return m_lstHeadings.Count
+            Return m_dictHeadings.Count
         Else
-            Dim result As Integer = m_lstHeadings.Count
+            Dim result As Integer = m_dictHeadings.Count
 
-            For Each head As SDHeading In m_lstHeadings.Values
+            For Each head As SDHeading In m_dictHeadings.Values
                 result += head.GetSubHeadingCount(True)
             Next
 
@@ -514,7 +514,7 @@ Public Class clsScheduleDocument
         Dim heading As SDHeading = Nothing
 
         For Each id As String In idList
-            m_lstHeadings.TryGetValue(id, heading)
+            m_dictHeadings.TryGetValue(id, heading)
             If Not heading Is Nothing Then
                 lstReturn.Add(heading)
             End If
@@ -537,7 +537,7 @@ Public Class clsScheduleDocument
         Dim lstReturn As New List(Of SDHeading)
 
         ' Headings for which GetCopyOfHeadingByTrade returns Nothing are left out.
-        For Each sHeading As SDHeading In m_lstHeadings.Values
+        For Each sHeading As SDHeading In m_dictHeadings.Values
 
             heading = sHeading.GetCopyOfHeadingByTrade(strTradeName, bSuppressNRWI)
 
