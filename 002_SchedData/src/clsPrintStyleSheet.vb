@@ -495,12 +495,12 @@ Public Class clsPrintStyleSheet
     ''' This returns a new list, so changing it does not change the sheet.
     ''' </summary>
     Public Function GetListOfHFStyles() As List(Of String)
-        Dim strResult As List(Of String)
+        Dim lstResult As List(Of String)
 
-        strResult = New List(Of String)
-        strResult.AddRange(m_HFStyles.Keys)
+        lstResult = New List(Of String)
+        lstResult.AddRange(m_HFStyles.Keys)
 
-        Return strResult
+        Return lstResult
     End Function
     ''' <summary>
     ''' Unlike GetSelectedStyle, an unknown name throws KeyNotFoundException here instead of
