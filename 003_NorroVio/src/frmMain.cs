@@ -63,8 +63,8 @@ namespace NorroVio
                 //loading up to replace the previously opened file then make sure
                 //it is an annotation file and load it up.
                 string strCFile = "";
-                foreach (string i in My.MyProject.Application.CommandLineArgs)
-                    strCFile = strCFile + i + " ";
+                foreach (string strArg in My.MyProject.Application.CommandLineArgs)
+                    strCFile = strCFile + strArg + " ";
 
                 strCFile = strCFile.TrimEnd(' ');
 
