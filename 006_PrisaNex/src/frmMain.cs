@@ -174,10 +174,10 @@ namespace PrisaNex {
         
         private void m_objOnlineUpdates_GetVersionsCompleted() {
             switch (m_objOnlineUpdates.SoftwareUpdateAvailable) {
-                case -1:
+                case (int)clsQUAVOVEXOnlineUpdates.enUpdate.Unknown:
                     Microsoft.VisualBasic.Interaction.MsgBox("Update information not available");
                     break;
-                case 0:
+                case (int)clsQUAVOVEXOnlineUpdates.enUpdate.None:
                     // The "up to date" message shows only when m_boolCheckUpdates is true; it is
                     // false from construction, so that message stays quiet unless it is set
                     // elsewhere.
@@ -185,7 +185,7 @@ namespace PrisaNex {
                         Microsoft.VisualBasic.Interaction.MsgBox("Your software is currently upto date");
                     }
                     break;
-                case 1:
+                case (int)clsQUAVOVEXOnlineUpdates.enUpdate.Available:
                     string strInfoURL = string.Format("{0}?Product={1}&Version={2}&KeyString={3}", m_objOnlineUpdates.InfoURL, "PrisaNex", PrisaNex.My.MyProject.Application.Info.Version, QuadeLix.modCommon.GetVolumeSerial(""));
                     new QuadeLix.frmUpdateWindow(m_objOnlineUpdates).Show();
                     break;
