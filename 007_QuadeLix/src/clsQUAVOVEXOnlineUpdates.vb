@@ -148,12 +148,12 @@ Public Class clsQUAVOVEXOnlineUpdates
                 Dim objCurrentversion As New Version(CurrentVersionNo)
                 If objThisVersion.CompareTo(objCurrentversion) < 0 OrElse _
                    (objRequiredVersion IsNot Nothing AndAlso objThisVersion.CompareTo(objRequiredVersion) < 0) Then
-                    Return 1
+                    Return enUpdate.Available
                 Else
-                    Return 0
+                    Return enUpdate.None
                 End If
             Catch ex As Exception
-                intReturn = -1
+                intReturn = enUpdate.Unknown
             End Try
 
             Return intReturn
