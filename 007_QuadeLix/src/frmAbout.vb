@@ -74,14 +74,14 @@ Public Class frmAbout
         ' Any value other than -1, 0 or 1 leaves "Checking for updates..." showing.
         Select Case m_objOnlineUpdates.SoftwareUpdateAvailable
 
-            Case -1
+            Case clsQUAVOVEXOnlineUpdates.enUpdate.Unknown
                 Me.lblNoUpdate.Text = "Update information not available"
 
-            Case 0
+            Case clsQUAVOVEXOnlineUpdates.enUpdate.None
                 Me.lblNoUpdate.Text = "Your software is currently up to date"
 
             ' The label and link share a position, so only one may be visible.
-            Case 1
+            Case clsQUAVOVEXOnlineUpdates.enUpdate.Available
                 ' Software Update Available !!
                 Me.lblNoUpdate.Visible = False
                 Me.linkUpdateAvailable.Visible = True
