@@ -117,13 +117,13 @@ Public Class clsRegistry
                                    ByVal SubKey As String, _
                                    ByVal ValueName As String, _
                                    ByRef Value As Integer)
-        Dim objtStr As Object = Nothing
+        Dim objValue As Object = Nothing
         ' Delegates to the Object overload. A missing key or value gives -1.
-        ReadRegistry(ParentKey, SubKey, ValueName, objtStr)
-        If Not (objtStr Is Nothing) Then
+        ReadRegistry(ParentKey, SubKey, ValueName, objValue)
+        If Not (objValue Is Nothing) Then
             ' DirectCast does not convert, so the stored value must be a DWORD. A string value
             ' throws here, outside any Try.
-            Value = DirectCast(objtStr, Integer)
+            Value = DirectCast(objValue, Integer)
         Else
             Value = -1
         End If
