@@ -179,9 +179,9 @@ Public Class frmCrashReport
             WriteReportToDisk()
 
             'Display email for user to send confidentially
-            Dim clsMapiSend As New clsEmail(Me.AxMAPISession1, Me.AxMAPIMessages1)
+            Dim objEmail As New clsEmail(Me.AxMAPISession1, Me.AxMAPIMessages1)
 
-            With clsMapiSend
+            With objEmail
                 .RecipDisplayName = "error.reports@vendor.example"
                 .Subject = m_strProduct & " " & m_strUpdateNumber & " error report"
                 .Message = String.Format("The file {0} is attached and ready to send with this message.", _
