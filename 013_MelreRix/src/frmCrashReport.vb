@@ -3,7 +3,7 @@ Imports System.Text
 Imports System.IO
 Public Class frmCrashReport
     Private m_objException As System.Exception
-    Private m_intUpdateNumber As String
+    Private m_strUpdateNumber As String
     Private m_strErrorReport As String
     Private m_strTempReportFile As String
     Private m_objAdditionalInfo As Dictionary(Of String, String)
@@ -43,7 +43,7 @@ Public Class frmCrashReport
         lblInfo3.Text = String.Format(lblInfo3.Text, strProductName)
 
         m_objException = objEx
-        m_intUpdateNumber = strUpdateNumber
+        m_strUpdateNumber = strUpdateNumber
         ' GetTempPath already ends with a separator, so nothing is added between folder and name.
         ' Spaces in the product name become underscores, giving
         ' <temp>\Product_Name_U<update>_error_report_<ddMMyy_hhmmss>.txt. The name is fixed once
@@ -51,7 +51,7 @@ Public Class frmCrashReport
         m_strTempReportFile = String.Format("{0}{1}_U{2}_error_report_{3}.txt", _
             Path.GetTempPath, _
             m_strReportProductName.Replace(" ", "_"), _
-            m_intUpdateNumber.ToString, _
+            m_strUpdateNumber.ToString, _
             Now.ToString("ddMMyy_hhmmss"))
 
         m_objAdditionalInfo = objAdditionalinfo
@@ -278,7 +278,7 @@ Public Class frmCrashReport
             objEmail = New clsEmail(AxMAPISession1, AxMAPIMessages1)
             With objEmail
                 .RecipDisplayName = "crash-reports@support.example"
-                .Subject = String.Format("{0} U{1} error report", m_strReportProductName, m_intUpdateNumber.ToString)
+                .Subject = String.Format("{0} U{1} error report", m_strReportProductName, m_strUpdateNumber.ToString)
                 .Message = String.Format("The file {0} is attached and ready to send with this message.", Path.GetFileName(m_strTempReportFile))
 
                 If chkContactMe.Checked Then
