@@ -610,21 +610,20 @@ Public Class clsAdminOptions
                            ByVal elemName As String, _
                            Optional ByVal objParentElement As System.Xml.XmlElement = Nothing)
         If Not m_boolIsInited Then Return
-        Dim elemParent As Xml.XmlElement
+        Dim elem As Xml.XmlElement
         If objParentElement Is Nothing Then
-            ' elemParent is the element being annotated, not its parent. The comment goes in as
-            ' its first child. If that element is not found, nothing is added but the document is
-            ' still marked dirty.
-            elemParent = m_elemFilePaths.SelectSingleNode(elemName)
+            ' The comment goes in as the first child of the element being annotated. If that
+            ' element is not found, nothing is added but the document is still marked dirty.
+            elem = m_elemFilePaths.SelectSingleNode(elemName)
         Else
-            elemParent = objParentElement.SelectSingleNode(elemName)
+            elem = objParentElement.SelectSingleNode(elemName)
         End If
         m_bIsDirty = True
 
-        If Not elemParent Is Nothing Then
+        If Not elem Is Nothing Then
             Dim elemComment As Xml.XmlComment
             elemComment = m_xmlDom.CreateComment(strComment)
-            elemParent.PrependChild(elemComment)
+            elem.PrependChild(elemComment)
         End If
     End Sub
 
