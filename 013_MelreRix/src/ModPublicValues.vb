@@ -2103,8 +2103,8 @@ Public Module modPublicValues
         objAssembly = System.Reflection.Assembly.GetExecutingAssembly()
         objStream = objAssembly.GetManifestResourceStream("MelreRix." & strResName)
         If objStream Is Nothing Then Return Nothing
-        Dim objIcon As New Bitmap(objStream)
-        Return objIcon
+        Dim objImage As New Bitmap(objStream)
+        Return objImage
     End Function
 
     ''' <summary>
