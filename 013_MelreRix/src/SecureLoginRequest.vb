@@ -5,8 +5,8 @@ Public Class SecureLoginRequest
 
     Private mDt As System.DateTime
     Private mAcceptableError As System.TimeSpan
-    Private Shared k(23) As Byte
-    Private Shared kiv(7) As Byte
+    Private Shared mKey(23) As Byte
+    Private Shared mIV(7) As Byte
     Private m_strCIS_URL As String
     Private m_strBRegs_URL As String
 
@@ -115,7 +115,7 @@ Public Class SecureLoginRequest
         Dim strData As String
         Try
             outputStream.Position = 0
-            EncryptTextStream(strInput, outputStream, k, kiv)
+            EncryptTextStream(strInput, outputStream, mKey, mIV)
             strData = Convert.ToBase64String(outputStream.ToArray)
         Finally
             outputStream.Close()
@@ -131,7 +131,7 @@ Public Class SecureLoginRequest
         Dim strData As String
         Try
             outputStream.Position = 0
-            strData = DecryptTextFromStream(outputStream, k, kiv)
+            strData = DecryptTextFromStream(outputStream, mKey, mIV)
         Finally
             outputStream.Close()
         End Try
