@@ -510,22 +510,22 @@ Public Class frmQUAVOVEXMsgBoxRevision
     End Sub
 
     Private Sub SetIconStyle(ByVal nMsgBoxStyle As MsgBoxStyle)
-        Dim nOtherButtonStyle As MsgBoxStyle
+        Dim nOnlyIconStyle As MsgBoxStyle
         ' YesNo + Question = 4 + 32 = 36; 36 - 4 leaves 32, the Question bit.
-        nOtherButtonStyle = nMsgBoxStyle - m_objButtonType
+        nOnlyIconStyle = nMsgBoxStyle - m_objButtonType
 
         ' Information is the icon when no icon bits are set.
         picIcon.Image = SystemIcons.Information.ToBitmap
 
         ' Exclamation (48) contains the Question (32) and Critical (16) bits, so it must be tested
         ' before them. Reordering would show Question for 48.
-        If (nOtherButtonStyle And MsgBoxStyle.Information) = MsgBoxStyle.Information Then
+        If (nOnlyIconStyle And MsgBoxStyle.Information) = MsgBoxStyle.Information Then
             picIcon.Image = SystemIcons.Information.ToBitmap
-        ElseIf (nOtherButtonStyle And MsgBoxStyle.Exclamation) = MsgBoxStyle.Exclamation Then
+        ElseIf (nOnlyIconStyle And MsgBoxStyle.Exclamation) = MsgBoxStyle.Exclamation Then
             picIcon.Image = SystemIcons.Exclamation.ToBitmap
-        ElseIf (nOtherButtonStyle And MsgBoxStyle.Question) = MsgBoxStyle.Question Then
+        ElseIf (nOnlyIconStyle And MsgBoxStyle.Question) = MsgBoxStyle.Question Then
             picIcon.Image = SystemIcons.Question.ToBitmap
-        ElseIf (nOtherButtonStyle And MsgBoxStyle.Critical) = MsgBoxStyle.Critical Then
+        ElseIf (nOnlyIconStyle And MsgBoxStyle.Critical) = MsgBoxStyle.Critical Then
             picIcon.Image = SystemIcons.Error.ToBitmap
         End If
     End Sub
