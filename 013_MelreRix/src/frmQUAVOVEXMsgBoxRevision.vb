@@ -373,7 +373,7 @@ Public Class frmQUAVOVEXMsgBoxRevision
     ''' </summary>
     Private Sub SetStandardMessage(ByVal strStandardMessage As String, ByVal bBold As Boolean)
         Dim currentHeight As Integer
-        Dim incrementWithExtraMessage As Integer        'however, it will be changed in future to adapt to some changes
+        Dim incrementWithStandardMessage As Integer        'however, it will be changed in future to adapt to some changes
         Dim i As Integer
         Dim lstArray() As String
 
@@ -404,38 +404,38 @@ Public Class frmQUAVOVEXMsgBoxRevision
         txtMessage.Height = GetStandardMessageHeight(txtMessage, strStandardMessage)
         ' Difference from the designer height of 60. It can be negative: a measured 28 gives -32,
         ' which moves the lower controls up and shrinks the form.
-        incrementWithExtraMessage = txtMessage.Height - currentHeight
+        incrementWithStandardMessage = txtMessage.Height - currentHeight
 
         'moving other non-visible objects down.
         'extra message and more label
-        lblMoreInfo.Top = lblMoreInfo.Top + incrementWithExtraMessage
-        txtExtraMessage.Top = txtExtraMessage.Top + incrementWithExtraMessage
+        lblMoreInfo.Top = lblMoreInfo.Top + incrementWithStandardMessage
+        txtExtraMessage.Top = txtExtraMessage.Top + incrementWithStandardMessage
 
         'links
-        LinkLabel1.Top = LinkLabel1.Top + incrementWithExtraMessage
-        LinkLabel2.Top = LinkLabel2.Top + incrementWithExtraMessage
-        LinkLabel3.Top = LinkLabel3.Top + incrementWithExtraMessage
-        LinkLabel4.Top = LinkLabel4.Top + incrementWithExtraMessage
-        LinkLabel5.Top = LinkLabel5.Top + incrementWithExtraMessage
+        LinkLabel1.Top = LinkLabel1.Top + incrementWithStandardMessage
+        LinkLabel2.Top = LinkLabel2.Top + incrementWithStandardMessage
+        LinkLabel3.Top = LinkLabel3.Top + incrementWithStandardMessage
+        LinkLabel4.Top = LinkLabel4.Top + incrementWithStandardMessage
+        LinkLabel5.Top = LinkLabel5.Top + incrementWithStandardMessage
 
         'links pictures
-        pbLink1.Top = pbLink1.Top + incrementWithExtraMessage
-        pbLink2.Top = pbLink2.Top + incrementWithExtraMessage
-        pbLink3.Top = pbLink3.Top + incrementWithExtraMessage
-        pbLink4.Top = pbLink4.Top + incrementWithExtraMessage
-        pbLink5.Top = pbLink5.Top + incrementWithExtraMessage
+        pbLink1.Top = pbLink1.Top + incrementWithStandardMessage
+        pbLink2.Top = pbLink2.Top + incrementWithStandardMessage
+        pbLink3.Top = pbLink3.Top + incrementWithStandardMessage
+        pbLink4.Top = pbLink4.Top + incrementWithStandardMessage
+        pbLink5.Top = pbLink5.Top + incrementWithStandardMessage
 
         'cmdButtons
-        btnYesOK.Top = btnYesOK.Top + incrementWithExtraMessage
-        btnNoCancel.Top = btnNoCancel.Top + incrementWithExtraMessage
-        btnCancel.Top = btnCancel.Top + incrementWithExtraMessage
-        btnHelp.Top = btnHelp.Top + incrementWithExtraMessage
+        btnYesOK.Top = btnYesOK.Top + incrementWithStandardMessage
+        btnNoCancel.Top = btnNoCancel.Top + incrementWithStandardMessage
+        btnCancel.Top = btnCancel.Top + incrementWithStandardMessage
+        btnHelp.Top = btnHelp.Top + incrementWithStandardMessage
 
         'Don't show me again check box
-        chkDontShowAgain.Top = chkDontShowAgain.Top + incrementWithExtraMessage
+        chkDontShowAgain.Top = chkDontShowAgain.Top + incrementWithStandardMessage
 
         'Increment form height
-        Me.Height = Me.Height + incrementWithExtraMessage
+        Me.Height = Me.Height + incrementWithStandardMessage
     End Sub
 
     ''' <summary>
