@@ -86,16 +86,16 @@ Friend Class clsQUAVOVEXSchedulerPreviewHelper
         objDOMSourceNBSDoc = m_objNBSDocument.GetSummaryXml()
 
         ' open the existing schedule document
-        Dim objRootStorage As dStorage = objStorageClass.OpenStorageFile(m_objNBSDocument.FileName, 16)
+        Dim objRootStorage As dStorage = objStorageClass.OpenStorageFile(m_objNBSDocument.FileName, STGM.STGM_SHARE_EXCLUSIVE)
         ' The storages open nested under the root and are finalized from the innermost outward
         ' after the transform.
         Dim objSchedsStorage As dStorage = Nothing
         Dim objSchedGroupStorage As dStorage = Nothing
         Dim objConstructionStore As dStorage = Nothing
         Try
-        objSchedsStorage = objRootStorage.OpenStorage("Schedules", 16)
-        objSchedGroupStorage = objSchedsStorage.OpenStorage("default", 16)
-        objConstructionStore = objSchedGroupStorage.OpenStorage("ConstructionStore", 16)
+        objSchedsStorage = objRootStorage.OpenStorage("Schedules", STGM.STGM_SHARE_EXCLUSIVE)
+        objSchedGroupStorage = objSchedsStorage.OpenStorage("default", STGM.STGM_SHARE_EXCLUSIVE)
+        objConstructionStore = objSchedGroupStorage.OpenStorage("ConstructionStore", STGM.STGM_SHARE_EXCLUSIVE)
 
         'get the Construction attribute key in the Xml
         Dim varValue As Object
@@ -110,7 +110,7 @@ Friend Class clsQUAVOVEXSchedulerPreviewHelper
             Dim objStream As dStream = Nothing
             Try
                 strKey = ojbXmlNode.Attributes.GetNamedItem("ID").InnerText
-                objStream = objConstructionStore.OpenStream(strKey, 16)
+                objStream = objConstructionStore.OpenStream(strKey, STGM.STGM_SHARE_EXCLUSIVE)
 
                 Dim lngStaticNull As New Long
 
@@ -183,13 +183,13 @@ Friend Class clsQUAVOVEXSchedulerPreviewHelper
         Dim objStorageClass As New dwStorageClass
 
         ' open the existing schedule document
-        Dim objRootStorage As dStorage = objStorageClass.OpenStorageFile(m_objNBSDocument.FileName, 16)
+        Dim objRootStorage As dStorage = objStorageClass.OpenStorageFile(m_objNBSDocument.FileName, STGM.STGM_SHARE_EXCLUSIVE)
         Dim objPrelimGroupStorage As dStorage = Nothing
         Dim objSummaryStream As dStream = Nothing
         Dim objLoadStream As dStream = Nothing
         Try
-        objPrelimGroupStorage = objRootStorage.OpenStorage("Prelims", 16)
-        objSummaryStream = objPrelimGroupStorage.OpenStream("summaryStream", 16)
+        objPrelimGroupStorage = objRootStorage.OpenStorage("Prelims", STGM.STGM_SHARE_EXCLUSIVE)
+        objSummaryStream = objPrelimGroupStorage.OpenStream("summaryStream", STGM.STGM_SHARE_EXCLUSIVE)
 
         'read the summary stream
         Dim values As Object
@@ -207,7 +207,7 @@ Friend Class clsQUAVOVEXSchedulerPreviewHelper
         objSummaryDoc.LoadXml(strBuffer.ToString)                 'Summary Document
 
         'read the data stream
-        objLoadStream = objPrelimGroupStorage.OpenStream("default", 16)
+        objLoadStream = objPrelimGroupStorage.OpenStream("default", STGM.STGM_SHARE_EXCLUSIVE)
         lngNull = New Long
         values = lngNull
         objLoadStream.VariantGet(0, values)
