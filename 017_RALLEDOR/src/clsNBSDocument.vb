@@ -485,7 +485,7 @@ Imports Desaware.StorageTools.dwStg
         Dim primeStor As dStorage = Nothing
         Dim schedStm As dStream = Nothing
         Dim svLength As Object
-        Dim strLength As String
+        Dim strStreamText As String
         Dim strBuffer As String = ""
 
         ' Opened for direct read without denying sharing, so a file that is already open elsewhere
@@ -512,11 +512,11 @@ Imports Desaware.StorageTools.dwStg
         schedStm.VariantGet(0, svLength)
 
         ' The string is pre-sized to the count read into svLength before Get fills it.
-        strLength = New String(" ", CType(svLength, Integer))
+        strStreamText = New String(" ", CType(svLength, Integer))
 
-        schedStm.Get(-1, strLength)
+        schedStm.Get(-1, strStreamText)
 
-        strBuffer = strLength.ToString
+        strBuffer = strStreamText.ToString
 
         Finally
         If Not schedStm Is Nothing Then
