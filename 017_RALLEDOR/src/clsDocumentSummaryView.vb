@@ -212,11 +212,11 @@ Option Explicit On
             Else
                 ' CInt rounds to the nearest whole number with ties going to the even one, so 0.5
                 ' gives index 4, 0.0625 gives 0 and 0.9375 gives 8.
-                Dim lngPieIndex As Integer = CInt((dbFractComplete * 8))
+                Dim intPieIndex As Integer = CInt((dbFractComplete * 8))
                 ' Rounding can reach 8 below full completion, e.g. 0.95 * 8 = 7.6 rounds to 8.
                 ' Such fractions are held at the 7/8 pie so that only a fraction of exactly 1 or
                 ' more shows a full pie.
-                If lngPieIndex = 8 And dbFractComplete < 1 Then
+                If intPieIndex = 8 And dbFractComplete < 1 Then
                     If bSmallImage Then
                         Return System.Convert.ToInt32(clsNodeTag.NodeImageIndices.pink875)
                     Else
@@ -226,9 +226,9 @@ Option Explicit On
                     ' The pie image is pink0 plus an offset of 0 to 8, so the nine images must
                     ' follow pink0 in order in NodeImageIndices. A fraction above 1 or below 0
                     ' gives an offset outside that range.
-                    Return System.Convert.ToInt32(clsNodeTag.NodeImageIndices.pink0) + lngPieIndex
+                    Return System.Convert.ToInt32(clsNodeTag.NodeImageIndices.pink0) + intPieIndex
                 Else
-                    Return System.Convert.ToInt32(clsNodeTag.NodeImageIndices.expand_pink0) + lngPieIndex
+                    Return System.Convert.ToInt32(clsNodeTag.NodeImageIndices.expand_pink0) + intPieIndex
                 End If
             End If
         Catch excError As System.Exception
