@@ -392,23 +392,23 @@ Partial Public Class ucDocumentViewer
 
                 Select Case objNodeTag.NodeType
                     Case clsNodeTag.NodeTypes.SpecWorksection
-                        ' Get the worksection key from the clause node
-                        Dim strSectionKey As String = CStr(objNodeTag.ParentNodeTag.XmlAttributes.Item("key"))
-                        ' Get the task key from the clause node
-                        Dim strTaskKey As String = CStr(objNodeTag.XmlAttributes.Item("key"))
-                        ' Get the task title from the clause node
-                        Dim strTaskTitle As String = CStr(objNodeTag.XmlAttributes.Item("title"))
+                        ' Get the group key from the parent node
+                        Dim strGroupKey As String = CStr(objNodeTag.ParentNodeTag.XmlAttributes.Item("key"))
+                        ' Get the worksection key from the node
+                        Dim strWorksectionKey As String = CStr(objNodeTag.XmlAttributes.Item("key"))
+                        ' Get the worksection title from the node
+                        Dim strWorksectionTitle As String = CStr(objNodeTag.XmlAttributes.Item("title"))
 
-                        m_objDocumentPreviewView.DisplayWorksectionPreview(m_objDocument, strSectionKey, strTaskKey, strTaskTitle)
+                        m_objDocumentPreviewView.DisplayWorksectionPreview(m_objDocument, strGroupKey, strWorksectionKey, strWorksectionTitle)
 
                     Case clsNodeTag.NodeTypes.SpecSched
-                        Dim strSectionKey As String = CStr(objNodeTag.ParentNodeTag.XmlAttributes.Item("key"))
-                        ' Get the task key from the clause node
-                        Dim strTaskKey As String = CStr(objNodeTag.XmlAttributes.Item("key"))
-                        ' Get the task title from the clause node
-                        Dim strTaskTitle As String = CStr(objNodeTag.XmlAttributes.Item("title"))
+                        Dim strGroupKey As String = CStr(objNodeTag.ParentNodeTag.XmlAttributes.Item("key"))
+                        ' Get the worksection key from the node
+                        Dim strWorksectionKey As String = CStr(objNodeTag.XmlAttributes.Item("key"))
+                        ' Get the worksection title from the node
+                        Dim strWorksectionTitle As String = CStr(objNodeTag.XmlAttributes.Item("title"))
 
-                        Me.m_objDocumentPreviewView.DisplaySpecSchedulePreview(m_objDocument, strSectionKey, strTaskKey, strTaskTitle)
+                        Me.m_objDocumentPreviewView.DisplaySpecSchedulePreview(m_objDocument, strGroupKey, strWorksectionKey, strWorksectionTitle)
 
                     Case clsNodeTag.NodeTypes.SpecTitlePage
                         ' Get the document type from the clause node
