@@ -569,7 +569,7 @@ Public Class clsDocumentPreviewView
                 Dim objWriter As New IO.StreamWriter(objStream, System.Text.Encoding.Default)
 
                 'do the xslt transform - the job data screen
-                objXslTransform.Transform(DirectCast(objXmlDoc, IXPathNavigable), DirectCast(Nothing, XsltArgumentList), objWriter)
+                objXslTransform.Transform(objXmlDoc, Nothing, objWriter)
                 ' StreamWriter buffers its output, so it must be flushed before the seek or part
                 ' of the page would be missing from the stream.
                 objWriter.Flush()
