@@ -97,12 +97,12 @@ Friend Class clsSchedDoc
 
 
                     objXSLTDoc.LoadXml(My.Resources.NBStNConvert)
-                    objXSLTProc.Load(DirectCast(objXSLTDoc, System.Xml.XPath.IXPathNavigable))
+                    objXSLTProc.Load(objXSLTDoc)
 
                     Dim objStringBuilder As New System.Text.StringBuilder
                     Dim objWriter As Xml.XmlWriter = Xml.XmlWriter.Create(objStringBuilder)
 
-                    objXSLTProc.Transform(DirectCast(objXMLDoc, System.Xml.XPath.IXPathNavigable), objWriter)
+                    objXSLTProc.Transform(objXMLDoc, objWriter)
 
                     ' The writer must be closed before the builder is read, or buffered output may
                     ' be missing from the string.
@@ -137,12 +137,12 @@ Friend Class clsSchedDoc
 
 
                     objXSLTDoc.LoadXml(My.Resources.NBStNConvert)
-                    objXSLTProc.Load(DirectCast(objXSLTDoc, System.Xml.XPath.IXPathNavigable))
+                    objXSLTProc.Load(objXSLTDoc)
 
                     Dim objStringBuilder As New System.Text.StringBuilder
                     Dim objWriter As Xml.XmlWriter = Xml.XmlWriter.Create(objStringBuilder)
 
-                    objXSLTProc.Transform(DirectCast(objXMLDoc, System.Xml.XPath.IXPathNavigable), objWriter)
+                    objXSLTProc.Transform(objXMLDoc, objWriter)
 
                     objWriter.Close()
 
