@@ -333,7 +333,7 @@ Partial Public Class ucAnnotationControl
             'removed as this signifies a carriage return see FormatDisplayString
             If strText <> "" Then
 
-                'View 122 change \ to /
+                'change \ to /
                 strText = strText.Replace("\", "/")
                 'format the text as the display string will be used in its html format again
                 'this changes the <p>, <r>, <i> etc to actual values
