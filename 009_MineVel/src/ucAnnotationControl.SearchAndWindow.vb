@@ -172,7 +172,7 @@ Partial Public Class ucAnnotationControl
                         Dim strCHMFullPath As String = IO.Path.Combine(CType(rk.GetValue("QUAVOVEXLibLocation"), String), strChmName)
 
                         If IO.File.Exists(strCHMFullPath) Then
-                            Call modAnnot.HTMLHelp(Me.Handle, strCHMFullPath, 3, 0) 'Press ^F in manufacturers info tab
+                            Call modAnnot.HTMLHelp(Me.Handle, strCHMFullPath, HTMLHelpCommand.HH_DISPLAY_SEARCH, 0) 'Press ^F in manufacturers info tab
                         End If
                         End Using
 
