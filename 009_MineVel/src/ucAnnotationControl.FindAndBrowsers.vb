@@ -233,29 +233,29 @@ Partial Public Class ucAnnotationControl
 
     Private Sub tvFilePreview_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvFilePreview.AfterSelect
 
-        Dim bIsDisabledNode As Boolean = False
+        Dim bIsCopyableNode As Boolean = False
         If tvFilePreview.SelectedNode IsNot Nothing Then
             ' Every node Tag must be a clsNodeTag, or CType throws.
             Select Case (CType(tvFilePreview.SelectedNode.Tag, clsNodeTag).NodeType)
                 Case clsNodeTag.NodeTypes.SpecClause, clsNodeTag.NodeTypes.SchedConstruction, clsNodeTag.NodeTypes.SchedPrelimClause, clsNodeTag.NodeTypes.CostTrackingParent, clsNodeTag.NodeTypes.CostTrackingChild
                     ' True here enables the copy buttons below. Clause-type and Create-type nodes
                     ' set it; all other nodes, and no selection, leave it False.
-                    bIsDisabledNode = True
+                    bIsCopyableNode = True
                 Case clsNodeTag.NodeTypes.CreatePrelim, clsNodeTag.NodeTypes.CreateGroup, clsNodeTag.NodeTypes.CreateSubGroup, clsNodeTag.NodeTypes.CreateWorkSection, clsNodeTag.NodeTypes.CreateSystem, clsNodeTag.NodeTypes.CreateProduct
-                    bIsDisabledNode = True
+                    bIsCopyableNode = True
                 Case Else
-                    bIsDisabledNode = False
+                    bIsCopyableNode = False
             End Select
         End If
 
         ' While this global is set, the copy buttons are always disabled, whatever node is
         ' selected.
         If g_bDisableAnnotationButton Then
-            bIsDisabledNode = False
+            bIsCopyableNode = False
         End If
 
-        btnCopy.Enabled = bIsDisabledNode
-        tsbCopy.Enabled = bIsDisabledNode
+        btnCopy.Enabled = bIsCopyableNode
+        tsbCopy.Enabled = bIsCopyableNode
 
         ' The guidance or manufacturer panel is refreshed only while it is shown.
         If btn_ShowHideGuMa.Checked = True Then
