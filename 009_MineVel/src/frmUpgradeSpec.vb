@@ -9,15 +9,15 @@ Public Class frmUpgradeSpec
         ' This call is required by the designer.
         InitializeComponent()
 
-        Dim intLastBackSlash As Integer = strSpecURL.LastIndexOf("\") + 1
-        ' Start of the file name is just past the last backslash, and intLastDot is a length, not
-        ' a position. For C:\jobs\a.xml the start is 8 and the length is 9 - 8 = 1, giving "a".
-        Dim intLastDot As Integer = strSpecURL.LastIndexOf(".") - intLastBackSlash
+        Dim intTitleStart As Integer = strSpecURL.LastIndexOf("\") + 1
+        ' Start of the file name is just past the last backslash, and its length runs to the last
+        ' dot. For C:\jobs\a.xml the start is 8 and the length is 9 - 8 = 1, giving "a".
+        Dim intTitleLength As Integer = strSpecURL.LastIndexOf(".") - intTitleStart
         Me.Text = "Annotator"
 
         lblCaption.Text = String.Format(lblCaption.Text, "Annotator")
 
-        lblSpecTitle.Text = strSpecURL.Substring(intLastBackSlash, intLastDot) ' remove leading \ and .xml or .QUAVOVEX
+        lblSpecTitle.Text = strSpecURL.Substring(intTitleStart, intTitleLength) ' remove leading \ and .xml or .QUAVOVEX
         lblDateModified.Text = String.Format(lblDateModified.Text, IO.File.GetLastWriteTime(strSpecURL))
     End Sub
 
