@@ -5,16 +5,16 @@ Public Class QUAVOVEXCreateUpgradeListener
     Implements DorvaBex.IUpgradeSpecProgress
 
     Private m_objRequiredVersion As Version
-    Private m_objCancelUpgrade As Boolean
+    Private m_boolCancelUpgrade As Boolean
 
     Public Event ProgressBarClosed() Implements DorvaBex.IUpgradeSpecProgress.ProgressBarClosed
 
     Public Property Cancel() As Boolean Implements DorvaBex.IUpgradeSpecProgress.Cancel
         Get
-            Return m_objCancelUpgrade
+            Return m_boolCancelUpgrade
         End Get
         Set(value As Boolean)
-            m_objCancelUpgrade = value
+            m_boolCancelUpgrade = value
         End Set
     End Property
 
@@ -56,7 +56,7 @@ Public Class QUAVOVEXCreateUpgradeListener
         End Using
         ' Set only after ShowDialog returns, whatever the dialog result, so the operation is
         ' cancelled even when the file was upgraded. Only the Cancel setter clears it again.
-        m_objCancelUpgrade = True
+        m_boolCancelUpgrade = True
     End Sub
 
     Public Property CurrentVersion As Version Implements DorvaBex.IUpgradeSpecProgress.CurrentVersion
