@@ -377,20 +377,20 @@ Friend Class clsSpecDoc
             Dim strResultPath As String = ""
             Dim strLocatePath As String = ""
 
-            Dim m_strRegKey As String = "" 'registry key
+            Dim strRegKey As String = "" 'registry key
             'registry key
             Select Case GetSpecType(m_strFileName)
                 Case SpecFileTypes.Building
-                    m_strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Building\Options"
+                    strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Building\Options"
                     Dim RK As Microsoft.Win32.RegistryKey = Nothing
                     Try
 
-                        RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
+                        RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                         If RK Is Nothing Then
                             'try the Wow six-four path
-                            m_strRegKey = "SOFTWARE\Wow6432Node\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Building\Options"
+                            strRegKey = "SOFTWARE\Wow6432Node\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Building\Options"
 
-                            RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
+                            RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
 
                             If RK Is Nothing Then
                                 'no reg key or registry sorted now
@@ -493,15 +493,15 @@ Friend Class clsSpecDoc
                     Return strResultPath & strLocatePath
 
                 Case SpecFileTypes.ES
-                    m_strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\Engineering Services\Options"
+                    strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\Engineering Services\Options"
 
                     Dim RK As Microsoft.Win32.RegistryKey = Nothing
                     Try
-                        RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
+                        RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                         If RK Is Nothing Then
                             'try the Wow six-four path
-                            m_strRegKey = "SOFTWARE\Wow6432Node\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Engineering Services\Options"
-                            RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
+                            strRegKey = "SOFTWARE\Wow6432Node\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Engineering Services\Options"
+                            RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                             If RK Is Nothing Then
                                 'no reg key or registry sorted now
                                 Return "InvalidRegistry"
@@ -611,15 +611,15 @@ Friend Class clsSpecDoc
                     Return strResultPath & strLocatePath
 
                 Case SpecFileTypes.Landscape
-                    m_strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Landscape\Options"
+                    strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Landscape\Options"
 
                     Dim RK As Microsoft.Win32.RegistryKey = Nothing
                     Try
-                        RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
+                        RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                         If RK Is Nothing Then
                             'try the Wow six-four path
-                            m_strRegKey = "SOFTWARE\Wow6432Node\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Landscape\Options"
-                            RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
+                            strRegKey = "SOFTWARE\Wow6432Node\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Landscape\Options"
+                            RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                             If RK Is Nothing Then
                                 'no reg key or registry sorted now
                                 Return "InvalidRegistry"
