@@ -453,7 +453,7 @@ Friend Class clsSpecDoc
                                 strLocatePath = strLocatePath.Replace("%2", strCode)
                             Case clsNodeTag.NodeTypes.SpecClause
 
-                                Dim int As Integer = 0
+                                Dim intClauseNumber As Integer = 0
                                 If strCode.EndsWith("!") Then
                                     strLocatePath = "SV/%1/%2/%1%2s_Contents.htm"
 
@@ -477,14 +477,14 @@ Friend Class clsSpecDoc
                                         Case "3"
                                             strLocatePath = "MW/%1/%2/Cl/%1%2M_Cl_%3.htm"
                                     End Select
-                                    If Integer.TryParse(strCode, int) = False Then
+                                    If Integer.TryParse(strCode, intClauseNumber) = False Then
                                         strLocatePath = "QUAVOVEXGuidance_Bd_Full.htm"
                                         Exit Select
                                     End If
                                 End If
                                 strLocatePath = strLocatePath.Replace("%1", objNodeTagwd.XmlAttributes("groupCode"))
                                 strLocatePath = strLocatePath.Replace("%2", objNodeTagwd.XmlAttributes("wsCode"))
-                                strLocatePath = strLocatePath.Replace("%3", int.ToString("D5"))
+                                strLocatePath = strLocatePath.Replace("%3", intClauseNumber.ToString("D5"))
                         End Select
 
                     End If
@@ -573,7 +573,7 @@ Friend Class clsSpecDoc
                                 End If
                             Case clsNodeTag.NodeTypes.SpecClause
 
-                                Dim int As Integer = 0
+                                Dim intClauseNumber As Integer = 0
                                 If strCode.EndsWith("!") Then
                                     strLocatePath = "ESC/%1/%2/%1%2c_Contents.htm"
                                     'change code to contents file
@@ -596,14 +596,14 @@ Friend Class clsSpecDoc
                                             strLocatePath = "ESC/%1/%2/Cl/%1%2C_Cl_%3.htm"
                                     End Select
 
-                                    If Integer.TryParse(strCode, int) = False Then
+                                    If Integer.TryParse(strCode, intClauseNumber) = False Then
                                         strLocatePath = "QUAVOVEXGuidance_ES_Full.htm"
                                         Exit Select
                                     End If
                                 End If
                                 strLocatePath = strLocatePath.Replace("%1", objNodeTagES.XmlAttributes("groupCode"))
                                 strLocatePath = strLocatePath.Replace("%2", objNodeTagES.XmlAttributes("wsCode"))
-                                strLocatePath = strLocatePath.Replace("%3", int.ToString("D5"))
+                                strLocatePath = strLocatePath.Replace("%3", intClauseNumber.ToString("D5"))
                         End Select
                     End If
 
@@ -665,19 +665,19 @@ Friend Class clsSpecDoc
                                 strLocatePath = strLocatePath.Replace("%2", strCode)
                             Case clsNodeTag.NodeTypes.SpecClause
 
-                                Dim int As Integer = 0
+                                Dim intClauseNumber As Integer = 0
                                 If strCode.EndsWith("!") Then
                                     strLocatePath = "IV/%1/%2/%1%2I_Contents.htm"
                                 Else
                                     strLocatePath = "IV/%1/%2/Cl/%1%2I_Cl_%3.htm"
-                                    If Integer.TryParse(strCode, int) = False Then
+                                    If Integer.TryParse(strCode, intClauseNumber) = False Then
                                         strLocatePath = "QUAVOVEXGuidance_LS.htm"
                                         Exit Select
                                     End If
                                 End If
                                 strLocatePath = strLocatePath.Replace("%1", objNodeTagLS.XmlAttributes("groupCode"))
                                 strLocatePath = strLocatePath.Replace("%2", objNodeTagLS.XmlAttributes("wsCode"))
-                                strLocatePath = strLocatePath.Replace("%3", int.ToString("D5"))
+                                strLocatePath = strLocatePath.Replace("%3", intClauseNumber.ToString("D5"))
                         End Select
 
                     End If
