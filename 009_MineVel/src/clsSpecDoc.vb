@@ -257,19 +257,19 @@ Friend Class clsSpecDoc
                 If objNode.GetAttribute("isScheduleGroup") = "1" Then
                     Return ImageIndexes.EsQuavovexSchedOpenFolder
                 Else    'node didn't return a pie diagram value therefore set mid open folder
-                    Dim d As Double
-                    Dim f As Integer
+                    Dim dblFractComplete As Double
+                    Dim intPieIndex As Integer
                     Try
-                        d = Convert.ToDouble(objNode.GetAttribute("fractcomplete"))
+                        dblFractComplete = Convert.ToDouble(objNode.GetAttribute("fractcomplete"))
                         'turn into int
                         If objNode.GetAttribute("signedoff") = "1" Then
                             Return ImageIndexes.Exclude 'needs signed-off pie chart
                         Else
                             'gives us a range from 0 to 8, a not quite complete value stays below the full pie
-                            f = CInt(d * 8)
-                            If f = 8 And d < 1 Then Return ImageIndexes.MidPie7
+                            intPieIndex = CInt(dblFractComplete * 8)
+                            If intPieIndex = 8 And dblFractComplete < 1 Then Return ImageIndexes.MidPie7
 
-                            Return CType(Convert.ToInt32(ImageIndexes.MidPie0) + f, ImageIndexes)
+                            Return CType(Convert.ToInt32(ImageIndexes.MidPie0) + intPieIndex, ImageIndexes)
                         End If
                     Catch ex As Exception
                         Return ImageIndexes.MidPie0
@@ -279,19 +279,19 @@ Friend Class clsSpecDoc
                 If objNode.GetAttribute("isExcelTable") = "1" Then
                     Return ImageIndexes.EsQuavovexSchedFolder
                 Else
-                    Dim d As Double
-                    Dim f As Integer
+                    Dim dblFractComplete As Double
+                    Dim intPieIndex As Integer
                     Try
-                        d = Convert.ToDouble(objNode.GetAttribute("fractcomplete"))
+                        dblFractComplete = Convert.ToDouble(objNode.GetAttribute("fractcomplete"))
                         'turn into int
                         If objNode.GetAttribute("signedoff") = "1" Then
                             Return ImageIndexes.SignedOffSmall
                         Else
                             'gives us a range from 0 to 8, a not quite complete value stays below the full pie
-                            f = CInt(d * 8)
-                            If f = 8 And d < 1 Then Return ImageIndexes.SmPie7
+                            intPieIndex = CInt(dblFractComplete * 8)
+                            If intPieIndex = 8 And dblFractComplete < 1 Then Return ImageIndexes.SmPie7
 
-                            Return CType(Convert.ToInt32(ImageIndexes.SmPie0) + f, ImageIndexes)
+                            Return CType(Convert.ToInt32(ImageIndexes.SmPie0) + intPieIndex, ImageIndexes)
                         End If
                     Catch ex As Exception
                         Return ImageIndexes.SmPie0
