@@ -832,13 +832,13 @@ Friend Class clsSpecDoc
         Dim strOutput As String = ""
         Dim strDefault As String = value
         Dim lPointer As Long
-        Dim strL3Test As String = ""
+        Dim strChar As String = ""
         Try
             value = Trim(value)
             For lPointer = 1 To Len(value)
-                strL3Test = Mid(value, CInt(lPointer), 1)
+                strChar = Mid(value, CInt(lPointer), 1)
                 If IsNumeric(Mid(value, CInt(lPointer), 1)) Then
-                    strOutput &= strL3Test
+                    strOutput &= strChar
                 End If
             Next
 
