@@ -140,7 +140,7 @@ Friend Class clsCreateDoc : Implements iQUAVOVEXDoc
       xmlDocElem = xmlRetVal.DocumentElement
 
       Dim objNodes As XElement
-      Dim objNodeAttr, objNodeAttr0, objNodeAttr1, objNodeAttr2, objNodeAttr6, objNodeAttr3, objNodeAttr4, objNodeAttr5, objNodeAttr7, objNodeAttr8 As XAttribute
+      Dim objNodeTextAttr, objCodeAttr, objGroupCodeAttr, objNodeTypeAttr, objClauseNumberAttr, objTitleAttr, objWorkSectionCodeAttr, objCopyTextAttr, objSubGroupCodeAttr, objSuffixAttr As XAttribute
       Dim recGroup, recWorksection, recSubgroup As ClassificationItem
       Dim groupCode As String
 
@@ -171,23 +171,23 @@ Friend Class clsCreateDoc : Implements iQUAVOVEXDoc
           End If
 
           groupCode = recGroup.Notation.Replace("_", "-")
-          objNodeAttr = New XAttribute("NodeText", String.Format("{0} {1}", groupCode, recGroup.Title))
-          objNodeAttr0 = New XAttribute("Code", recGroup.Notation)
+          objNodeTextAttr = New XAttribute("NodeText", String.Format("{0} {1}", groupCode, recGroup.Title))
+          objCodeAttr = New XAttribute("Code", recGroup.Notation)
           If pm = True Then
-            objNodeAttr2 = New XAttribute("NodeType", "CreateProjectManagement")
+            objNodeTypeAttr = New XAttribute("NodeType", "CreateProjectManagement")
           Else
-            objNodeAttr2 = New XAttribute("NodeType", "CreateGroup")
+            objNodeTypeAttr = New XAttribute("NodeType", "CreateGroup")
           End If
           ' An empty title is shown as "Untitled" here, but NodeText still uses the raw title.
-          objNodeAttr3 = New XAttribute("Title", If(String.IsNullOrEmpty(recGroup.Title), "Untitled", recGroup.Title))
-          objNodeAttr5 = New XAttribute("CopyText", String.Format("{0} {1}", groupCode, If(String.IsNullOrEmpty(recGroup.Title), "Untitled", recGroup.Title)))
-          xmlElement.Add(objNodeAttr, objNodeAttr0, objNodeAttr2, objNodeAttr3, objNodeAttr5)
+          objTitleAttr = New XAttribute("Title", If(String.IsNullOrEmpty(recGroup.Title), "Untitled", recGroup.Title))
+          objCopyTextAttr = New XAttribute("CopyText", String.Format("{0} {1}", groupCode, If(String.IsNullOrEmpty(recGroup.Title), "Untitled", recGroup.Title)))
+          xmlElement.Add(objNodeTextAttr, objCodeAttr, objNodeTypeAttr, objTitleAttr, objCopyTextAttr)
 
           objNodes.Add(xmlElement)
 
           ' This attribute is reused on every descendant. LINQ to XML clones an attribute that
           ' already has a parent when it is added, so each node gets its own copy.
-          objNodeAttr1 = New XAttribute("GroupCode", recGroup.Notation)
+          objGroupCodeAttr = New XAttribute("GroupCode", recGroup.Notation)
 
           'make subgroup node
           Dim recSubGroups = recGroup.GetSubGroups(True)
@@ -208,15 +208,15 @@ Friend Class clsCreateDoc : Implements iQUAVOVEXDoc
               groupCode = recSubgroup.Notation.Split(CChar("_"))(1)
 
               xmlChildElement = New XElement("TreeNode")
-              objNodeAttr = New XAttribute("NodeText", String.Format("{0} {1}", groupCode, recSubgroup.Title))
-              objNodeAttr0 = New XAttribute("Code", recSubgroup.Notation)
-              objNodeAttr2 = New XAttribute("NodeType", "CreateSubGroup")
-              objNodeAttr3 = New XAttribute("Title", If(String.IsNullOrEmpty(recSubgroup.Title), "Untitled", recSubgroup.Title))
-              objNodeAttr5 = New XAttribute("CopyText", String.Format("{0} {1}", groupCode, recSubgroup.Title))
-              xmlChildElement.Add(objNodeAttr, objNodeAttr0, objNodeAttr2, objNodeAttr3, objNodeAttr5, objNodeAttr1)
+              objNodeTextAttr = New XAttribute("NodeText", String.Format("{0} {1}", groupCode, recSubgroup.Title))
+              objCodeAttr = New XAttribute("Code", recSubgroup.Notation)
+              objNodeTypeAttr = New XAttribute("NodeType", "CreateSubGroup")
+              objTitleAttr = New XAttribute("Title", If(String.IsNullOrEmpty(recSubgroup.Title), "Untitled", recSubgroup.Title))
+              objCopyTextAttr = New XAttribute("CopyText", String.Format("{0} {1}", groupCode, recSubgroup.Title))
+              xmlChildElement.Add(objNodeTextAttr, objCodeAttr, objNodeTypeAttr, objTitleAttr, objCopyTextAttr, objGroupCodeAttr)
               xmlElement.Add(xmlChildElement)
 
-              objNodeAttr7 = New XAttribute("SubGroupCode", recSubgroup.Notation)
+              objSubGroupCodeAttr = New XAttribute("SubGroupCode", recSubgroup.Notation)
 
               For Each recWorksection In recSubgroup.GetWorkSections(True)
                 'generate nodes for prelim/worksections
@@ -224,27 +224,27 @@ Friend Class clsCreateDoc : Implements iQUAVOVEXDoc
                   ' Work section notations need at least three underscore-separated parts.
                   groupCode = recWorksection.Notation.Split(CChar("_"))(2)
                   xmlSubChildElement = New XElement("TreeNode")
-                  objNodeAttr = New XAttribute("NodeText", String.Format("{0} {1}", groupCode, recWorksection.Title))
-                  objNodeAttr0 = New XAttribute("Code", recWorksection.Notation)
-                  objNodeAttr2 = New XAttribute("NodeType", "CreatePrelim")
-                  objNodeAttr3 = New XAttribute("Title", If(String.IsNullOrEmpty(recWorksection.Title), "Untitled", recWorksection.Title))
-                  objNodeAttr5 = New XAttribute("CopyText", String.Format("{0} {1}", groupCode, recWorksection.Title))
-                  xmlSubChildElement.Add(objNodeAttr, objNodeAttr0, objNodeAttr2, objNodeAttr3, objNodeAttr5, objNodeAttr1, objNodeAttr7)
+                  objNodeTextAttr = New XAttribute("NodeText", String.Format("{0} {1}", groupCode, recWorksection.Title))
+                  objCodeAttr = New XAttribute("Code", recWorksection.Notation)
+                  objNodeTypeAttr = New XAttribute("NodeType", "CreatePrelim")
+                  objTitleAttr = New XAttribute("Title", If(String.IsNullOrEmpty(recWorksection.Title), "Untitled", recWorksection.Title))
+                  objCopyTextAttr = New XAttribute("CopyText", String.Format("{0} {1}", groupCode, recWorksection.Title))
+                  xmlSubChildElement.Add(objNodeTextAttr, objCodeAttr, objNodeTypeAttr, objTitleAttr, objCopyTextAttr, objGroupCodeAttr, objSubGroupCodeAttr)
                   xmlChildElement.Add(xmlSubChildElement)
                 Else
                   groupCode = recWorksection.Notation.Split(CChar("_"))(2)
                   xmlSubChildElement = New XElement("TreeNode")
-                  objNodeAttr = New XAttribute("NodeText", String.Format("{0} {1}", groupCode, recWorksection.Title))
-                  objNodeAttr0 = New XAttribute("Code", recWorksection.Notation)
-                  objNodeAttr2 = New XAttribute("NodeType", "CreateWorkSection")
-                  objNodeAttr3 = New XAttribute("Title", If(String.IsNullOrEmpty(recWorksection.Title), "Untitled", recWorksection.Title))
-                  objNodeAttr5 = New XAttribute("CopyText", String.Format("{0} {1}", groupCode, recWorksection.Title))
-                  xmlSubChildElement.Add(objNodeAttr, objNodeAttr0, objNodeAttr2, objNodeAttr3, objNodeAttr5, objNodeAttr1, objNodeAttr7)
+                  objNodeTextAttr = New XAttribute("NodeText", String.Format("{0} {1}", groupCode, recWorksection.Title))
+                  objCodeAttr = New XAttribute("Code", recWorksection.Notation)
+                  objNodeTypeAttr = New XAttribute("NodeType", "CreateWorkSection")
+                  objTitleAttr = New XAttribute("Title", If(String.IsNullOrEmpty(recWorksection.Title), "Untitled", recWorksection.Title))
+                  objCopyTextAttr = New XAttribute("CopyText", String.Format("{0} {1}", groupCode, recWorksection.Title))
+                  xmlSubChildElement.Add(objNodeTextAttr, objCodeAttr, objNodeTypeAttr, objTitleAttr, objCopyTextAttr, objGroupCodeAttr, objSubGroupCodeAttr)
                   xmlChildElement.Add(xmlSubChildElement)
 
                   ' Only non-prelim work sections set this attribute, so prelim nodes carry no
                   ' WorkSectionCode.
-                  objNodeAttr4 = New XAttribute("WorkSectionCode", recWorksection.Notation)
+                  objWorkSectionCodeAttr = New XAttribute("WorkSectionCode", recWorksection.Notation)
 
                   Dim entTitle, entTitleSuffix As String
 
@@ -273,20 +273,20 @@ Friend Class clsCreateDoc : Implements iQUAVOVEXDoc
                         End If
 
                         xmlProductElement = New XElement("TreeNode")
-                        objNodeAttr = New XAttribute("NodeText", String.Format("{0} ({1}/{2})", entTitle, groupCode, SectionKey & entTitleSuffix))
+                        objNodeTextAttr = New XAttribute("NodeText", String.Format("{0} ({1}/{2})", entTitle, groupCode, SectionKey & entTitleSuffix))
                         ' The suffix is appended so that entities sharing one notation still get
                         ' distinct codes.
-                        objNodeAttr0 = New XAttribute("Code", recProduct.Notation & entTitleSuffix)
+                        objCodeAttr = New XAttribute("Code", recProduct.Notation & entTitleSuffix)
                         If SectionKeyAsNumber >= 300 And SectionKeyAsNumber <= 599 Then
-                          objNodeAttr2 = New XAttribute("NodeType", "CreateProduct")
+                          objNodeTypeAttr = New XAttribute("NodeType", "CreateProduct")
                         Else
-                          objNodeAttr2 = New XAttribute("NodeType", "CreateSystem")
+                          objNodeTypeAttr = New XAttribute("NodeType", "CreateSystem")
                         End If
-                        objNodeAttr3 = New XAttribute("Title", entTitle)
-                        objNodeAttr8 = New XAttribute("Suffix", entTitleSuffix)
-                        objNodeAttr6 = New XAttribute("ClauseNumber", SectionKey & entTitleSuffix)
-                        objNodeAttr5 = New XAttribute("CopyText", String.Format("{0}/{1} {2}", groupCode, SectionKey & entTitleSuffix, recProduct.ClauseTitleFull))
-                        xmlProductElement.Add(objNodeAttr, objNodeAttr0, objNodeAttr2, objNodeAttr3, objNodeAttr5, objNodeAttr1, objNodeAttr7, objNodeAttr4, objNodeAttr6, objNodeAttr8)
+                        objTitleAttr = New XAttribute("Title", entTitle)
+                        objSuffixAttr = New XAttribute("Suffix", entTitleSuffix)
+                        objClauseNumberAttr = New XAttribute("ClauseNumber", SectionKey & entTitleSuffix)
+                        objCopyTextAttr = New XAttribute("CopyText", String.Format("{0}/{1} {2}", groupCode, SectionKey & entTitleSuffix, recProduct.ClauseTitleFull))
+                        xmlProductElement.Add(objNodeTextAttr, objCodeAttr, objNodeTypeAttr, objTitleAttr, objCopyTextAttr, objGroupCodeAttr, objSubGroupCodeAttr, objWorkSectionCodeAttr, objClauseNumberAttr, objSuffixAttr)
                         xmlSubChildElement.Add(xmlProductElement)
                       End If
                     Next
