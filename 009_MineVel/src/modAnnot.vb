@@ -639,7 +639,7 @@ Module modAnnot
     ''' input is returned.
     ''' </summary>
     Private Function CamelCase(ByVal vIn As String) As String
-        Dim strTemp As String = vIn
+        Dim strOriginal As String = vIn
         Dim i As Long
 
         Try
@@ -647,7 +647,7 @@ Module modAnnot
 
                 If Mid$(vIn, i, 1) <> vbTab Then
                     If (InStr(1, "ABCDEFGHIJKLMNOPQRSTUVWXYZ0123456789/\!£$%^&*()_+-=|?><'@~#{[}]", Mid$(vIn, i, 1), CompareMethod.Text) = 0) Then
-                        ' vIn is a ByVal copy, so the caller's string is untouched and strTemp
+                        ' vIn is a ByVal copy, so the caller's string is untouched and strOriginal
                         ' still holds the original.
                         Mid(vIn, i, 1) = " "
                     End If
@@ -657,7 +657,7 @@ Module modAnnot
 
             CamelCase = Replace(StrConv(vIn, vbProperCase), "", "")
         Catch
-            Return strTemp
+            Return strOriginal
         End Try
 
     End Function
