@@ -506,15 +506,15 @@ Partial Public Class ucAnnotationControl
         m_MRU.AddMRUItem(strFilePath)
         'Add the item to the private routines (registry based) MRU
         Dim strTotalMRU As String = CStr(GetKeyValue(CONST_REG_MRUKEY, "MRUTotal", False))
-        Dim sh As Int16
+        Dim intMaxMRUEntries As Int16
         ' The default of 5 is written back, so the registry MRU and later reads agree on the list
         ' length.
-        If Integer.TryParse(strTotalMRU, sh) = False Then
+        If Integer.TryParse(strTotalMRU, intMaxMRUEntries) = False Then
             'Set the default MRU count to 5
-            sh = 5
-            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", sh, REG_SZ)
+            intMaxMRUEntries = 5
+            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", intMaxMRUEntries, REG_SZ)
         End If
-        modAnnot.AddItemToMRU(strFilePath, sh, CONST_REG_MRUKEY)
+        modAnnot.AddItemToMRU(strFilePath, intMaxMRUEntries, CONST_REG_MRUKEY)
     End Sub
 
     ''' <summary>
@@ -523,13 +523,13 @@ Partial Public Class ucAnnotationControl
     ''' </summary>
     Private Function GetMRU() As System.Collections.ArrayList
         Dim ar As New System.Collections.ArrayList
-        Dim i As Integer
-        If Integer.TryParse(GetKeyValue(CONST_REG_MRUKEY, "MRUTotal", False), i) = False Then
+        Dim intMaxMRUEntries As Integer
+        If Integer.TryParse(GetKeyValue(CONST_REG_MRUKEY, "MRUTotal", False), intMaxMRUEntries) = False Then
             'Set the default MRU count to 5
-            i = 5
-            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", i, REG_SZ)
+            intMaxMRUEntries = 5
+            SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", intMaxMRUEntries, REG_SZ)
         End If
-        Return ReturnMRUCollection(i, CONST_REG_MRUKEY)
+        Return ReturnMRUCollection(intMaxMRUEntries, CONST_REG_MRUKEY)
     End Function
 
     ''' <summary>
