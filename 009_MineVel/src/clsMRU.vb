@@ -14,13 +14,13 @@ Friend Class clsMRU
     Private m_lstMRU As New List(Of clsMRUItem)
 
     ''' <summary>
-    ''' Each element of Array must be a file path string. The date is passed as text and parsed back
+    ''' Each element of objFilePaths must be a file path string. The date is passed as text and parsed back
     ''' by clsMRUItem, and a path that no longer exists throws from clsMRUItem, so construction
     ''' fails.
     ''' </summary>
-    Friend Sub New(ByVal Array As Object)
+    Friend Sub New(ByVal objFilePaths As Object)
 
-        For Each strFileName As String In Array
+        For Each strFileName As String In objFilePaths
             Dim fi As New FileInfo(strFileName)
 
 
