@@ -10,9 +10,9 @@ Friend Class clsMRU
     ''' Each path is turned into a full path by FileInfo. clsMRUItem throws ArgumentException for a
     ''' file that is not on disk, so one missing file stops the whole constructor.
     ''' </summary>
-    Friend Sub New(ByVal Array As Object)
+    Friend Sub New(ByVal objFilePaths As Object)
         MyBase.New()
-        For Each strFile As String In Array
+        For Each strFile As String In objFilePaths
             Dim fiFile As IO.FileInfo
             Dim item As clsMRUItem
             fiFile = New IO.FileInfo(strFile)
