@@ -931,14 +931,14 @@ Public Class SpreadSheetManager
                     If m_objSchedule.ProgressPeriods.Count = 0 Then
                         'remove the variations and the PS variation values
                         Dim _Keys As ArrayList = New ArrayList
-                        For Each objVar As ProgressDetail In m_objSchedule.ProgressDetails
-                            If objVar.ItemType = SchedulerPriceableItemType.Variation OrElse _
-                               objVar.ItemType = SchedulerPriceableItemType.AdditionalPayment Then
+                        For Each objProgDetail As ProgressDetail In m_objSchedule.ProgressDetails
+                            If objProgDetail.ItemType = SchedulerPriceableItemType.Variation OrElse _
+                               objProgDetail.ItemType = SchedulerPriceableItemType.AdditionalPayment Then
 
                                 ' A detail's key is "<item key>_<period key>", for example
                                 ' "3_1". The added newline is removed again by TrimEnd before
                                 ' Remove.
-                                _Keys.Add(objVar.PriceableItemKey & "_" & objVar.ProgressPeriodKey & vbNewLine)
+                                _Keys.Add(objProgDetail.PriceableItemKey & "_" & objProgDetail.ProgressPeriodKey & vbNewLine)
                             End If
                         Next
                         For Each key As String In _Keys
@@ -2176,9 +2176,9 @@ Public Class SpreadSheetManager
                             Else
                                 'remove all the per and costs in the progress periods for the variation
                                 Dim _Keys As ArrayList = New ArrayList
-                                For Each objVariation As ProgressDetail In m_objSchedule.ProgressDetails
-                                    If objVariation.ItemType = SchedulerPriceableItemType.Variation AndAlso objVariation.PriceableItemKey = objVar.Key Then
-                                        _Keys.Add(objVariation.PriceableItemKey & "_" & objVariation.ProgressPeriodKey & vbNewLine)
+                                For Each objProgDetail As ProgressDetail In m_objSchedule.ProgressDetails
+                                    If objProgDetail.ItemType = SchedulerPriceableItemType.Variation AndAlso objProgDetail.PriceableItemKey = objVar.Key Then
+                                        _Keys.Add(objProgDetail.PriceableItemKey & "_" & objProgDetail.ProgressPeriodKey & vbNewLine)
                                     End If
                                 Next
                                 For Each key As String In _Keys
