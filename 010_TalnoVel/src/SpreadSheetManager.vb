@@ -1435,7 +1435,7 @@ Public Class SpreadSheetManager
         Dim elm As HtmlElement = m_SSViewMain.HTMLDocument.GetElementById(strItemId)
         elm.DomElement.className = "inpCost"
         Dim strItemKey, strFormat As String
-        Dim crctItem As Construction
+        Dim objConstruction As Construction
         ' The box is refilled from the model so that it shows the stored amount, formatted.
         If strItemId = "con_PS" Then
             elm.SetAttribute("value", CostTrackingSpreadSheet.ReturnFormatedNumberAsString(m_objSchedule.ProvisionalSumsContractCost))
@@ -1444,8 +1444,8 @@ Public Class SpreadSheetManager
             ' flag and menus untouched.
             If strItemId.IndexOf("_") <> -1 Then
                 strItemKey = Split(strItemId, "_")(1)
-                crctItem = m_objSchedule.Constructions.Item(strItemKey)
-                strFormat = CostTrackingSpreadSheet.ReturnFormatedNumberAsString(crctItem.AgreedCost)
+                objConstruction = m_objSchedule.Constructions.Item(strItemKey)
+                strFormat = CostTrackingSpreadSheet.ReturnFormatedNumberAsString(objConstruction.AgreedCost)
                 elm.SetAttribute("value", strFormat)
             Else
                 Exit Sub
@@ -1485,7 +1485,7 @@ Public Class SpreadSheetManager
             elm.DomElement.title = ""
             'store it in the object
             Dim strItemKey As String
-            Dim crctItem As Construction
+            Dim objConstruction As Construction
             ' "con_PS" is the provisional sums tender box. It is backed by
             ' ProvisionalSumsContractCost rather than by a construction item.
             If value = "con_PS" Then
@@ -1493,8 +1493,8 @@ Public Class SpreadSheetManager
             Else
                 If value.IndexOf("_") <> -1 Then
                     strItemKey = Split(value, "_")(1)
-                    crctItem = m_objSchedule.Constructions.Item(strItemKey)
-                    crctItem.AgreedCost = dblAmount
+                    objConstruction = m_objSchedule.Constructions.Item(strItemKey)
+                    objConstruction.AgreedCost = dblAmount
                 Else
                     Exit Sub
                 End If
