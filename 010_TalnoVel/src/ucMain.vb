@@ -1222,10 +1222,10 @@ Public Class ucMain
                 'Export to location here
                 m_objSpreadSheetManager.ExportSpreadSheet(filename)
 
-                Dim strResult As MsgBoxResult
+                Dim enmResult As MsgBoxResult
                 Const strStart As String = "Data successfully exported." & ControlChars.CrLf & ControlChars.CrLf
-                strResult = MessageBox.Show(strStart & "Would you like to open this file?", My.Settings.NBSCT_APPLICATION_TITLE, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-                If strResult = MsgBoxResult.Yes Then
+                enmResult = MessageBox.Show(strStart & "Would you like to open this file?", My.Settings.NBSCT_APPLICATION_TITLE, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                If enmResult = MsgBoxResult.Yes Then
                     Dim ProcessProperites As System.Diagnostics.Process
                     ProcessProperites = New System.Diagnostics.Process
                     Try
