@@ -2883,9 +2883,9 @@ Public Class SpreadSheetManager
     ''' <summary>
     ''' raised when to enable the remove menu item
     ''' </summary>
-    ''' <param name="strItemId">the name of the item so we can pass it to the message/menu</param>
+    ''' <param name="strItemTitle">the name of the item so we can pass it to the message/menu</param>
     ''' <remarks></remarks>
-    Public Event EnableRemoveMenuItem(ByVal strItemId As String)
+    Public Event EnableRemoveMenuItem(ByVal strItemTitle As String)
     ''' <summary>
     ''' An empty value or Nothing means there is no current period to remove.
     ''' </summary>
