@@ -1312,9 +1312,7 @@ Public Class ucMain
     End Sub
 
     Public Function CloseSpreadSheet(Optional ByVal doNotAllowCancel As Boolean = False) As Boolean
-        Dim boolResult As Object
-        boolResult = m_objSpreadSheetManager.CloseSpreadSheet(doNotAllowCancel)
-        If boolResult Then
+        If m_objSpreadSheetManager.CloseSpreadSheet(doNotAllowCancel) Then
             If m_boolExiting Then
                 Return True
             Else
