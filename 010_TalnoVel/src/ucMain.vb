@@ -600,7 +600,6 @@ Public Class ucMain
 
     Private Function GetMRU() As ArrayList
         Dim sMaxSize As Integer = 0
-        Dim objMruList As New ArrayList
 
 
         If Not Integer.TryParse(NBSCTShared.GetKeyValue(CONST_REG_MRUKEY, "MRUTotal", False), sMaxSize) Then
@@ -608,9 +607,7 @@ Public Class ucMain
             sMaxSize = 8
             NBSCTShared.SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", sMaxSize, REG_SZ)
         End If
-        objMruList = NBSCTShared.ReturnMRUCollection(sMaxSize, CONST_REG_MRUKEY)
-
-        Return objMruList
+        Return NBSCTShared.ReturnMRUCollection(sMaxSize, CONST_REG_MRUKEY)
     End Function
     Private Sub AddItemToMRU(ByVal strFilePath As String)
         Dim strMax As String = NBSCTShared.GetKeyValue(CONST_REG_MRUKEY, "MRUTotal", False)
