@@ -614,22 +614,16 @@ Public Class arCostTrackMain
         '****************************************************
         If m_printSSheet.Variations.Count > 0 Then
 
-            Dim rptA As arAdditionalItems
-
             ' The last argument depends on whether the additional-payment sub-report is shown,
             ' which the constructor set from AdditionalPayments.Count.
-            rptA = New arAdditionalItems(Me.m_printSSheet, m_printSettings, True, Not srAditionalPayment.Visible)
-            Me.srInstruction.Report = rptA
+            Me.srInstruction.Report = New arAdditionalItems(Me.m_printSSheet, m_printSettings, True, Not srAditionalPayment.Visible)
         End If
 
         If m_printSSheet.AdditionalPayments.Count > 0 Then
 
-            Dim rptA As arAdditionalItems
-
             ' The sub-reports are built when GroupFooter1 is formatted, using the spreadsheet
             ' state at print time.
-            rptA = New arAdditionalItems(Me.m_printSSheet, m_printSettings, False, True)
-            Me.srAditionalPayment.Report = rptA
+            Me.srAditionalPayment.Report = New arAdditionalItems(Me.m_printSSheet, m_printSettings, False, True)
         End If
 
 
