@@ -8,7 +8,7 @@ Public Class arTenderSummary
 
     ''' <summary>
     ''' Order matters here. The margins must be set before SetControlsSize, because the widths are
-    ''' derived from them. The notes visibility must be settled before ActingTheGoat, which reads
+    ''' derived from them. The notes visibility must be settled before StretchGroupHeaderForItems, which reads
     ''' txtAddtionalNotes.Visible to size the last page.
     ''' </summary>
     Private Sub InitializeCustom(ByVal objPrintOptions As clsPrintOptions, _
@@ -68,7 +68,7 @@ Public Class arTenderSummary
             AdjustForNoNotes()
         End If
 
-        ActingTheGoat()
+        StretchGroupHeaderForItems()
 
         ' SuppressRevisions is applied after HasRevisions, so it always wins. A missing attribute
         ' compares unequal to "True".
@@ -111,7 +111,7 @@ Public Class arTenderSummary
     ''' height so the engine lays out enough blank pages. The table is drawn onto those pages later,
     ''' in ReportEnd.
     ''' </summary>
-    Private Sub ActingTheGoat()
+    Private Sub StretchGroupHeaderForItems()
         Dim intMaxItemsPerPage, intLeftOverRows, intPages, intHeaderRows As Integer
         Dim intLines As Integer
         Dim sngPageHeight, sngPrintRegion As Single
@@ -431,7 +431,7 @@ Public Class arTenderSummary
         End If
     End Sub
 
-    Private Sub DrawMultiTables2()
+    Private Sub DrawRuledRows()
         Dim sngTop As Single
         Dim sngBottom As Single
         Dim sngSide As Single
