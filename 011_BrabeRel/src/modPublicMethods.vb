@@ -486,10 +486,10 @@ Public Module modPublicMethods
         'Inserting image in clause does not work because of a special charecter in the clause id.
         Dim strId As String = ""
         If Len(Hex(clauseId)) < 8 Then
-            Dim lngLen, i As Integer
+            Dim intPadLength, i As Integer
 
-            lngLen = 8 - Len(Hex(clauseId))
-            For i = 1 To lngLen
+            intPadLength = 8 - Len(Hex(clauseId))
+            For i = 1 To intPadLength
                 strId = strId & "0"
             Next
             Return strId & Hex(clauseId)
