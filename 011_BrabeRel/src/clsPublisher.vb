@@ -155,7 +155,7 @@ Public Class clsPublisher
     Public Sub Export(ByVal objWorkspace As Workspace, ByVal objPrintOptions As clsPrintOptions, ByVal colSectionsToPrint As Collection, Optional ByVal colSchedulesToPrint As Collection = Nothing)
         Dim enumExportType As ExportType
         Dim objExport As Object
-        Dim floader As frmExportOptions = New frmExportOptions
+        Dim frmEO As frmExportOptions = New frmExportOptions
         Dim bExportContainedScehdules As Boolean
 
         'Populate the return values of the selected Export Options
@@ -163,18 +163,18 @@ Public Class clsPublisher
         ' The "Calibri" match is case-sensitive and checks both the stylesheet and the
         ' header/footer XML.
         If m_objSpecification.StyleSheet.GetStylesheetLight.Contains("Calibri") OrElse m_objSpecification.StyleSheet.HeaderFooterXML.Contains("Calibri") Then
-            floader.PDFFontIssue = True
+            frmEO.PDFFontIssue = True
         End If
         ' This starts with no flags set; each ticked box below adds one flag.
         Dim objSpecExportOptions As clsSpecExporter.ExportOptions
 
-        If floader.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+        If frmEO.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             'Process export of the document
-            Select Case floader.ExportChosenType
+            Select Case frmEO.ExportChosenType
                 Case frmExportOptions.ExportType.ExportPDF
-                    If floader.SetPdfPassword = True Then
+                    If frmEO.SetPdfPassword = True Then
                         enumExportType = ExportType.PDFPasswordProtected
-                        strPassword = floader.PdfPassword
+                        strPassword = frmEO.PdfPassword
                     Else
                         enumExportType = ExportType.PDF
                     End If
@@ -183,13 +183,13 @@ Public Class clsPublisher
                 Case frmExportOptions.ExportType.ExportTXT
                     enumExportType = ExportType.Text
                 Case frmExportOptions.ExportType.ExportSpec
-                    If floader.chkSpecMakeSpecReadOnly.Checked = True Then
+                    If frmEO.chkSpecMakeSpecReadOnly.Checked = True Then
                         objSpecExportOptions = objSpecExportOptions Or clsSpecExporter.ExportOptions.MakeFileReadOnly
                     End If
-                    If floader.chkSpecRemoveDocumentPermissions.Checked = True Then
+                    If frmEO.chkSpecRemoveDocumentPermissions.Checked = True Then
                         objSpecExportOptions = objSpecExportOptions Or clsSpecExporter.ExportOptions.RemoveDocumentPermissions
                     End If
-                    If floader.chkSpecRemoveUserGuidance.Checked = True Then
+                    If frmEO.chkSpecRemoveUserGuidance.Checked = True Then
                         objSpecExportOptions = objSpecExportOptions Or clsSpecExporter.ExportOptions.RemoveUserGuidance
                     End If
                     ' Sections come from the document view and honour PrintSelectedSections.
@@ -413,7 +413,7 @@ Public Class clsPublisher
 
             Dim SaveDialog As SaveFileDialog
             Dim strFileSelected, strMessage, strCon As String
-            Dim sngAllCount As Integer
+            Dim intGroupCount As Integer
 
             Dim strGroup, strSection As String
 
@@ -428,7 +428,7 @@ Public Class clsPublisher
 
             frmProgress = New frmProgressBar
 
-            sngAllCount = 0
+            intGroupCount = 0
 
             ' A missing specification is reported through the outer Catch as an export error.
             If objSpec Is Nothing Then
@@ -521,12 +521,12 @@ Public Class clsPublisher
             strGroupTitle = ""
 
             ' Get count of records
-            sngAllCount = objSpec.Groups.Count
+            intGroupCount = objSpec.Groups.Count
             ' Set up the progress bar
             frmProgress.GetProgressBarUc.Minimum = 0
             ' The maximum counts every group, but the bar advances only for selected groups,
             ' so it may stop short of full.
-            frmProgress.GetProgressBarUc.Maximum = sngAllCount
+            frmProgress.GetProgressBarUc.Maximum = intGroupCount
             frmProgress.Text = "Exporting clause details"
             frmProgress.Show()
             frmProgress.BringToFront()
