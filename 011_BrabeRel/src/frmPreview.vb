@@ -150,7 +150,7 @@ Public Class frmPreview
         If iTemp = 0 Then
             bCentreToParent = True
         Else
-            If iTemp = 2 Then
+            If iTemp = FormWindowState.Maximized Then
                 Me.WindowState = FormWindowState.Maximized
             End If
         End If
