@@ -719,10 +719,10 @@ Partial Public Class frmPrintOptions
 
     End Function
 
-    Private Function GetDropDownItemFromNumber(ByVal dblItemText As Double, ByVal cboControl As System.Windows.Forms.ComboBox) As Object
+    Private Function GetDropDownItemFromNumber(ByVal dblItemNumber As Double, ByVal cboControl As System.Windows.Forms.ComboBox) As Object
 
         ' CInt rounds halves to even, so 10.5 finds 10 and 11.5 finds 12.
-        Dim intItem As Integer = CInt(dblItemText)
+        Dim intItem As Integer = CInt(dblItemNumber)
 
         For Each objItem As Object In cboControl.Items
             ' Every item must parse as an integer, or CInt throws.
