@@ -242,32 +242,32 @@ Public Class clsItemDetails
 
     Public ReadOnly Property ImageIndex() As Integer
         Get
-            Dim nNew As Integer
+            Dim nImageIndex As Integer
 
             ' CInt rounds to the nearest whole number, with ties going to the even one. So 0.0625
             ' gives 0, 0.1875 gives 2 and 0.95 gives 8 (7.6 rounded).
-            nNew = CInt(m_nFractionComplete * 8)
+            nImageIndex = CInt(m_nFractionComplete * 8)
 
             ' This holds any fraction below 1 off the full step, so 0.95 ends at 7 rather than 8.
-            If nNew = 8 And m_nFractionComplete < 1 Then
-                nNew = 7
+            If nImageIndex = 8 And m_nFractionComplete < 1 Then
+                nImageIndex = 7
             End If
 
-            If nNew = 8 And m_nFractionComplete = 1 Then
-                nNew = 8
+            If nImageIndex = 8 And m_nFractionComplete = 1 Then
+                nImageIndex = 8
             End If
 
             ' The completed image needs the rounded step to be 8 and the fraction not below 1, as
             ' well as IsComplete.
-            If nNew = 8 And m_bIsComplete = True Then
-                nNew = 18
+            If nImageIndex = 8 And m_bIsComplete = True Then
+                nImageIndex = 18
             End If
 
             ' Results are 8 to 15 for fractions from 0 up to just below 1. A fraction of exactly 1
             ' gives 16, or 26 (18 + 8) when IsComplete is set.
-            nNew = nNew + 8
+            nImageIndex = nImageIndex + 8
 
-            Return nNew
+            Return nImageIndex
         End Get
     End Property
 
