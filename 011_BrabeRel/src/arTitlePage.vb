@@ -600,8 +600,8 @@ Public Class arTitlePage
 
     Private Function GetSectionsRevisionsInfo() As Collection
         Dim colSectionsRevisionsInfo As Collection
-        Dim objGroupKey As Group
-        Dim objWorksectionKey As Worksection
+        Dim objGroup As Group
+        Dim objWorksection As Worksection
         Dim objRevision As Revision
         Dim blnCompleteRevision As Boolean
 
@@ -609,25 +609,25 @@ Public Class arTitlePage
         blnCompleteRevision = False
 
 
-        For Each objGroupKey In m_objSpecification.Groups
-            For Each objWorksectionKey In objGroupKey.Worksections
+        For Each objGroup In m_objSpecification.Groups
+            For Each objWorksection In objGroup.Worksections
                 Try
                     ' Item(Count) is the latest revision. Any exception in this block drops that
                     ' section from the table without notice.
-                    objRevision = objWorksectionKey.Revisions.Item(objWorksectionKey.Revisions.Count)
-                    If IsSectionSelected(objGroupKey.Key, objWorksectionKey.WorksectionKey, m_colSectionsToPrint) Then
+                    objRevision = objWorksection.Revisions.Item(objWorksection.Revisions.Count)
+                    If IsSectionSelected(objGroup.Key, objWorksection.WorksectionKey, m_colSectionsToPrint) Then
                         Dim objItemDetails As clsItemDetails
 
                         objItemDetails = New clsItemDetails
 
                         With objItemDetails
-                            .GroupKey = objGroupKey.Key
-                            .SectionKey = objWorksectionKey.WorksectionKey
-                            .SectionTitle = objWorksectionKey.Title
+                            .GroupKey = objGroup.Key
+                            .SectionKey = objWorksection.WorksectionKey
+                            .SectionTitle = objWorksection.Title
 
                             ' And evaluates both sides. IsCompleteRevision always returns True, so
                             ' only the revision count decides.
-                            If objWorksectionKey.Revisions.Count > 0 And IsCompleteRevision(objGroupKey.Key, objWorksectionKey.WorksectionKey) = True Then
+                            If objWorksection.Revisions.Count > 0 And IsCompleteRevision(objGroup.Key, objWorksection.WorksectionKey) = True Then
                                 .LastRevisionCode = objRevision.Code
                                 ' Day without a leading zero, abbreviated month name, four-digit
                                 ' year.
@@ -643,8 +643,8 @@ Public Class arTitlePage
                 Catch ex As Exception
                 End Try
 
-            Next objWorksectionKey
-        Next objGroupKey
+            Next objWorksection
+        Next objGroup
 
         Return colSectionsRevisionsInfo
 
