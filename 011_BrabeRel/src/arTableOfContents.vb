@@ -165,22 +165,22 @@ Public Class arTableOfContents
     Private Sub SetControlsSize()
         With Me.PageSettings
             'Set width of controls on the page according to page size
-            Dim intSpareSpace As Single
+            Dim sngSpareSpace As Single
             ' Example: paper 8.27 in, margins 1 in each and PrintWidth 5.5 in leave 0.77 in. Each
             ' of the three TOC columns then gains about 0.257 in. A negative result leaves the
             ' layout untouched, so the report never shrinks to fit.
-            intSpareSpace = (.PaperWidth - (.Margins.Right + .Margins.Left + Me.PrintWidth))
-            If intSpareSpace > 0 Then
-                Me.PrintWidth = Me.PrintWidth + intSpareSpace
+            sngSpareSpace = (.PaperWidth - (.Margins.Right + .Margins.Left + Me.PrintWidth))
+            If sngSpareSpace > 0 Then
+                Me.PrintWidth = Me.PrintWidth + sngSpareSpace
 
                 'SectionKey and group title
-                txtTOC.Width += intSpareSpace
-                txtGroupKey.Width += (intSpareSpace / 3)
+                txtTOC.Width += sngSpareSpace
+                txtGroupKey.Width += (sngSpareSpace / 3)
                 ' Columns are separated by a fixed 0.062 in gap.
                 txtGroupTitle.Left = txtGroupKey.Left + txtGroupKey.Width + 0.062
-                txtGroupTitle.Width += intSpareSpace / 3
+                txtGroupTitle.Width += sngSpareSpace / 3
                 txtGroupPageNumber.Left = txtGroupTitle.Left + txtGroupTitle.Width + 0.062
-                txtGroupPageNumber.Width += (intSpareSpace / 3)
+                txtGroupPageNumber.Width += (sngSpareSpace / 3)
 
                 ' Column headings and section rows copy the group row's positions so all three
                 ' rows stay aligned.
@@ -304,9 +304,9 @@ Public Class arTableOfContents
 
 
     Private Sub SetStyles()
-        Dim lRed As Integer
-        Dim lBlue As Integer
-        Dim lGreen As Integer
+        Dim intRed As Integer
+        Dim intBlue As Integer
+        Dim intGreen As Integer
         Dim objStyle As Style
         Dim objCharFormat As CharFormat = Nothing
         Dim nIndex As Integer
@@ -343,8 +343,8 @@ Public Class arTableOfContents
                         objStyle.FontItalic = .Italic
                         objStyle.FontStrikeThrough = .Strikeout
                         objStyle.FontUnderline = .Underline
-                        Call GetColorCodeToRGB(.Color, lRed, lGreen, lBlue)
-                        objStyle.ForeColor = System.Drawing.Color.FromArgb(lRed, lGreen, lBlue)
+                        Call GetColorCodeToRGB(.Color, intRed, intGreen, intBlue)
+                        objStyle.ForeColor = System.Drawing.Color.FromArgb(intRed, intGreen, intBlue)
                     End With
                     objStyle = Nothing
                 End If
