@@ -155,10 +155,10 @@ Public Class arTableOfContents
     Private Sub SetMargins()
         With Me.PageSettings.Margins 'In inches
             ' Print option margins are in twips, 1440 per inch, e.g. 720 gives 0.5 in.
-            .Top = CSng(m_objPrintOptions.TopMargin / TWIPS_TOINCHES)
-            .Bottom = CSng(m_objPrintOptions.BottomMargin / TWIPS_TOINCHES)
-            .Left = CSng(m_objPrintOptions.LeftMargin / TWIPS_TOINCHES)
-            .Right = CSng(m_objPrintOptions.RightMargin / TWIPS_TOINCHES)
+            .Top = m_objPrintOptions.TopMargin / TWIPS_TOINCHES
+            .Bottom = m_objPrintOptions.BottomMargin / TWIPS_TOINCHES
+            .Left = m_objPrintOptions.LeftMargin / TWIPS_TOINCHES
+            .Right = m_objPrintOptions.RightMargin / TWIPS_TOINCHES
         End With
     End Sub
 
