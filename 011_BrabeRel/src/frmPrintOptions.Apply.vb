@@ -303,15 +303,15 @@ Partial Public Class frmPrintOptions
     ''' section was found or saved.
     ''' </summary>
     Private Sub SaveDirtySections(ByVal printPartial As Boolean, Optional ByVal bDontSaveSection As Boolean = False)
-        Dim vCounter As Integer
+        Dim intItemPosition As Integer
         Dim objSection As SpecData2.Worksection
 
-        vCounter = 0
+        intItemPosition = 0
 
         If Not m_colDirtySections Is Nothing Then
             If printPartial Then
                 For Each objSectionItem As clsItemDetails In m_colDirtySections
-                    vCounter = vCounter + 1
+                    intItemPosition = intItemPosition + 1
                     'need to save this one
                     If IsSelected(objSectionItem.GroupKey, objSectionItem.SectionKey, True) Then
                         ' DoEvents lets the form process pending messages between the lookup and
@@ -322,11 +322,11 @@ Partial Public Class frmPrintOptions
                             System.Windows.Forms.Application.DoEvents()
                             If Not bDontSaveSection Then
                                 objSection.Save()
-                                ' vCounter is the 1-based position of the current item in the
+                                ' intItemPosition is the 1-based position of the current item in the
                                 ' Collection. It drops by one after Remove so that it matches the
                                 ' next item's new position.
-                                m_colDirtySections.Remove(vCounter)
-                                vCounter = vCounter - 1
+                                m_colDirtySections.Remove(intItemPosition)
+                                intItemPosition = intItemPosition - 1
                             End If
                             System.Windows.Forms.Application.DoEvents()
                             objSectionItem.RequiresSave = True
@@ -335,15 +335,15 @@ Partial Public Class frmPrintOptions
                 Next
             Else
                 For Each objSectionItem As clsItemDetails In m_colDirtySections
-                    vCounter = vCounter + 1
+                    intItemPosition = intItemPosition + 1
                     System.Windows.Forms.Application.DoEvents()
                     objSection = GetSection(objSectionItem)
                     If Not objSection Is Nothing Then
                         System.Windows.Forms.Application.DoEvents()
                         If Not bDontSaveSection Then
                             objSection.Save()
-                            m_colDirtySections.Remove(vCounter)
-                            vCounter = vCounter - 1
+                            m_colDirtySections.Remove(intItemPosition)
+                            intItemPosition = intItemPosition - 1
                         End If
                         System.Windows.Forms.Application.DoEvents()
                         objSectionItem.RequiresSave = True
@@ -379,9 +379,9 @@ Partial Public Class frmPrintOptions
     End Function
 
     Private Sub SetStyleControls()
-        Dim lngRed As Integer
-        Dim lngGreen As Integer
-        Dim lngBlue As Integer
+        Dim intRed As Integer
+        Dim intGreen As Integer
+        Dim intBlue As Integer
         Dim sng As Single
         If Not m_currentStyle.Font Is Nothing Then
 
@@ -404,8 +404,8 @@ Partial Public Class frmPrintOptions
             Else
                 cboFontStyle.SelectedIndex = 0
             End If
-            ColorCodeToRGB(m_currentStyle.Color, lngRed, lngGreen, lngBlue)
-            cmdColorPick.BackColor = System.Drawing.Color.FromArgb(lngRed, lngGreen, lngBlue)
+            ColorCodeToRGB(m_currentStyle.Color, intRed, intGreen, intBlue)
+            cmdColorPick.BackColor = System.Drawing.Color.FromArgb(intRed, intGreen, intBlue)
             chkUnderline.Checked = m_currentStyle.Underline
             chkStrikeout.Checked = m_currentStyle.Strikeout
         End If
