@@ -129,14 +129,14 @@ Partial Public Class frmPrintOptions
         ' This routine save all the settings
         ' on the print options screen as new
         ' defaults in the office print settings file.
-        Dim u As MsgBoxResult              ' response variable
+        Dim msgResult As MsgBoxResult      ' response variable
         Dim strMsg As String      ' prompting message
 
         strMsg = "Do you want to change the default settings for printing?" & vbNewLine _
                  & "This change will affect all new documents created with this product."
 
-        u = MsgBox(strMsg, MsgBoxStyle.YesNo, GetProductName(ProductType.State))
-        If u = MsgBoxResult.Yes Then
+        msgResult = MsgBox(strMsg, MsgBoxStyle.YesNo, GetProductName(ProductType.State))
+        If msgResult = MsgBoxResult.Yes Then
             ' Push the on-screen settings into the stylesheet first, so the saved file holds what
             ' the user sees.
             DoApply(False)
@@ -154,12 +154,12 @@ Partial Public Class frmPrintOptions
     Private Sub cmdResetToDefault_Click(ByVal sender As System.Object, _
                                         ByVal e As System.EventArgs)
         ' this reloads the default style sheet
-        Dim u As MsgBoxResult              ' response variable
+        Dim msgResult As MsgBoxResult      ' response variable
         Dim strMsg As String      ' prompting message
         strMsg = "This will reset your styles back to their default values" & vbNewLine & _
                  "Would you like to continue?"
-        u = MsgBox(strMsg, MsgBoxStyle.YesNo, GetProductName(ProductType.State))
-        If u = MsgBoxResult.Yes Then
+        msgResult = MsgBox(strMsg, MsgBoxStyle.YesNo, GetProductName(ProductType.State))
+        If msgResult = MsgBoxResult.Yes Then
             If IO.File.Exists(OfficePrintSettingsFile) Then
                 ' Reload the stylesheet, then DoSetup so every control reflects the reloaded
                 ' values. Without it the screen would show stale settings.
@@ -223,7 +223,7 @@ Partial Public Class frmPrintOptions
         ' in a new stylesheet file or to overwrite
         ' an existing style sheet file.
         With SaveFileDialog
-            Dim u As MsgBoxResult              ' response variable
+            Dim msgResult As MsgBoxResult      ' response variable
             Dim strMsg As String      ' prompting message
             .Filter = "Print Settings (*" & GetFileExtCSSSpec & ")|*" & GetFileExtCSSSpec & ""
             .Title = "Select Office Print Settings"
@@ -246,8 +246,8 @@ Partial Public Class frmPrintOptions
                 If stylesheet = OfficePrintSettingsFile Then
                     strMsg = "Do you want to change the default settings for printing?" & vbNewLine _
                                  & "This change will affect all new documents created with this product."
-                    u = MsgBox(strMsg, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, GetProductName(ProductType.State))
-                    If u = MsgBoxResult.Yes Then
+                    msgResult = MsgBox(strMsg, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, GetProductName(ProductType.State))
+                    If msgResult = MsgBoxResult.Yes Then
                         DoApply(False)
                         ' save the font settings
                         m_objSpecification.StyleSheet.SaveAs(stylesheet)
