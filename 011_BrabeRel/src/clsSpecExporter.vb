@@ -159,7 +159,7 @@ Public Class clsSpecExporter
         ' Asks for the destination, rejects the source path and copies the source file there.
         ' It returns False on cancel, an empty name, the source path or any error. On True,
         ' m_strDestinationFilename is set and the copy exists.
-        Dim frmSaveAs As SaveFileDialog = Nothing
+        Dim sfdSaveAs As SaveFileDialog = Nothing
         Dim strNewPath As String
         Dim strCurrentFile As String
         Dim strNewTitle As String
@@ -174,10 +174,10 @@ Public Class clsSpecExporter
             strNewTitle = Now.ToString("yyyy_MM_dd") & "_" & IO.Path.GetFileName(strCurrentFile)
 
             'display save dialog
-            frmSaveAs = New SaveFileDialog
+            sfdSaveAs = New SaveFileDialog
 
             'setup filename
-            With frmSaveAs
+            With sfdSaveAs
                 ' Filter and default extension follow the type of the source file, so the copy
                 ' keeps that type. Other types leave the dialog defaults.
                 Select Case modPublicValues.GetFileType(strCurrentFile)
@@ -215,8 +215,8 @@ Public Class clsSpecExporter
                 End If
             End With
 
-            If frmSaveAs.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                strNewPath = frmSaveAs.FileName
+            If sfdSaveAs.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                strNewPath = sfdSaveAs.FileName
                 If strNewPath = "" Then
                     Return False
                 End If
@@ -268,8 +268,8 @@ Public Class clsSpecExporter
             MessageBox.Show("Error saving specification. " & ex.Message & ".", modPublicValues.GetProductName(modPublicValues.ProductType.QUAVOVEXMasterSpec), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return False
         Finally
-            If frmSaveAs IsNot Nothing Then
-                frmSaveAs.Dispose()
+            If sfdSaveAs IsNot Nothing Then
+                sfdSaveAs.Dispose()
             End If
         End Try
 
