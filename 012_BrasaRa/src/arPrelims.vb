@@ -88,14 +88,14 @@ Public Class arPrelims : Inherits ActiveReport
         Me.ghTitle.Visible = False
         ' 0 hides the title group; 1 and 2 both show it.
         Select Case sStyleSheet.DisplayTitlePage
-            Case 0
+            Case TitlePageStatus.None
                 'nothing to do here
                 Me.ghTitle.Visible = False
-            Case 1
+            Case TitlePageStatus.Prepended
                 'Title and TOC
                 Me.ghTitle.Visible = True
 
-            Case 2
+            Case TitlePageStatus.Separate
                 Me.ghTitle.Visible = True
         End Select
 
@@ -580,7 +580,7 @@ Public Class arPrelims : Inherits ActiveReport
         Me.m_intStartCashColumnsPage = 0
 
         'Calculate the Title Page
-        If Me.m_printStyleSheet.DisplayTitlePage > 0 Then
+        If Me.m_printStyleSheet.DisplayTitlePage > TitlePageStatus.None Then
             ' Re-runs the title page with the final page count. Its page count is the first
             ' part of the front-matter length that cash columns must skip.
             Dim titleReport As New arTitlePage(Me.m_xslDoc, Me.m_printStyleSheet, Me.m_xmlHeadersFootersRTFOutDoc, 1, Me.Document.Pages.Count)

@@ -127,11 +127,11 @@ Public Class arSchedule
         Me.ghTitle.Visible = False
         ' Values 1 and 2 both show the title page; any other value leaves it hidden.
         Select Case sStyleSheet.DisplayTitlePage
-            Case 0
+            Case TitlePageStatus.None
                 Me.ghTitle.Visible = False
-            Case 1
+            Case TitlePageStatus.Prepended
                 Me.ghTitle.Visible = True
-            Case 2
+            Case TitlePageStatus.Separate
                 Me.ghTitle.Visible = True
         End Select
 
@@ -1449,7 +1449,7 @@ Public Class arSchedule
         m_intStartCashColumnsPage = 0
 
 
-        If m_printStyleSheet.DisplayTitlePage > 0 Then
+        If m_printStyleSheet.DisplayTitlePage > TitlePageStatus.None Then
 
             Dim tmpTitle As arTitlePage
             tmpTitle = New arTitlePage(m_xslDoc, m_printStyleSheet, m_xmlHeadersFootersRTFOutDoc, 1, Me.Document.Pages.Count)

@@ -39,7 +39,7 @@ Public Class arTitlePage
         Me.SetMargins()
         Me.SetControlsSize()
 
-        If m_printStyleSheet.DisplayTitlePage = 1 Then
+        If m_printStyleSheet.DisplayTitlePage = TitlePageStatus.Prepended Then
             'create a blank document then add our document element onto it
             Dim xmlTmp As New System.Xml.XmlDocument
             xmlTmp.LoadXml("<RefSpec>" & m_printStyleSheet.RetrieveStyleSheet.DocumentElement.OuterXml & "<DocTitle/></RefSpec>")

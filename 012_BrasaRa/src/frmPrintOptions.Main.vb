@@ -75,8 +75,8 @@ Partial Public Class frmPrintOptions
 
         Me.txtCustomTitlePage.Text = sSheet.TitlePageLocation
         Select Case sSheet.DisplayTitlePage
-            Case 0 : Me.radTitlePageNone.Checked = True
-            Case 2 : Me.radTitlePageCustom.Checked = True
+            Case TitlePageStatus.None : Me.radTitlePageNone.Checked = True
+            Case TitlePageStatus.Separate : Me.radTitlePageCustom.Checked = True
             Case Else : Me.radTitlePageDefault.Checked = True
         End Select
         Me.chkLayoutDisplayTOC.Checked = sSheet.DisplayTOC
@@ -191,11 +191,11 @@ Partial Public Class frmPrintOptions
         If Me.m_printStyleSheet Is Nothing OrElse Not DirectCast(sender, RadioButton).Checked Then Exit Sub
         ' 0 = none, 1 = the default title page, 2 = a custom .rtf title page.
         If sender Is Me.radTitlePageNone Then
-            Me.m_printStyleSheet.DisplayTitlePage = 0
+            Me.m_printStyleSheet.DisplayTitlePage = TitlePageStatus.None
         ElseIf sender Is Me.radTitlePageDefault Then
-            Me.m_printStyleSheet.DisplayTitlePage = 1
+            Me.m_printStyleSheet.DisplayTitlePage = TitlePageStatus.Prepended
         Else
-            Me.m_printStyleSheet.DisplayTitlePage = 2
+            Me.m_printStyleSheet.DisplayTitlePage = TitlePageStatus.Separate
         End If
     End Sub
 
