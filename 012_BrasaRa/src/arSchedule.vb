@@ -1239,8 +1239,8 @@ Public Class arSchedule
         intCountOfSectionPages = 1
         If Not intStartPage = intEndPage Then 'src same page
             'src label on the one page
-            intCountOfSectionPages = (intEndPage - intStartPage + 1) \ 33
-            If (intEndPage - intStartPage + 1) Mod 33 > 0 Then
+            intCountOfSectionPages = (intEndPage - intStartPage + 1) \ MOD_SECTION_COLLECTIONS
+            If (intEndPage - intStartPage + 1) Mod MOD_SECTION_COLLECTIONS > 0 Then
                 intCountOfSectionPages += 1
             End If
 
@@ -1252,13 +1252,13 @@ Public Class arSchedule
 
                 If i > 0 Then
                     intStartPage = intEndPage + 1
-                    If (objSectTmp.LastPage - intStartPage) >= 33 Then
+                    If (objSectTmp.LastPage - intStartPage) >= MOD_SECTION_COLLECTIONS Then
                         intEndPage = (intStartPage + 32)
                     Else
                         intEndPage = objSectTmp.LastPage
                     End If
                 Else
-                    If (objSectTmp.LastPage - intStartPage) >= 33 Then
+                    If (objSectTmp.LastPage - intStartPage) >= MOD_SECTION_COLLECTIONS Then
                         intEndPage = (intStartPage + 32)
                     Else
                         intEndPage = objSectTmp.LastPage
@@ -1523,8 +1523,8 @@ Public Class arSchedule
         ' Rows are estimated at 33 per collection page. Each page beyond the first adds 10 to the
         ' footer height so the collection spills onto further pages. Example: 40 section pages
         ' gives 2 pages and a height of 10.
-        intCountOfSectionPages = intCount \ 33
-        intCountOfExtraRows = intCount Mod 33
+        intCountOfSectionPages = intCount \ MOD_SECTION_COLLECTIONS
+        intCountOfExtraRows = intCount Mod MOD_SECTION_COLLECTIONS
         If intCountOfExtraRows > 0 Then
             intCountOfSectionPages += 1
         End If

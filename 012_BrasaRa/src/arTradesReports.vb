@@ -1248,8 +1248,8 @@ Partial Public Class arTradesReport
             ' Each collection page lists up to 33 section pages. Example: FirstPage 5 and
             ' LastPage 80 give 76 \ 33 = 2, remainder 10, so 3 collection pages. A one-page
             ' section gets 1.
-            intPages = (intLastPage - intFirstPage + 1) \ 33
-            intSectionsRemainder = (intLastPage - intFirstPage + 1) Mod 33
+            intPages = (intLastPage - intFirstPage + 1) \ MOD_SECTION_COLLECTIONS
+            intSectionsRemainder = (intLastPage - intFirstPage + 1) Mod MOD_SECTION_COLLECTIONS
             If intSectionsRemainder > 0 Then intPages = intPages + 1
         End If
 
@@ -1263,7 +1263,7 @@ Partial Public Class arTradesReport
 
                     intFirstPage = intLastPage + 1
                     '' Cash column changes - 31 Jan 12
-                    If objSectTmp.LastPage - intFirstPage >= 33 Then
+                    If objSectTmp.LastPage - intFirstPage >= MOD_SECTION_COLLECTIONS Then
                         intLastPage = intFirstPage + 32
                     Else
                         intLastPage = objSectTmp.LastPage
@@ -1271,7 +1271,7 @@ Partial Public Class arTradesReport
                 Else
 
                     '' Cash column changes - 31 Jan 12
-                    If objSectTmp.LastPage - intFirstPage >= 33 Then
+                    If objSectTmp.LastPage - intFirstPage >= MOD_SECTION_COLLECTIONS Then
                         intLastPage = intFirstPage + 32
                     Else
                         intLastPage = objSectTmp.LastPage
