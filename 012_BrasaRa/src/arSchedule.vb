@@ -288,20 +288,20 @@ Public Class arSchedule
                 ',i.e. formfeed
 
                 'Do initial formattign for each
-                Dim twThird As Single
+                Dim sngThird As Single
                 ' Example: paper 8.27 with left and pseudo right margins of 0.975 gives thirds of
                 ' about 2.107.
-                twThird = (.PaperWidth - (m_singPseudoRightMargin + .Margins.Left)) / 3
-                Me.rtfHeaderLeft.Width = twThird
+                sngThird = (.PaperWidth - (m_singPseudoRightMargin + .Margins.Left)) / 3
+                Me.rtfHeaderLeft.Width = sngThird
                 Me.rtfHeaderCentre.Left = Me.rtfHeaderLeft.Left + Me.rtfHeaderLeft.Width
-                Me.rtfHeaderCentre.Width = twThird
+                Me.rtfHeaderCentre.Width = sngThird
                 Me.rtfHeaderRight.Left = Me.rtfHeaderCentre.Left + Me.rtfHeaderCentre.Width
-                Me.rtfHeaderRight.Width = twThird
-                Me.rtfFooterLeft.Width = twThird
+                Me.rtfHeaderRight.Width = sngThird
+                Me.rtfFooterLeft.Width = sngThird
                 Me.rtfFooterCentre.Left = Me.rtfFooterLeft.Left + Me.rtfFooterLeft.Width
-                Me.rtfFooterCentre.Width = twThird
+                Me.rtfFooterCentre.Width = sngThird
                 Me.rtfFooterRight.Left = Me.rtfFooterCentre.Left + Me.rtfFooterCentre.Width
-                Me.rtfFooterRight.Width = twThird
+                Me.rtfFooterRight.Width = sngThird
                 Me.lnHeadLine.Left = Me.rtfHeaderLeft.Left
                 Me.lnHeadLine.Width = Me.PrintWidth
                 Me.lnFooterLine.Left = Me.rtfFooterLeft.Left
