@@ -1154,7 +1154,7 @@ Public Class arSchedule
         '*Here we place the text linking the collection data 
         '*************************
 
-        Dim dblBottomPageStart As Single
+        Dim sngBottomPageStart As Single
         Dim strTotalText As String
         Dim strCarryForwardText As String
         If Not bMultiPageSectionCollectionOveride Then
@@ -1205,16 +1205,16 @@ Public Class arSchedule
             .ForeColor = Color.Black
             .Font = CashColumnFont(8, FontStyle.Bold)
             .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
-            dblBottomPageStart = .Height - (.Margins.Bottom + Me.PageFooter.Height)
+            sngBottomPageStart = .Height - (.Margins.Bottom + Me.PageFooter.Height)
             ' Both lines sit just below the footer-top rule, at 0.05 and 0.25, left of the
             ' rightmost cash column.
             .DrawText(strTotalText, _
-              0, dblBottomPageStart + 0.05, _
+              0, sngBottomPageStart + 0.05, _
               .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
             .Font = CashColumnFont(8, FontStyle.Regular)
 
             .DrawText(strCarryForwardText, _
-              0, dblBottomPageStart + 0.25, _
+              0, sngBottomPageStart + 0.25, _
               .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
         End With
 
@@ -1280,11 +1280,11 @@ Public Class arSchedule
                 .ForeColor = Color.Black
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
 
-                Dim dblBottomPageStart As Single
+                Dim sngBottomPageStart As Single
                 Dim strCollectionText As String
 
-                dblBottomPageStart = .Height - (.Margins.Bottom + Me.PageFooter.Height)
-                .DrawLine(.Margins.Left, dblBottomPageStart, .Width - m_singPseudoRightMargin, dblBottomPageStart)
+                sngBottomPageStart = .Height - (.Margins.Bottom + Me.PageFooter.Height)
+                .DrawLine(.Margins.Left, sngBottomPageStart, .Width - m_singPseudoRightMargin, sngBottomPageStart)
                 'Draw the column for the current total for each page
 
                 If Not intCountOfSectionPages = 1 Then
@@ -1308,10 +1308,10 @@ Public Class arSchedule
                         'now place the collection total
                         'Draw a line from the bottom back 1" to seperate the totals
                         ' and then place the page number, description and collection amount for that page
-                        .DrawLine(.Margins.Left, dblBottomPageStart, .Width - m_singPseudoRightMargin, dblBottomPageStart)
-                        dblBottomPageStart -= 0.25
+                        .DrawLine(.Margins.Left, sngBottomPageStart, .Width - m_singPseudoRightMargin, sngBottomPageStart)
+                        sngBottomPageStart -= 0.25
                         .DrawText("Page " & (j + m_intPageOffset), _
-                        0, dblBottomPageStart + 0.05, _
+                        0, sngBottomPageStart + 0.05, _
                         .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
 
                     End If
@@ -1320,31 +1320,31 @@ Public Class arSchedule
                 Next
                 ' Only collection pages after the first carry a brought-forward row.
                 If i > 0 Then
-                    .DrawLine(.Margins.Left, dblBottomPageStart, .Width - m_singPseudoRightMargin, dblBottomPageStart)
-                    dblBottomPageStart -= 0.25
+                    .DrawLine(.Margins.Left, sngBottomPageStart, .Width - m_singPseudoRightMargin, sngBottomPageStart)
+                    sngBottomPageStart -= 0.25
 
                     .DrawText("Total carried forward from previous page ", _
-                        0, dblBottomPageStart + 0.05, _
+                        0, sngBottomPageStart + 0.05, _
                         .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
                 End If
 
-                dblBottomPageStart -= 0.25
+                sngBottomPageStart -= 0.25
 
                 sngLeft = .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39) + 0.05
-                sngTop = dblBottomPageStart + 0.05
+                sngTop = sngBottomPageStart + 0.05
                 sngWidth = Me.m_printStyleSheet.CashColumnWidth * 0.39 - 0.05
                 sngHeight = 0.25
                 strCollectionText = "Collection for Section " & objSectTmp.SectionTitle
                 'Draw vertical line to left of column
-                .DrawLine(.Width - m_singPseudoRightMargin, dblBottomPageStart, .Width - m_singPseudoRightMargin, .Height - (.Margins.Bottom + Me.PageFooter.Height / 2))
+                .DrawLine(.Width - m_singPseudoRightMargin, sngBottomPageStart, .Width - m_singPseudoRightMargin, .Height - (.Margins.Bottom + Me.PageFooter.Height / 2))
 
-                .DrawLine(.Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39), dblBottomPageStart, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39), .Height - (.Margins.Bottom + Me.PageFooter.Height / 2))
+                .DrawLine(.Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39), sngBottomPageStart, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39), .Height - (.Margins.Bottom + Me.PageFooter.Height / 2))
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Center
                 .DrawText(m_printStyleSheet.GetCashColumnTitle(m_printStyleSheet.CashColumnTotal - 1), sngLeft, sngTop, sngWidth, sngHeight)
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
                 .Font = CashColumnFont(8, FontStyle.Bold)
                 .DrawText(strCollectionText, _
-                  0, dblBottomPageStart + 0.05, _
+                  0, sngBottomPageStart + 0.05, _
                   .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
 
             End With
