@@ -867,11 +867,11 @@ Public Class arSchedule
             ' takes the remainder with signatures. The summary subreport must have produced at
             ' least n pages.
             Dim intStartPage As Integer = (m_intPageOfGeneralSummary - intPagesOfContSumm)
-            For it3 As Integer = 1 To intPagesOfContSumm - 1
+            For intSummaryPage As Integer = 1 To intPagesOfContSumm - 1
                 ' Each page but the last takes exactly m_intCCDevisor entries. Because the count
                 ' exceeds the divisor and the page count rounds up, the last page gets between 1
                 ' and the divisor.
-                DrawContinuingSummaryPage(Me.Document.Pages(intStartPage), objListCCTmp.GetRange(0, m_intCCDevisor), it3, intPagesOfContSumm, (it3 = 1))
+                DrawContinuingSummaryPage(Me.Document.Pages(intStartPage), objListCCTmp.GetRange(0, m_intCCDevisor), intSummaryPage, intPagesOfContSumm, (intSummaryPage = 1))
                 intStartPage += 1
                 objListCCTmp.RemoveRange(0, m_intCCDevisor)
             Next
@@ -1477,7 +1477,7 @@ Public Class arSchedule
 
             If Me.ghTOC.Visible Then
                 intTocPageCount = tocTmp.Document.Pages.Count
-                For intJj As Integer = 0 To intTocPageCount - 1
+                For intTocPage As Integer = 0 To intTocPageCount - 1
                     ' The number of pages removed is the final TOC's page count. The provisional
                     ' TOC built in the constructor must therefore have the same length, or the
                     ' body pages shift and every cash column index lands on the wrong page.
