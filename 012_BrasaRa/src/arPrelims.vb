@@ -109,8 +109,7 @@ Public Class arPrelims : Inherits ActiveReport
 
         If Me.m_printStyleSheet.DisplayTOC Then
             'lets try to create this report link it to TOC sub-report, so that when we preview it has the correct pages
-            Dim TOCReport As New arTOC(Me.m_listSectionPages, xslDoc, sStyleSheet, Nothing, 0, 0)
-            Me.srTOC.Report = TOCReport
+            Me.srTOC.Report = New arTOC(Me.m_listSectionPages, xslDoc, sStyleSheet, Nothing, 0, 0)
             Me.m_intTocEnd = Me.Document.Pages.Count
         Else
             Me.ghTOC.Visible = False
@@ -654,9 +653,7 @@ Public Class arPrelims : Inherits ActiveReport
                         Dim objPageTmp As DataDynamics.ActiveReports.Document.Page = Me.Document.Pages(p - 1)
                         If Me.m_cashColmStyle IsNot Nothing Then
                             'Format styling
-                            Dim strTmp As SchedData.clsPrintStyleElement
-                            strTmp = Me.m_cashColmStyle
-                            With strTmp
+                            With Me.m_cashColmStyle
                                 strccFamily = .FontFamily.ToString
                                 FontStyl = FontStyle.Regular
                                 FontSize = .FontSize
@@ -761,9 +758,7 @@ Public Class arPrelims : Inherits ActiveReport
                 Dim objPageTmp As DataDynamics.ActiveReports.Document.Page = Me.Document.Pages(p)
                 If Me.m_cashColmStyle IsNot Nothing Then
                     'Format styling
-                    Dim strTmp As SchedData.clsPrintStyleElement
-                    strTmp = Me.m_cashColmStyle
-                    With strTmp
+                    With Me.m_cashColmStyle
                         strccFamily = .FontFamily.ToString
                         FontStyl = FontStyle.Regular
                         FontSize = .FontSize
@@ -1169,8 +1164,7 @@ Public Class arPrelims : Inherits ActiveReport
         'draw the grand total on the general summary page
         If Me.m_printStyleSheet.CashColumnTotal > 0 Then
             ' In continuous mode the dictionary holds one entry per page printed so far.
-            Dim sectionSummaryreport As New arSummaryCollections(Me.m_printStyleSheet, Me.m_listCashColumnSections)
-            Me.srGeneralSummary.Report = sectionSummaryreport
+            Me.srGeneralSummary.Report = New arSummaryCollections(Me.m_printStyleSheet, Me.m_listCashColumnSections)
             Me.gfSectionBasedGeneralSummary.Visible = True
         Else
             Me.srGeneralSummary.Visible = False

@@ -110,9 +110,7 @@ Public Class arSchedule
         m_listSections = lstSect
         m_printStyleSheet = sStyleSheet
 
-        Dim objDataSource As DataDynamics.ActiveReports.DataSources.ListDataSource
-        objDataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(lstSect)
-        DataSource = objDataSource
+        DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(lstSect)
 
         'Size the controls on the report based on parameters returned from the print stylesheet
         SetMargins()
