@@ -532,20 +532,20 @@ Public Class arPrelims : Inherits ActiveReport
         Me.m_boolHideHFonThisPage = False
 
         If Me.m_intCurrent < Me.m_listSections.Count Then
-            Dim printElementArray As SchedData.clsPrelimSection = Me.m_listSections.Item(m_intCurrent)
+            Dim objSection As SchedData.clsPrelimSection = Me.m_listSections.Item(m_intCurrent)
             ' Sections are read from m_listSections by position, one per detail, in list
             ' order.
             m_intCurrent += 1
-            Me.Fields("Section").Value = printElementArray.SectionKey
-            Me.Fields("Section Title").Value = printElementArray.SectionTitle
+            Me.Fields("Section").Value = objSection.SectionKey
+            Me.Fields("Section Title").Value = objSection.SectionTitle
             ' The page part is left empty until Detail_BeforePrint knows the printed page.
-            Me.m_quePendingSectionPages.Enqueue(printElementArray.SectionKey & "||" & printElementArray.SectionTitle & "||")
+            Me.m_quePendingSectionPages.Enqueue(objSection.SectionKey & "||" & objSection.SectionTitle & "||")
             ' Cancelling stops the run before the section's subreport is attached.
             If ProgressCanceled() Then
                 Me.Cancel()
                 Exit Sub
             End If
-            Me.Detail.AddBookmark(printElementArray.SectionKey & " " & printElementArray.SectionTitle)
+            Me.Detail.AddBookmark(objSection.SectionKey & " " & objSection.SectionTitle)
 
             If (Me.m_printStyleSheet.CashColumnTotal > 0 And Not Me.m_printStyleSheet.StartSectionOnNewPage) Then
                 Me.m_boolStartCountingPages = True
@@ -559,18 +559,18 @@ Public Class arPrelims : Inherits ActiveReport
                 Me.m_objCurrentCashColumnSectionInfo = New CashColumnSectionInfo
                 ' The section's first page is the page counter when its detail formats.
                 Me.m_objCurrentCashColumnSectionInfo.FirstPage = Me.m_intPageNumber
-                Me.m_objCurrentCashColumnSectionInfo.SectionNumber = printElementArray.SectionKey
-                Me.m_objCurrentCashColumnSectionInfo.SectionTitle = printElementArray.SectionKey & " " & printElementArray.SectionTitle
+                Me.m_objCurrentCashColumnSectionInfo.SectionNumber = objSection.SectionKey
+                Me.m_objCurrentCashColumnSectionInfo.SectionTitle = objSection.SectionKey & " " & objSection.SectionTitle
 
                 ' Dictionary.Add throws if two sections share a SectionKey. The key must be
                 ' added here before Detail_AfterPrint looks it up.
-                Me.m_listCashColumnSections.Add(printElementArray.SectionKey, Me.m_objCurrentCashColumnSectionInfo)
+                Me.m_listCashColumnSections.Add(objSection.SectionKey, Me.m_objCurrentCashColumnSectionInfo)
             End If
 
-            printElementArray.SetStyleSheetElement(Me.m_printStyleSheet.RetrieveStyleSheet.DocumentElement)
-            UpdateProgress("Processing section: " & printElementArray.SectionKey)
+            objSection.SetStyleSheetElement(Me.m_printStyleSheet.RetrieveStyleSheet.DocumentElement)
+            UpdateProgress("Processing section: " & objSection.SectionKey)
             Me.repSectionHeading = New arPrelimsSectionHeading(Me.m_xslDoc, Me.m_printStyleSheet)
-            Me.repSectionHeading.ReInitalise(printElementArray)
+            Me.repSectionHeading.ReInitalise(objSection)
             Me.srSections.Report = Me.repSectionHeading
         End If
     End Sub
