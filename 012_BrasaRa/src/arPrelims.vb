@@ -881,11 +881,11 @@ Public Class arPrelims : Inherits ActiveReport
             End If
         End If
 
-        Dim objSectTmp As New List(Of CashColumnSectionInfo)
-        objSectTmp.AddRange(Me.m_listCashColumnSections.Values)
+        Dim listSections As New List(Of CashColumnSectionInfo)
+        listSections.AddRange(Me.m_listCashColumnSections.Values)
         ' List.Sort uses CashColumnSectionInfo's default comparison, so that type must
         ' implement IComparable or Sort throws.
-        objSectTmp.Sort() 'the right order now
+        listSections.Sort() 'the right order now
         If intHowManyPages = 1 Then
             'Draw the single summary page
             Me.DrawGeneralSummaryPage(Me.Document.Pages(Me.m_intPageOfGeneralSummary - 1))
@@ -894,15 +894,15 @@ Public Class arPrelims : Inherits ActiveReport
             Dim intCurrentPage As Integer = Me.m_intPageOfGeneralSummary - intHowManyPages
 
             For x As Integer = 1 To (intHowManyPages - 1)
-                Me.DrawContinuingSummaryPage(Me.Document.Pages(intCurrentPage), objSectTmp.GetRange(0, Me.m_intCCDevisor), x, intHowManyPages, (x = 1))
+                Me.DrawContinuingSummaryPage(Me.Document.Pages(intCurrentPage), listSections.GetRange(0, Me.m_intCCDevisor), x, intHowManyPages, (x = 1))
                 intCurrentPage += 1
                 ' Entries are consumed from the front, so the last page gets whatever is left
                 ' over.
-                objSectTmp.RemoveRange(0, Me.m_intCCDevisor)
+                listSections.RemoveRange(0, Me.m_intCCDevisor)
             Next
 
             'draw last page
-            Me.DrawContinuingSummaryPage(Me.Document.Pages(Me.m_intPageOfGeneralSummary - 1), objSectTmp, intHowManyPages, intHowManyPages, False, True)
+            Me.DrawContinuingSummaryPage(Me.Document.Pages(Me.m_intPageOfGeneralSummary - 1), listSections, intHowManyPages, intHowManyPages, False, True)
         End If
     End Sub
 
