@@ -587,8 +587,8 @@ Partial Public Class arTradesReport
         m_cashColmStyle = m_printStyleSheet.GetSelectedStyle("Cash Column")
 
         Dim fntStyle As System.Drawing.FontStyle
-        Dim singIndent As Double
-        Dim singIndentWidth As Double
+        Dim dblIndent As Double
+        Dim dblIndentWidth As Double
         Dim dblBottomLine As Double
         Dim singStartHeadingX As Single
         Dim StartHeadingY As Single
@@ -661,14 +661,14 @@ Partial Public Class arTradesReport
                         For intColumnCounter As Integer = 2 To m_printStyleSheet.CashColumnTotal
                             '' Work out indent for width.
                             '' Cash column changes - 31 Jan 12
-                            singIndentWidth = intColumnCounter * (m_printStyleSheet.CashColumnWidth * 0.39)
-                            singIndent = m_singPseudoRightMargin + singIndentWidth
+                            dblIndentWidth = intColumnCounter * (m_printStyleSheet.CashColumnWidth * 0.39)
+                            dblIndent = m_singPseudoRightMargin + dblIndentWidth
 
                             '' Draw internal boundary.
-                            pageToDrawOn.DrawLine(CSng(pageToDrawOn.Width - singIndent), pageToDrawOn.Margins.Top + Me.PageHeader.Height, CSng(pageToDrawOn.Width - singIndent), pageToDrawOn.Height - (pageToDrawOn.Margins.Bottom + Me.PageFooter.Height))
+                            pageToDrawOn.DrawLine(CSng(pageToDrawOn.Width - dblIndent), pageToDrawOn.Margins.Top + Me.PageHeader.Height, CSng(pageToDrawOn.Width - dblIndent), pageToDrawOn.Height - (pageToDrawOn.Margins.Bottom + Me.PageFooter.Height))
 
                             '' Cash column changes - 31 Jan 12
-                            singStartHeadingX = CSng(pageToDrawOn.Width - singIndent + 0.05)
+                            singStartHeadingX = CSng(pageToDrawOn.Width - dblIndent + 0.05)
 
                             pageToDrawOn.DrawText(m_printStyleSheet.GetCashColumnTitle(m_printStyleSheet.CashColumnTotal - intColumnCounter), singStartHeadingX, StartHeadingY, singHeadingDrawWidth, singHeadingWidth)
                         Next
@@ -753,13 +753,13 @@ Partial Public Class arTradesReport
 
                     '' Work out indent for width.
                     '' Cash column changes - 31 Jan 12
-                    singIndentWidth = intColumnCounter * (m_printStyleSheet.CashColumnWidth * 0.39)
-                    singIndent = m_singPseudoRightMargin + singIndentWidth
+                    dblIndentWidth = intColumnCounter * (m_printStyleSheet.CashColumnWidth * 0.39)
+                    dblIndent = m_singPseudoRightMargin + dblIndentWidth
 
                     '' Cash column changes - 31 Jan 12
-                    pageToDrawOn.DrawLine(CSng(pageToDrawOn.Width - singIndent), pageToDrawOn.Margins.Top + Me.PageHeader.Height, CSng(pageToDrawOn.Width - singIndent), pageToDrawOn.Height - (pageToDrawOn.Margins.Bottom + Me.PageFooter.Height))
+                    pageToDrawOn.DrawLine(CSng(pageToDrawOn.Width - dblIndent), pageToDrawOn.Margins.Top + Me.PageHeader.Height, CSng(pageToDrawOn.Width - dblIndent), pageToDrawOn.Height - (pageToDrawOn.Margins.Bottom + Me.PageFooter.Height))
 
-                    singStartHeadingX = CSng(pageToDrawOn.Width - singIndent + 0.05)
+                    singStartHeadingX = CSng(pageToDrawOn.Width - dblIndent + 0.05)
 
                     pageToDrawOn.DrawText(m_printStyleSheet.GetCashColumnTitle(m_printStyleSheet.CashColumnTotal - intColumnCounter), singStartHeadingX, StartHeadingY, singHeadingDrawWidth, singHeadingWidth)
                 Next
