@@ -1291,9 +1291,9 @@ Partial Public Class arTradesReport
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
 
                 '' Start at the bottom working up
-                Dim dblStartSigLine As Single = CSng(.Height - (.Margins.Bottom + Me.PageFooter.Height))
+                Dim singStartSigLine As Single = CSng(.Height - (.Margins.Bottom + Me.PageFooter.Height))
 
-                .DrawLine(.Margins.Left, dblStartSigLine, .Width - m_singPseudoRightMargin, dblStartSigLine)
+                .DrawLine(.Margins.Left, singStartSigLine, .Width - m_singPseudoRightMargin, singStartSigLine)
 
                 ' Every collection page but the last says the total goes to the next page. The
                 ' last one carries the section total on.
@@ -1317,13 +1317,13 @@ Partial Public Class arTradesReport
 
                         '' Cash column changes - 31 Jan 12
                         ' Draw the second line
-                        .DrawLine(.Margins.Left, dblStartSigLine, .Width - m_singPseudoRightMargin, dblStartSigLine)
+                        .DrawLine(.Margins.Left, singStartSigLine, .Width - m_singPseudoRightMargin, singStartSigLine)
 
                         ' space line
                         '' Cash column changes - 01 Mar 12
-                        dblStartSigLine = CSng(dblStartSigLine - 0.25)
+                        singStartSigLine = CSng(singStartSigLine - 0.25)
 
-                        .DrawText("Page " & CStr(intPageCount + m_intPageOffset), 0, dblStartSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
+                        .DrawText("Page " & CStr(intPageCount + m_intPageOffset), 0, singStartSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
 
                     End If
 
@@ -1333,26 +1333,26 @@ Partial Public Class arTradesReport
                 ' previous collection page.
                 If intPageCounter > 0 Then
                     ' Draw the second line
-                    .DrawLine(.Margins.Left, dblStartSigLine, .Width - m_singPseudoRightMargin, dblStartSigLine)
+                    .DrawLine(.Margins.Left, singStartSigLine, .Width - m_singPseudoRightMargin, singStartSigLine)
 
                     '' Cash column changes - 01 Mar 12
-                    dblStartSigLine = CSng(dblStartSigLine - 0.25)
+                    singStartSigLine = CSng(singStartSigLine - 0.25)
 
-                    .DrawText("Total carried forward from previous page ", 0, dblStartSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1) '' - Cash column changes - 08 Mar 12 Text wider so easier to view page numbers
+                    .DrawText("Total carried forward from previous page ", 0, singStartSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1) '' - Cash column changes - 08 Mar 12 Text wider so easier to view page numbers
 
                 End If
 
                 '' Cash column changes - 31 Jan 12
                 '' Cash column changes - 01 Mar 12
                 ' space line
-                dblStartSigLine = CSng(dblStartSigLine - 0.25)
+                singStartSigLine = CSng(singStartSigLine - 0.25)
 
                 Dim singStartHeadingX As Single
                 Dim StartHeadingY As Single
                 Dim singHeadingDrawWidth As Single
                 Dim singHeadingWidth As Single
                 singStartHeadingX = CSng(.Width - (m_singPseudoRightMargin + (m_printStyleSheet.CashColumnWidth * 0.39)) + 0.05)
-                StartHeadingY = dblStartSigLine + 0.05
+                StartHeadingY = singStartSigLine + 0.05
                 singHeadingDrawWidth = CSng((m_printStyleSheet.CashColumnWidth * 0.39) - 0.05)
                 singHeadingWidth = 0.25
 
@@ -1360,8 +1360,8 @@ Partial Public Class arTradesReport
 
                 ' Draw lines/boxes.
                 '' Cash column changes - 02 Feb 12
-                .DrawLine(.Width - m_singPseudoRightMargin, dblStartSigLine, .Width - m_singPseudoRightMargin, CSng(.Height - (.Margins.Bottom + (Me.PageFooter.Height / 2))))
-                .DrawLine(CSng(.Width - (m_singPseudoRightMargin + (m_printStyleSheet.CashColumnWidth * 0.39))), dblStartSigLine, CSng(.Width - (m_singPseudoRightMargin + (m_printStyleSheet.CashColumnWidth * 0.39))), CSng(.Height - (.Margins.Bottom + (Me.PageFooter.Height / 2))))
+                .DrawLine(.Width - m_singPseudoRightMargin, singStartSigLine, .Width - m_singPseudoRightMargin, CSng(.Height - (.Margins.Bottom + (Me.PageFooter.Height / 2))))
+                .DrawLine(CSng(.Width - (m_singPseudoRightMargin + (m_printStyleSheet.CashColumnWidth * 0.39))), singStartSigLine, CSng(.Width - (m_singPseudoRightMargin + (m_printStyleSheet.CashColumnWidth * 0.39))), CSng(.Height - (.Margins.Bottom + (Me.PageFooter.Height / 2))))
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Center
                 .DrawText(m_printStyleSheet.GetCashColumnTitle(m_printStyleSheet.CashColumnTotal - 1), singStartHeadingX, StartHeadingY, singHeadingDrawWidth, singHeadingWidth)
 
@@ -1369,7 +1369,7 @@ Partial Public Class arTradesReport
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
                 .Font = CashColumnFont(8, FontStyle.Bold)
                 '' Cash column changes - 09 Mar 12 Textbox size extended to look better
-                .DrawText(strTextTmp, 0, dblStartSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
+                .DrawText(strTextTmp, 0, singStartSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
 
             End With
 
