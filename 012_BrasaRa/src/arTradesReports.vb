@@ -810,12 +810,12 @@ Partial Public Class arTradesReport
             End If
         End If
 
-        Dim m_listCashColumnSectionList As List(Of CashColumnSectionInfo) = New List(Of CashColumnSectionInfo)
+        Dim listCashColumnSectionList As List(Of CashColumnSectionInfo) = New List(Of CashColumnSectionInfo)
 
-        m_listCashColumnSectionList.AddRange(m_listCashColumnSections.Values)
+        listCashColumnSectionList.AddRange(m_listCashColumnSections.Values)
         ' Sort uses the default comparer, so CashColumnSectionInfo must be comparable, or Sort
         ' throws InvalidOperationException.
-        m_listCashColumnSectionList.Sort()
+        listCashColumnSectionList.Sort()
 
         If intNoOfSummaryPages = 1 Then
             DrawGeneralSummaryPage(Me.Document.Pages.Item(m_intPageOfGeneralSummary - 1))
@@ -829,12 +829,12 @@ Partial Public Class arTradesReport
                 ' Every page before the last takes exactly m_intCCDevisor entries from the
                 ' front of the ascending list. The ceiling count guarantees that many remain,
                 ' so GetRange never runs short; the last page gets the rest.
-                DrawContinuingSummaryPage(Me.Document.Pages.Item(intCurrentPage), m_listCashColumnSectionList.GetRange(0, m_intCCDevisor), intMainCount, intNoOfSummaryPages, (intMainCount = 1))
+                DrawContinuingSummaryPage(Me.Document.Pages.Item(intCurrentPage), listCashColumnSectionList.GetRange(0, m_intCCDevisor), intMainCount, intNoOfSummaryPages, (intMainCount = 1))
                 intCurrentPage = intCurrentPage + 1
-                m_listCashColumnSectionList.RemoveRange(0, m_intCCDevisor)
+                listCashColumnSectionList.RemoveRange(0, m_intCCDevisor)
             Next
 
-            DrawContinuingSummaryPage(Me.Document.Pages.Item(m_intPageOfGeneralSummary - 1), m_listCashColumnSectionList, intNoOfSummaryPages, intNoOfSummaryPages, False, True)
+            DrawContinuingSummaryPage(Me.Document.Pages.Item(m_intPageOfGeneralSummary - 1), listCashColumnSectionList, intNoOfSummaryPages, intNoOfSummaryPages, False, True)
         End If
 
     End Sub
