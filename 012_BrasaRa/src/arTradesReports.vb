@@ -858,7 +858,7 @@ Partial Public Class arTradesReport
             .Font = CashColumnFont(8, FontStyle.Regular)
 
             ' Start at the bottom working up
-            startSigLine = CSng(.Height - (.Margins.Bottom + Me.PageFooter.Height))
+            startSigLine = .Height - (.Margins.Bottom + Me.PageFooter.Height)
 
             If boolIsLastPage Then
                 ' Draw the first line
@@ -1009,7 +1009,7 @@ Partial Public Class arTradesReport
             .Font = CashColumnFont(8, FontStyle.Regular)
 
             ' Start at the bottom working up
-            startSigLine = CSng(.Height - (.Margins.Bottom + Me.PageFooter.Height))
+            startSigLine = .Height - (.Margins.Bottom + Me.PageFooter.Height)
             ' Draw the first line
             .DrawLine(startColumn, startSigLine, .Width - m_singPseudoRightMargin, startSigLine)
             ' text
@@ -1218,7 +1218,7 @@ Partial Public Class arTradesReport
             .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
 
             ' Start at the bottom working up
-            startSigLine = CSng(.Height - (.Margins.Bottom + Me.PageFooter.Height))
+            startSigLine = .Height - (.Margins.Bottom + Me.PageFooter.Height)
 
             ' Both lines are drawn below the body's bottom edge, inside the footer band. The
             ' right-aligned box ends 0.1 in left of the first cash column.
@@ -1291,7 +1291,7 @@ Partial Public Class arTradesReport
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
 
                 '' Start at the bottom working up
-                Dim singStartSigLine As Single = CSng(.Height - (.Margins.Bottom + Me.PageFooter.Height))
+                Dim singStartSigLine As Single = .Height - (.Margins.Bottom + Me.PageFooter.Height)
 
                 .DrawLine(.Margins.Left, singStartSigLine, .Width - m_singPseudoRightMargin, singStartSigLine)
 
