@@ -77,8 +77,7 @@ Public Class arRefSpec
         'only add TOC control is necessary
         If Me.m_printStyleSheet.DisplayTOC Then
             ' Instantiate the TOC subreport with it's datasource
-            Dim aToc As New arTOC(Me.m_listSectionPages, xslDoc, sStyleSheet, Nothing, 0, 0)
-            Me.srTOC.Report = aToc
+            Me.srTOC.Report = New arTOC(Me.m_listSectionPages, xslDoc, sStyleSheet, Nothing, 0, 0)
             m_intTocEnd = Document.Pages.Count
         Else
             Me.ghTOC.Visible = False

@@ -168,8 +168,7 @@ Public Class arSchedSection
         If m_intCurrent < m_lstConstructions.Count Then
             Dim objConstruction As SDConstruction = m_lstConstructions(m_intCurrent)
             m_intCurrent += 1
-            Dim objConstructionReport As New arSchedConstruction(m_xslDoc, m_printStyleSheet, objConstruction)
-            srConstructions.Report = objConstructionReport
+            srConstructions.Report = New arSchedConstruction(m_xslDoc, m_printStyleSheet, objConstruction)
         End If
     End Sub
 
@@ -177,8 +176,7 @@ Public Class arSchedSection
         If gfSubHeadings.Visible Then
             ' Passing the path down lets nested subsections build their bookmarks under this
             ' section's bookmark.
-            Dim objHeadingReport As New arSchedSubSection(m_xslDoc, m_printStyleSheet, m_objSection.GetSubHeadings, m_strParentPath)
-            srSubHeadings.Report = objHeadingReport
+            srSubHeadings.Report = New arSchedSubSection(m_xslDoc, m_printStyleSheet, m_objSection.GetSubHeadings, m_strParentPath)
         End If
     End Sub
 

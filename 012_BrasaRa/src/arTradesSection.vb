@@ -209,8 +209,7 @@ Public Class arTradesSection
 
             ' A new sub-report is made for each row, so no state carries from one construction to
             ' the next.
-            Dim objSubRpt As New arTradesConstruction(m_xslDoc, m_printStyleSheet, sect, m_strTradeName)
-            srConstructions.Report = objSubRpt
+            srConstructions.Report = New arTradesConstruction(m_xslDoc, m_printStyleSheet, sect, m_strTradeName)
 
         End If
     End Sub
@@ -219,8 +218,7 @@ Public Class arTradesSection
 
         If gfSubHeadings.Visible Then
             ' Passes the whole sub-heading list, and the sub-report prints one row per heading.
-            Dim objSubRpt As New arTradesSubSection(m_xslDoc, m_printStyleSheet, m_objSection.GetSubHeadings, m_strParentPath, m_strTradeName)
-            srSubHeadings.Report = objSubRpt
+            srSubHeadings.Report = New arTradesSubSection(m_xslDoc, m_printStyleSheet, m_objSection.GetSubHeadings, m_strParentPath, m_strTradeName)
 
         End If
     End Sub
