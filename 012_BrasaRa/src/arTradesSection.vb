@@ -86,7 +86,7 @@ Public Class arTradesSection
     Friend Sub ReInitalise(ByVal objSection As SDHeading)
         m_objSection = objSection
 
-        Dim sec As SDConstruction
+        Dim objConstruction As SDConstruction
         rtbTitle.Clear()
 
         'Load up the header
@@ -126,12 +126,12 @@ Public Class arTradesSection
         m_lstConstructions = New List(Of SDConstruction)
         ' Only constructions that contain the trade are listed, and this list sets how many Detail
         ' rows print.
-        For Each sec In objSection.GetConstructions(False)
-            If sec.ContainsTrade(m_strTradeName) Then
-                m_lstConstructions.Add(sec)
+        For Each objConstruction In objSection.GetConstructions(False)
+            If objConstruction.ContainsTrade(m_strTradeName) Then
+                m_lstConstructions.Add(objConstruction)
             End If
 
-        Next sec
+        Next objConstruction
 
 
         DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(m_lstConstructions)
@@ -200,16 +200,16 @@ Public Class arTradesSection
 
 
     Private Sub Detail_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles Detail.Format
-        Dim sect As SDConstruction
+        Dim objConstruction As SDConstruction
         ' Takes one construction per Format call, in list order, and the guard stops at the end of
         ' the list.
         If m_intCurrent < m_lstConstructions.Count Then
-            sect = m_lstConstructions(m_intCurrent)
+            objConstruction = m_lstConstructions(m_intCurrent)
             m_intCurrent += 1
 
             ' A new sub-report is made for each row, so no state carries from one construction to
             ' the next.
-            srConstructions.Report = New arTradesConstruction(m_xslDoc, m_printStyleSheet, sect, m_strTradeName)
+            srConstructions.Report = New arTradesConstruction(m_xslDoc, m_printStyleSheet, objConstruction, m_strTradeName)
 
         End If
     End Sub
