@@ -93,8 +93,8 @@ Public Class arRefSpec
 
         SetHeadersFooters()
 
-        ' A new list replaces the placeholder one, which aToc keeps. Detail_BeforePrint fills this
-        ' new list with the real page numbers.
+        ' A new list replaces the placeholder one, which the TOC subreport keeps.
+        ' Detail_BeforePrint fills this new list with the real page numbers.
         Me.m_listSectionPages = New List(Of String)
         Me.m_boolHideHFonThisPage = False
         ' Sets the flag for the first page: the title page when shown, otherwise the contents
