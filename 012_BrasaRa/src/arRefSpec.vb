@@ -181,21 +181,21 @@ Public Class arRefSpec
             ' An empty RTF slot is detected by its Text being a single vbCr. A single non-empty
             ' slot is stretched to the full PrintWidth. Left plus right with no centre share it in
             ' halves. Any other mix keeps the layout from the rpx.
-            Dim mtrTemp As New DataDynamics.ActiveReports.RichTextBox
-            mtrTemp.RTF = m_printStyleSheet.HeaderLeft
-            If mtrTemp.Text = vbCr Then
-                mtrTemp.RTF = m_printStyleSheet.HeaderCentre
-                If mtrTemp.Text = vbCr Then
-                    mtrTemp.RTF = m_printStyleSheet.HeaderRight
-                    If mtrTemp.Text <> vbCr Then
+            Dim rtfTemp As New DataDynamics.ActiveReports.RichTextBox
+            rtfTemp.RTF = m_printStyleSheet.HeaderLeft
+            If rtfTemp.Text = vbCr Then
+                rtfTemp.RTF = m_printStyleSheet.HeaderCentre
+                If rtfTemp.Text = vbCr Then
+                    rtfTemp.RTF = m_printStyleSheet.HeaderRight
+                    If rtfTemp.Text <> vbCr Then
                         Me.rtfHeaderRight.Left = Me.rtfHeaderLeft.Left
                         Me.rtfHeaderRight.Width = Me.PrintWidth
                         Me.rtfHeaderLeft.Visible = False
                         Me.rtfHeaderCentre.Visible = False
                     End If
                 Else
-                    mtrTemp.RTF = m_printStyleSheet.HeaderRight
-                    If mtrTemp.Text = vbCr Then
+                    rtfTemp.RTF = m_printStyleSheet.HeaderRight
+                    If rtfTemp.Text = vbCr Then
                         Me.rtfHeaderCentre.Left = Me.rtfHeaderLeft.Left
                         Me.rtfHeaderCentre.Width = Me.PrintWidth
                         Me.rtfHeaderLeft.Visible = False
@@ -203,10 +203,10 @@ Public Class arRefSpec
                     End If
                 End If
             Else
-                mtrTemp.RTF = m_printStyleSheet.HeaderCentre
-                If mtrTemp.Text = vbCr Then
-                    mtrTemp.RTF = m_printStyleSheet.HeaderRight
-                    If mtrTemp.Text = vbCr Then
+                rtfTemp.RTF = m_printStyleSheet.HeaderCentre
+                If rtfTemp.Text = vbCr Then
+                    rtfTemp.RTF = m_printStyleSheet.HeaderRight
+                    If rtfTemp.Text = vbCr Then
                         Me.rtfHeaderLeft.Width = Me.PrintWidth
                         Me.rtfHeaderCentre.Visible = False
                         Me.rtfHeaderRight.Visible = False
@@ -221,20 +221,20 @@ Public Class arRefSpec
                 End If
             End If
             ' The footer follows the same rules as the header above.
-            mtrTemp.RTF = m_printStyleSheet.FooterLeft
-            If mtrTemp.Text = vbCr Then
-                mtrTemp.RTF = m_printStyleSheet.FooterCentre
-                If mtrTemp.Text = vbCr Then
-                    mtrTemp.RTF = m_printStyleSheet.FooterRight
-                    If mtrTemp.Text <> vbCr Then
+            rtfTemp.RTF = m_printStyleSheet.FooterLeft
+            If rtfTemp.Text = vbCr Then
+                rtfTemp.RTF = m_printStyleSheet.FooterCentre
+                If rtfTemp.Text = vbCr Then
+                    rtfTemp.RTF = m_printStyleSheet.FooterRight
+                    If rtfTemp.Text <> vbCr Then
                         Me.rtfFooterRight.Left = Me.rtfFooterLeft.Left
                         Me.rtfFooterRight.Width = Me.PrintWidth
                         Me.rtfFooterLeft.Visible = False
                         Me.rtfFooterCentre.Visible = False
                     End If
                 Else
-                    mtrTemp.RTF = m_printStyleSheet.FooterRight
-                    If mtrTemp.Text = vbCr Then
+                    rtfTemp.RTF = m_printStyleSheet.FooterRight
+                    If rtfTemp.Text = vbCr Then
                         Me.rtfFooterCentre.Left = Me.rtfFooterLeft.Left
                         Me.rtfFooterCentre.Width = Me.PrintWidth
                         Me.rtfFooterLeft.Visible = False
@@ -242,10 +242,10 @@ Public Class arRefSpec
                     End If
                 End If
             Else
-                mtrTemp.RTF = m_printStyleSheet.FooterCentre
-                If mtrTemp.Text = vbCr Then
-                    mtrTemp.RTF = m_printStyleSheet.FooterRight
-                    If mtrTemp.Text = vbCr Then
+                rtfTemp.RTF = m_printStyleSheet.FooterCentre
+                If rtfTemp.Text = vbCr Then
+                    rtfTemp.RTF = m_printStyleSheet.FooterRight
+                    If rtfTemp.Text = vbCr Then
                         Me.rtfFooterLeft.Width = Me.PrintWidth
                         Me.rtfFooterCentre.Visible = False
                         Me.rtfFooterRight.Visible = False
