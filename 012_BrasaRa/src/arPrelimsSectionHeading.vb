@@ -122,7 +122,7 @@ Public Class arPrelimsSectionHeading
                 Params.AddParam("DocumentElement", "", "SubSectionTitleAndKey")
             End If
             Dim sb As New StringBuilder
-            Dim pr As New StringWriter(sb)
+            Dim sw As New StringWriter(sb)
 
             Try
                 ' Text fragments starting with neither an upper-case letter nor "-" get slbb="1"
@@ -137,7 +137,7 @@ Public Class arPrelimsSectionHeading
             Catch ex As Exception
                 'do nothing - probably just mixing heading (in the text box) & subsections
             End Try
-            m_xslDoc.Transform(xDoc, Params, pr)
+            m_xslDoc.Transform(xDoc, Params, sw)
             Me.rtbClause.RTF = sb.ToString
 
 
@@ -159,8 +159,8 @@ Public Class arPrelimsSectionHeading
         Dim Params As New XsltArgumentList()
         Params.AddParam("DocumentElement", "", "SectionTitle")
         Dim sb As New StringBuilder
-        Dim pr As New StringWriter(sb)
-        m_xslDoc.Transform(objSection.SectionXML, Params, pr)
+        Dim sw As New StringWriter(sb)
+        m_xslDoc.Transform(objSection.SectionXML, Params, sw)
         Me.rtbTitle.RTF = sb.ToString
 
         'blank out the shading text box
