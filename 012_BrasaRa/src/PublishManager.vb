@@ -1238,10 +1238,10 @@ Public Class PublishManager
         ' Unlike the report stylesheets, the text export disables document() and script.
         settings = New Xml.Xsl.XsltSettings(False, False)
         xcTransform.Load(xddStyleSheet.DocumentElement, settings, Nothing)
-        Dim strw As New FileStream(strFileToExportTo, FileMode.Create)
+        Dim objFileStream As New FileStream(strFileToExportTo, FileMode.Create)
         ' Text export is written in code page 1252, matching the encoding declared for saved
         ' settings files.
-        Dim writer As New Xml.XmlTextWriter(strw, System.Text.Encoding.GetEncoding(1252))
+        Dim writer As New Xml.XmlTextWriter(objFileStream, System.Text.Encoding.GetEncoding(1252))
         xcTransform.Transform(xmlTextExportTemp, Nothing, writer)
         writer.Close()
 
