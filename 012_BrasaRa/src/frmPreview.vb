@@ -78,9 +78,9 @@ Public Class frmPreview
         Me.Viewer1.Toolbar.Tools(6).Visible = False
         Me.Viewer1.Toolbar.Tools(7).Visible = False
 
-        Dim ds As DataDynamics.ActiveReports.Toolbar.Tool
-        ds = Me.Viewer1.Toolbar.Tools.ToolById(5001)
-        ds.Enabled = True
+        Dim toolExport As DataDynamics.ActiveReports.Toolbar.Tool
+        toolExport = Me.Viewer1.Toolbar.Tools.ToolById(5001)
+        toolExport.Enabled = True
 
     End Sub
 
