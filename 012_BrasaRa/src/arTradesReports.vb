@@ -415,7 +415,6 @@ Partial Public Class arTradesReport
         Dim strDefaultDate As String = ""
         Dim dateIssue As Date
 
-        '' Date Task - 20 Dec 11
         If m_printStyleSheet.SpecifyIssueDate Then
             dateIssue = m_printStyleSheet.IssueDate
             strDefaultDate = dateIssue.ToString(m_printStyleSheet.DateFormat)
