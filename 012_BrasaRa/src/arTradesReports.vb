@@ -1385,7 +1385,7 @@ Partial Public Class arTradesReport
     ''' Extra fields can only be added here. ghSectionCollections groups on "Section", so its
     ''' footer breaks after each section.
     ''' </summary>
-    Private Sub arSchedule_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.DataInitialize
+    Private Sub arTradesReport_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.DataInitialize
         '' Can only use extra fields within the data section.
         Me.Fields.Add("Section") '' Add extra field for group by.
         Me.ghSectionCollections.DataField = "Section" '' Set group field to this.
@@ -1471,7 +1471,7 @@ Partial Public Class arTradesReport
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub arSchedule_ReportEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ReportEnd
+    Private Sub arTradesReport_ReportEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ReportEnd
         '' Find out the actual page number of the Cash Columns Page
         m_intStartCashColumnsPage = 0
         '' Check the page numbering used for the headers/footers.
