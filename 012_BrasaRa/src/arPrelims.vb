@@ -190,12 +190,12 @@ Public Class arPrelims : Inherits ActiveReport
     Private Sub SetControlsSize()
         Dim pgSettings As DataDynamics.ActiveReports.PageSettings = Me.PageSettings
 
-        Dim maxScale As Single = (pgSettings.PaperWidth - (pgSettings.Margins.Right + pgSettings.Margins.Left))
-        If maxScale > 0 Then
-            Me.PrintWidth = maxScale
+        Dim printableWidth As Single = (pgSettings.PaperWidth - (pgSettings.Margins.Right + pgSettings.Margins.Left))
+        If printableWidth > 0 Then
+            Me.PrintWidth = printableWidth
             Me.srSections.Width = Me.PrintWidth
-            Me.srTitlePage.Width = maxScale
-            Me.srTOC.Width = maxScale
+            Me.srTitlePage.Width = printableWidth
+            Me.srTOC.Width = printableWidth
 
             ' Headers and footers are split in thirds up to the true right margin, not the
             ' page margin. Example: an 8.27 in page with 0.975 in margins on both sides gives
