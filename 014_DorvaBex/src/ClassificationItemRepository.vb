@@ -209,12 +209,12 @@ Public Class ClassificationItemRepository
                 Using dr As IDataReader = command.ExecuteReader()
                     While dr.Read
 
-                        Dim id1 As Object = If(IsDBNull(dr("ClassificationItemID")), Nothing, dr("ClassificationItemID"))
-                        Dim id2 As Object = If(IsDBNull(dr("Excluded")), Nothing, dr("Excluded"))
+                        Dim classificationItemID As Object = If(IsDBNull(dr("ClassificationItemID")), Nothing, dr("ClassificationItemID"))
+                        Dim excluded As Object = If(IsDBNull(dr("Excluded")), Nothing, dr("Excluded"))
 
                         ' There is no ContainsKey guard here. A repeated id makes Add throw,
                         ' which is logged and stops the read with a partial result.
-                        result.Add(id1, id2)
+                        result.Add(classificationItemID, excluded)
                     End While
                 End Using
             End Using
@@ -255,10 +255,10 @@ Public Class ClassificationItemRepository
                 Using dr As IDataReader = command.ExecuteReader()
                     While dr.Read
 
-                        Dim id1 As Object = If(IsDBNull(dr("ClassificationItemID")), Nothing, dr("ClassificationItemID"))
-                        Dim id2 As Object = If(IsDBNull(dr("Excluded")), Nothing, dr("Excluded"))
+                        Dim classificationItemID As Object = If(IsDBNull(dr("ClassificationItemID")), Nothing, dr("ClassificationItemID"))
+                        Dim excluded As Object = If(IsDBNull(dr("Excluded")), Nothing, dr("Excluded"))
 
-                        result.Add(id1, id2)
+                        result.Add(classificationItemID, excluded)
                     End While
                 End Using
             End Using
@@ -294,16 +294,16 @@ Public Class ClassificationItemRepository
                 Using dr As IDataReader = command.ExecuteReader()
                     While dr.Read
 
-                        Dim id1 As Object = If(IsDBNull(dr("ClassificationItemID")), Nothing, dr("ClassificationItemID"))
-                        Dim id2 As Object = If(IsDBNull(dr("CreatedUserID")), Nothing, dr("CreatedUserID"))
-                        Dim id3 As Object = If(IsDBNull(dr("CreatedDate")), Nothing, dr("CreatedDate"))
+                        Dim classificationItemID As Object = If(IsDBNull(dr("ClassificationItemID")), Nothing, dr("ClassificationItemID"))
+                        Dim createdUserID As Object = If(IsDBNull(dr("CreatedUserID")), Nothing, dr("CreatedUserID"))
+                        Dim createdDate As Object = If(IsDBNull(dr("CreatedDate")), Nothing, dr("CreatedDate"))
 
                         ' The LEFT JOIN gives one row per linked Entity, so only the first row
                         ' read for each item is kept. All rows for one item share its
                         ' CreatedDate, so the ORDER BY does not decide which entity's user is
                         ' kept.
-                        If Not result.ContainsKey(id1) Then
-                            result.Add(id1, New Object() {id2, id3})
+                        If Not result.ContainsKey(classificationItemID) Then
+                            result.Add(classificationItemID, New Object() {createdUserID, createdDate})
                         End If
 
                     End While
@@ -341,13 +341,13 @@ Public Class ClassificationItemRepository
                 Using dr As IDataReader = command.ExecuteReader()
                     While dr.Read
 
-                        Dim id1 As Object = If(IsDBNull(dr("ClassificationItemID")), Nothing, dr("ClassificationItemID"))
-                        Dim id2 As Object = If(IsDBNull(dr("ParentID")), Nothing, dr("ParentID"))
-                        Dim id3 As Object = If(IsDBNull(dr("Excluded")), Nothing, dr("Excluded"))
+                        Dim classificationItemID As Object = If(IsDBNull(dr("ClassificationItemID")), Nothing, dr("ClassificationItemID"))
+                        Dim parentID As Object = If(IsDBNull(dr("ParentID")), Nothing, dr("ParentID"))
+                        Dim excluded As Object = If(IsDBNull(dr("Excluded")), Nothing, dr("Excluded"))
 
                         ' Repeated ids keep their first row instead of making Add throw.
-                        If Not result.ContainsKey(id1) Then
-                            result.Add(id1, New Object() {id2, id3})
+                        If Not result.ContainsKey(classificationItemID) Then
+                            result.Add(classificationItemID, New Object() {parentID, excluded})
                         End If
 
                     End While
