@@ -22,13 +22,13 @@ Public Class FacilitiesManagementEntity
     ''' load-finished step a loaded entity gets.
     ''' </summary>
     Public Shared Function CreateNewEntity(objParent As QUAVOVEXSpecObject) As FacilitiesManagementEntity
-        Dim objNewEdr As New FacilitiesManagementEntity(objParent) With {
+        Dim objNewEntity As New FacilitiesManagementEntity(objParent) With {
                     .EntityID = Guid.NewGuid,
                     .CreatedDate = Date.Now
                 }
-        objNewEdr.OnSpecLoadFinished()
+        objNewEntity.OnSpecLoadFinished()
 
-        Return objNewEdr
+        Return objNewEntity
     End Function
 
 End Class

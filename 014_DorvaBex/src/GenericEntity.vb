@@ -21,13 +21,13 @@ Public Class GenericEntity
     ''' step after both are set.
     ''' </summary>
     Public Shared Function CreateNewEntity(objParent As QUAVOVEXSpecObject) As GenericEntity
-        Dim objNewEdr As New GenericEntity(objParent) With {
+        Dim objNewEntity As New GenericEntity(objParent) With {
                 .EntityID = Guid.NewGuid,
                 .CreatedDate = Date.Now
             }
-        objNewEdr.OnSpecLoadFinished()
+        objNewEntity.OnSpecLoadFinished()
 
-        Return objNewEdr
+        Return objNewEntity
     End Function
 
 End Class
