@@ -97,11 +97,9 @@ Partial Public Class Specification
     End Function
 
     Public Function DrawingsAndDocumentsViewModel() As DrawingAndDocumentViewModel
-        Dim objMe As Specification
         Dim objNewViewModel As DrawingAndDocumentViewModel
 
-        objMe = Me
-        objNewViewModel = DrawingAndDocumentViewModel.Instance(objMe)
+        objNewViewModel = DrawingAndDocumentViewModel.Instance(Me)
         Return objNewViewModel
     End Function
 
