@@ -391,12 +391,12 @@ Partial Public Class Schedule
             For Each objScheduleLink In objEntity.GetScheduleLinks
                 ' Only the first link to this schedule is considered. An excluded one is
                 ' re-included and saved as an editor change.
-                If CType(objScheduleLink, ScheduleLinkInfo).ScheduleID.Equals(Me.ScheduleID) Then
+                If objScheduleLink.ScheduleID.Equals(Me.ScheduleID) Then
                     'yes we abandon moment
-                    If CType(objScheduleLink, ScheduleLinkInfo).IsExcluded Then
+                    If objScheduleLink.IsExcluded Then
                         'the link is excluded, we're taking it back!
-                        CType(objScheduleLink, ScheduleLinkInfo).IsExcluded = False
-                        CType(objScheduleLink, ScheduleLinkInfo).Update(New List(Of Guid) From {Me.ScheduleID}, SaveListItemType.Editor)
+                        objScheduleLink.IsExcluded = False
+                        objScheduleLink.Update(New List(Of Guid) From {Me.ScheduleID}, SaveListItemType.Editor)
                         blnAlreadyHasScheduleLink = True
                     Else
                         blnAlreadyHasScheduleLink = True
@@ -448,9 +448,9 @@ Partial Public Class Schedule
 
         If m_strCawsNotation = "" Then Me.m_strCawsNotation = objEntity.CAWSNotation
 
-        If objEntity.GetScheduleLinks.Any(Function(f) CType(f, ScheduleLinkInfo).ScheduleID = m_objScheduleID) Then
+        If objEntity.GetScheduleLinks.Any(Function(f) f.ScheduleID = m_objScheduleID) Then
             For Each objScheduleLink In objEntity.GetScheduleLinks
-                If CType(objScheduleLink, ScheduleLinkInfo).ScheduleID = m_objScheduleID Then
+                If objScheduleLink.ScheduleID = m_objScheduleID Then
                     objScheduleLink.IsExcluded = False
                     objScheduleLink.Update(editorIds, saveListType)
                     ' Returning here skips the schedule Update at the end, so only the link is
@@ -478,7 +478,7 @@ Partial Public Class Schedule
             For Each objScheduleLink In Me.GetScheduleLinks
                 ' Removal is soft (hardRemove and removeFromCache are False) and structural.
                 ' Both the link and its entity raise updates afterwards.
-                CType(objScheduleLink, ScheduleLinkInfo).Remove(New List(Of Guid) From {Me.ScheduleID}, True, False, False)
+                objScheduleLink.Remove(New List(Of Guid) From {Me.ScheduleID}, True, False, False)
                 objScheduleLink.RaiseUpdateNotification()
                 objScheduleLink.EntityLink.RaiseUpdateNotification()
             Next
