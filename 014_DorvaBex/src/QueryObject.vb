@@ -106,7 +106,7 @@ Public Class QueryObject
                 ' No space follows the comma, so TrimEnd(","c) below removes exactly the final
                 ' separator.
                 updateFieldNamesInClause &= String.Format("""{0}"" = @{0},", changedField)
-                specObject.GetChange(CStr(changedField), previousValue, currentValue)
+                specObject.GetChange(changedField, previousValue, currentValue)
                 updateFieldParams.Add(String.Format("@{0}", changedField), currentValue)
             Next
 
