@@ -824,7 +824,7 @@ Public Class SaveListManager
             'Then try and cancel any item checked out for creation that was discarded.. 
             Dim listOfRelatedRecordsToClean As List(Of ICheckoutItem) = (From x In saveListItems
                                                                         Where TypeOf x.Item Is Entity AndAlso x.Action = ActionTypes.Create
-                                                                        Select DirectCast(x.Item, Entity)).Cast(Of Entity)().
+                                                                        Select DirectCast(x.Item, Entity)).
                                                                         Select(Function(x) m_objSpec.MultiplayerManager.CreateCheckoutItem(x.EntityID, String.Empty)).ToList()
 
             ' Runs only on discard: created entities that are thrown away have their checkouts
