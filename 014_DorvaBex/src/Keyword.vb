@@ -2105,8 +2105,8 @@ Partial Public Class Keyword
             ' The type name keeps keys of different object types apart even when they share a
             ' GUID. String hash codes are not stable across runtimes, so this key suits
             ' in-memory use only.
-            Dim objString As String = Me.GetType.Name & "|" & Me.KeywordID.ToString
-            Return objString.GetHashCode
+            Dim strKey As String = Me.GetType.Name & "|" & Me.KeywordID.ToString
+            Return strKey.GetHashCode
         End Get
     End Property
 
