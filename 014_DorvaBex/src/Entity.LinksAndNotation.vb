@@ -577,13 +577,13 @@ Partial Public MustInherit Class Entity
         Dim arrReturnValue As New List(Of String)
         'loop over each value in the array by first making sure a string can be transformed
         'into a guid.
-        Dim intParent As Guid
+        Dim objClauseID As Guid
         ' Distinct drops repeated strings, and values that are not GUIDs are skipped, so they
         ' never appear in the result.
         For Each strValue As String In objClauses.Distinct()
-            If Guid.TryParse(strValue, intParent) Then
+            If Guid.TryParse(strValue, objClauseID) Then
                 'add the value to the collection.
-                objEntities.Add(intParent)
+                objEntities.Add(objClauseID)
             End If
         Next
 
