@@ -31,11 +31,11 @@ Partial Public Class Specification
 
         Try
 
-            Dim strIncompleteValidatePollingID As Guid = Me.GetIncompleteValidatePollingIDOrEmpty()
+            Dim objIncompleteValidatePollingID As Guid = Me.GetIncompleteValidatePollingIDOrEmpty()
 
             ' Only actions of the newest polling are read, and only when that polling is
             ' incomplete. Completed actions within it are not filtered out.
-            Dim lstAllValidateActions() As ValidateAction = Me.CacheAccessor.Read(Of ValidateAction)().Where(Function(va) va.ValidatePollingID = strIncompleteValidatePollingID).ToArray
+            Dim lstAllValidateActions() As ValidateAction = Me.CacheAccessor.Read(Of ValidateAction)().Where(Function(va) va.ValidatePollingID = objIncompleteValidatePollingID).ToArray
             Dim lstAddedClauseAdditionalInfoElements As New List(Of XElement)
             Dim objRelatedElement As XElement
 
@@ -197,10 +197,10 @@ Partial Public Class Specification
         Try
 
             'Only look in the incomplete validate polling
-            Dim strValidatePollingID As Guid = Me.GetIncompleteValidatePollingIDOrEmpty()
+            Dim objValidatePollingID As Guid = Me.GetIncompleteValidatePollingIDOrEmpty()
 
             'Get the latest validateAction with the same entityID in the results. 
-            Dim objValidateAction As ValidateAction = (From vaValidateActionRows In Me.CacheAccessor.Read(Of ValidateAction)() Where vaValidateActionRows.ValidateGuidanceLink.SourceItemID = objEntityID AndAlso vaValidateActionRows.ValidateGuidanceLink.Action = ValidateGuidanceLink.enumActionType.Renumber AndAlso vaValidateActionRows.ValidatePollingID = strValidatePollingID Order By vaValidateActionRows.DateSaved Descending).FirstOrDefault
+            Dim objValidateAction As ValidateAction = (From vaValidateActionRows In Me.CacheAccessor.Read(Of ValidateAction)() Where vaValidateActionRows.ValidateGuidanceLink.SourceItemID = objEntityID AndAlso vaValidateActionRows.ValidateGuidanceLink.Action = ValidateGuidanceLink.enumActionType.Renumber AndAlso vaValidateActionRows.ValidatePollingID = objValidatePollingID Order By vaValidateActionRows.DateSaved Descending).FirstOrDefault
 
             'The object won't have child entities that have been renumbered since it would have reloaded the entity from the data store
             '( through RefreshElementFromDocument() in the RenumberBlock()) for the block of entities that have been renumbered.
