@@ -35,12 +35,12 @@ Public Class OutlineSpecViewModel
 
     Public ReadOnly Property XML() As XDocument
         Get
-            Dim objCounter As Integer
+            Dim intCounter As Integer
             Dim colEntsSortedByNodeMarker As New List(Of XElement)
             Dim strNodeMarker As String
             Dim intItemTotal As Integer
 
-            objCounter = 0
+            intCounter = 0
 
             'for the sections too...
             Dim arrChanged As SystemEntity() = ParentSpec.GetSystems
@@ -78,21 +78,21 @@ Public Class OutlineSpecViewModel
             For Each ci In arrGroups
                 Dim objProgress As New Hashtable
 
-                objCounter += 1
+                intCounter += 1
 
-                objProgress("Index") = objCounter
+                objProgress("Index") = intCounter
                 objProgress("Total") = arrGroups.Count + 1
 
                 ' One progress notification is posted per group, with Index running from 1 to the
                 ' number of groups.
                 NotificationCentre.DefaultCentre.PostNotification("EntityDataMapper.LoadEditorProgress", Nothing, objProgress)
 
-                Dim strDescription As XElement = Nothing
+                Dim objDescription As XElement = Nothing
 
                 If Not String.IsNullOrEmpty(ci.Description) Then
                     ' A non-empty description must be well-formed XML with a single root, or
                     ' XElement.Parse throws. An empty description leaves PrV empty.
-                    strDescription = XElement.Parse(ci.Description, LoadOptions.PreserveWhitespace)
+                    objDescription = XElement.Parse(ci.Description, LoadOptions.PreserveWhitespace)
                 End If
 
                 Dim objItemEnts = <Ents cde=<%= ci.CAWSNotation %> ttl=<%= ci.Title %>>
@@ -101,7 +101,7 @@ Public Class OutlineSpecViewModel
                                               <PrN>
                                                   <Txt>Description</Txt>
                                               </PrN>
-                                              <PrV><%= strDescription %></PrV>
+                                              <PrV><%= objDescription %></PrV>
                                               <isExcluded><%= ci.IsDescriptionExcluded %></isExcluded>
                                               <isParked><%= ci.IsDescriptionParked %></isParked>
                                               <isVisible><%= ci.IsDescriptionVisible %></isVisible>
@@ -122,10 +122,10 @@ Public Class OutlineSpecViewModel
                 For Each subGroup In arrGroupSubGroups
                     ' Reset so that an item with no description does not inherit the previous
                     ' item's parsed description.
-                    strDescription = Nothing
+                    objDescription = Nothing
 
                     If Not String.IsNullOrEmpty(subGroup.Description) Then
-                        strDescription = XElement.Parse(subGroup.Description, LoadOptions.PreserveWhitespace)
+                        objDescription = XElement.Parse(subGroup.Description, LoadOptions.PreserveWhitespace)
                     End If
 
                     Dim subGroupEnts = <Ents cde=<%= subGroup.CAWSNotation %> ttl=<%= subGroup.Title %>>
@@ -134,7 +134,7 @@ Public Class OutlineSpecViewModel
                                                    <PrN>
                                                        <Txt>Description</Txt>
                                                    </PrN>
-                                                   <PrV><%= strDescription %></PrV>
+                                                   <PrV><%= objDescription %></PrV>
                                                    <isExcluded><%= subGroup.IsDescriptionExcluded %></isExcluded>
                                                    <isParked><%= subGroup.IsDescriptionParked %></isParked>
                                                    <isVisible><%= subGroup.IsDescriptionVisible %></isVisible>
@@ -149,10 +149,10 @@ Public Class OutlineSpecViewModel
                     Dim arrSubGroupWorksections = (From cws In arrGroupsAndLowerWithSystems Where cws.CAWSNumberingLevel = ClassificationItem.enumCawsLevel.Worksection AndAlso cws.Notation.StartsWith(strNodeMarker)).ToList
 
                     For Each worksection In arrSubGroupWorksections
-                        strDescription = Nothing
+                        objDescription = Nothing
 
                         If Not String.IsNullOrEmpty(worksection.Description) Then
-                            strDescription = XElement.Parse(worksection.Description, LoadOptions.PreserveWhitespace)
+                            objDescription = XElement.Parse(worksection.Description, LoadOptions.PreserveWhitespace)
                         End If
 
                         Dim worksectionEnts = <Ents cde=<%= worksection.CAWSNotation %> ttl=<%= worksection.Title %>>
@@ -161,7 +161,7 @@ Public Class OutlineSpecViewModel
                                                           <PrN>
                                                               <Txt>Description</Txt>
                                                           </PrN>
-                                                          <PrV><%= strDescription %></PrV>
+                                                          <PrV><%= objDescription %></PrV>
                                                           <isExcluded><%= worksection.IsDescriptionExcluded %></isExcluded>
                                                           <isParked><%= worksection.IsDescriptionParked %></isParked>
                                                           <isVisible><%= worksection.IsDescriptionVisible %></isVisible>
