@@ -48,7 +48,7 @@ Public Class ContractViewModel
 #Region "XML Functions"
     Public Function GetXML(bCheckOut As Boolean) As XDocument
         UpdateCheckedOutInformation()
-        Dim strContractInfo As XElement = XElement.Parse(ContractInfo)
+        Dim objContractInfo As XElement = XElement.Parse(ContractInfo)
         ' The lock is refreshed first so the page shows the current holder. ContractInfo must hold
         ' a single root element, or XElement.Parse throws. The time uses the current culture's "G"
         ' format and is empty when unlocked.
@@ -63,7 +63,7 @@ Public Class ContractViewModel
                        <checkedOutMachine><%= CheckedOutMachine %></checkedOutMachine>
                        <checkedOutLockCount><%= CheckedOutLockCount %></checkedOutLockCount>
                    </PInf>
-                   <%= strContractInfo %>
+                   <%= objContractInfo %>
                </QUAVOVEXPage>
     End Function
 #End Region
