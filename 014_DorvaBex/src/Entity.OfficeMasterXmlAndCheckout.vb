@@ -354,13 +354,13 @@ Partial Public MustInherit Class Entity
 
                 Dim checkoutItems As New List(Of ICheckoutItem)
                 Dim multiPlayerManager = specification.MultiplayerManager
-                For Each lstEntity As Entity In lstEntities
+                For Each objEntity As Entity In lstEntities
                     ' An entity is requested only if its total service level shares a bit with
                     ' the user's level, or if its GuidanceID ends in "_usr" in any case. For
                     ' example, entity level 6 and user level 2 gives 2, so it is requested.
                     ' User level 1 gives 0, so it is not.
-                    If (lstEntity.GetTotalServiceLevel() And loggedInServiceLevel) > 0 OrElse lstEntity.GuidanceID.ToLower.EndsWith("_usr") Then
-                        checkoutItems.Add(multiPlayerManager.CreateCheckoutItem(lstEntity.EntityID, lstEntity.Notation))
+                    If (objEntity.GetTotalServiceLevel() And loggedInServiceLevel) > 0 OrElse objEntity.GuidanceID.ToLower.EndsWith("_usr") Then
+                        checkoutItems.Add(multiPlayerManager.CreateCheckoutItem(objEntity.EntityID, objEntity.Notation))
                     End If
                 Next
 
@@ -370,14 +370,14 @@ Partial Public MustInherit Class Entity
                 checkoutItems = multiPlayerManager.DoCheckout(checkoutItems).ToList()
 
                 Dim i As Integer = 0
-                For Each lstEntity As Entity In lstEntities
+                For Each objEntity As Entity In lstEntities
                     ' Results are matched by EntityID. If an ID is returned more than once,
                     ' the first result wins. Entities missing from the result keep their
                     ' previous checkout fields.
-                    Dim foundItem = checkoutItems.Where(Function(item) item.ObjectID = lstEntity.EntityID).FirstOrDefault()
+                    Dim foundItem = checkoutItems.Where(Function(item) item.ObjectID = objEntity.EntityID).FirstOrDefault()
                     If foundItem IsNot Nothing Then
                         ' i follows the loop position, so Item(i) is the same entity as
-                        ' lstEntity.
+                        ' objEntity.
                         lstEntities.Item(i).CheckedOutTime = foundItem.LastModified
                         lstEntities.Item(i).CheckedOutUserId = foundItem.User
                         lstEntities.Item(i).CheckedOutMachine = foundItem.MachineName
@@ -408,8 +408,8 @@ Partial Public MustInherit Class Entity
 
                 Dim checkoutItems As New List(Of ICheckoutItem)
                 Dim multiPlayerManager = specification.MultiplayerManager
-                For Each lstEntity As Entity In lstEntities
-                    checkoutItems.Add(multiPlayerManager.CreateCheckoutItem(lstEntity.EntityID, lstEntity.Notation))
+                For Each objEntity As Entity In lstEntities
+                    checkoutItems.Add(multiPlayerManager.CreateCheckoutItem(objEntity.EntityID, objEntity.Notation))
                 Next
 
                 If (checkoutItems.Count < 1) Then Exit Sub
@@ -417,9 +417,9 @@ Partial Public MustInherit Class Entity
                 checkoutItems = multiPlayerManager.DoCheckin(checkoutItems, False).ToList()
 
                 Dim i As Integer = 0
-                For Each lstEntity As Entity In lstEntities
+                For Each objEntity As Entity In lstEntities
                     ' Entities not returned by DoCheckin keep their previous checkout fields.
-                    Dim foundItem = checkoutItems.Where(Function(item) item.ObjectID = lstEntity.EntityID).FirstOrDefault()
+                    Dim foundItem = checkoutItems.Where(Function(item) item.ObjectID = objEntity.EntityID).FirstOrDefault()
                     If foundItem IsNot Nothing Then
                         lstEntities.Item(i).CheckedOutTime = foundItem.LastModified
                         lstEntities.Item(i).CheckedOutUserId = foundItem.User
