@@ -949,45 +949,45 @@ Public Class ClassificationItem
            ' Excluded children are included. A child that owns entities has those entities
            ' removed and is not recursed into. A child with no entities is handled recursively.
            Dim lstChildItems As List(Of ClassificationItem) = Me.GetChildClassificationItems(False).ToList()
-           Dim lstCIIDs As New List(Of Guid)
+           Dim lstEntityIDs As New List(Of Guid)
 
            For Each ciChild As ClassificationItem In lstChildItems
                Dim lstChildEnts As List(Of Entity) = ciChild.GetEntities().ToList()
                If lstChildEnts.Any Then
-                   For Each lstEnt In lstChildEnts
+                   For Each childEnt In lstChildEnts
                        ' Entity IDs gathered here are sent with the delete notification at the
                        ' end. That includes IDs of entity types that are not removed below.
-                       lstCIIDs.Add(lstEnt.EntityID)
+                       lstEntityIDs.Add(childEnt.EntityID)
                        ' A hard remove first deletes every entity link of the entity's primary
                        ' item. A soft remove reports progress instead.
                        If hardRemove Then
                            'Remove the entitylinkinfo's from the database
-                           Dim lstEntityLinks As List(Of ClassificationItemEntityLinkInfo) = lstEnt.PrimaryClassificationItem.GetEntityLinks().ToList()
+                           Dim lstEntityLinks As List(Of ClassificationItemEntityLinkInfo) = childEnt.PrimaryClassificationItem.GetEntityLinks().ToList()
 
                            For Each entityLink In lstEntityLinks
                                entityLink.Remove(Nothing, True, hardRemove)
                            Next
                        Else
-                           If listener IsNot Nothing Then listener.ReportProgress(CInt(index), {Nothing, String.Format("Removing {0} {1}", lstEnt.FormatedNotation, lstEnt.Title)})
+                           If listener IsNot Nothing Then listener.ReportProgress(CInt(index), {Nothing, String.Format("Removing {0} {1}", childEnt.FormatedNotation, childEnt.Title)})
                        End If
 
                        'Then remove the entity and any other links
-                       If TypeOf lstEnt Is PreliminaryEntity Then
-                           DirectCast(lstEnt, PreliminaryEntity).Remove(IncludeRootEntity:=True, hardRemove:=hardRemove)
+                       If TypeOf childEnt Is PreliminaryEntity Then
+                           DirectCast(childEnt, PreliminaryEntity).Remove(IncludeRootEntity:=True, hardRemove:=hardRemove)
 
-                       ElseIf TypeOf lstEnt Is SystemEntity Then
-                           Dim sysEnt As SystemEntity = DirectCast(lstEnt, SystemEntity)
+                       ElseIf TypeOf childEnt Is SystemEntity Then
+                           Dim sysEnt As SystemEntity = DirectCast(childEnt, SystemEntity)
                            sysEnt.Remove(listener, totalItemsToRemove:=totalItemsToRemove, index:=index)
 
                        End If
                        'needs to be removed if all the collapse items have been deleted
                        'The ci is a parent
                        Dim entCount As Integer = (From link As ClassificationItemEntityLinkInfo In Me.ParentSpec.CacheAccessor.Read(Of ClassificationItemEntityLinkInfo)()
-                           Where link.EntityLink IsNot Nothing AndAlso Not link.EntityLink.IsExcluded AndAlso link.EntityLink.Notation.Contains(lstEnt.PrimaryClassificationItem.Notation)
+                           Where link.EntityLink IsNot Nothing AndAlso Not link.EntityLink.IsExcluded AndAlso link.EntityLink.Notation.Contains(childEnt.PrimaryClassificationItem.Notation)
                            Select link).Count()
 
                        If entCount < 1 Then
-                           lstEnt.PrimaryClassificationItem.Remove(hardRemove:=hardRemove)
+                           childEnt.PrimaryClassificationItem.Remove(hardRemove:=hardRemove)
                        End If
                    Next
                    ' index advances once per child that owns entities, not once per entity.
@@ -1005,7 +1005,7 @@ Public Class ClassificationItem
            If ciToDelete IsNot Nothing Then ciToDelete.Remove(hardRemove:=hardRemove)
 
            ' Raise the Cascading Delete Event
-           Me.RaiseDeleteNotification(lstCIIDs.ToArray())
+           Me.RaiseDeleteNotification(lstEntityIDs.ToArray())
 
        End Sub
 
