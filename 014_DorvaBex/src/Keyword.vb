@@ -45,7 +45,7 @@ Partial Public Class Keyword
     ''' <summary>
     ''' Stored as an Integer, not a Boolean. See the Excluded property for the values it holds.
     ''' </summary>
-    Private m_bExcluded As Integer
+    Private m_intExcluded As Integer
 #End Region
 
 #Region "Data Properties"
@@ -514,15 +514,15 @@ Partial Public Class Keyword
 
     Friend Property Excluded() As Boolean
         Get
-            Return (m_bExcluded)
+            Return (m_intExcluded)
         End Get
         Set(ByVal Value As Boolean)
             ' VB converts True to -1, so the field holds -1 or 0. Any nonzero value reads back
             ' as True.
             Dim intFlag As Integer = Value
-            If (intFlag) <> m_bExcluded Then
-                Dim objOldValue As Integer = m_bExcluded
-                m_bExcluded = (intFlag)
+            If (intFlag) <> m_intExcluded Then
+                Dim objOldValue As Integer = m_intExcluded
+                m_intExcluded = (intFlag)
                 OnPropertyChanged("Excluded", objOldValue)
             End If
         End Set
