@@ -75,7 +75,7 @@ Public Class EntityRepository
     ''' Ids with no row are skipped, so the result can be shorter than entityIds.
     ''' </summary>
     Public Function GetByEntityIds(ByVal entityIds As List(Of Guid)) As IEnumerable(Of Entity)
-        Dim sqbArray As New StringBuilder
+        Dim sbArray As New StringBuilder
         For Each eId In entityIds
             ' Guid.ToByteArray puts the first three groups in little-endian order, so the
             ' literal is not the printed Guid text. Example:
@@ -84,15 +84,15 @@ Public Class EntityRepository
             ' that 16-byte form.
             Dim g = BitConverter.ToString(eId.ToByteArray)
             g = g.Replace("-", "")
-            sqbArray.Append("X'")
-            sqbArray.Append(g)
-            sqbArray.Append("',")
+            sbArray.Append("X'")
+            sbArray.Append(g)
+            sbArray.Append("',")
         Next
 
         ' Trim drops the trailing comma left by the loop. An empty entityIds gives IN (),
         ' which SQLite accepts and which matches no row. Duplicate ids do no harm, since IN
         ' returns each row once.
-        Dim strSql As String = String.Format("SELECT ""EntityID"", ""PrimaryClassificationItemID"", ""Suffix"", ""IsClassificationVisible"", ""QUAVOVEXPlusID"", ""Title"", ""Type"", ""BodyXml"", ""IdentifierTextValue"", ""IfcEntityID"", ""IfcGUID"", ""IfcIdentifierName"", ""IfcIdentifierValue"", ""GuidanceID"", ""CostGuidanceID"", ""LastModifiedQUAVOVEXAuthorID"", ""LastModifiedQUAVOVEXEditorID"", ""CreatedUserID"", ""LastModifiedUserID"", ""LastModifiedDate"", ""BodyLastModifiedDate"", ""CreatedDate"", ""QUAVOVEXPublicationLabel"", ""PreviousClauseID"", ""LinkedClauseID"", ""AnnotationText"", ""SortOrder"", ""CheckedOutUserId"", ""CheckedOutTime"", ""CheckedOutMachine"", ""CheckedOutLockCount"", ""Status01"", ""Status02"", ""Status03"", ""Status04"", ""Status05"", ""Excluded"", ""PrimarySourceDocumentID"", ""SourceEntityID"", ""IsHeading"", ""IsUserClause"", ""OfficeMasterID"", ""IsTemporaryValidate"", ""ValidatePollingID"", ""CreatedDateQUAVOVEX"", ""LastQUAVOVEXValidatedDate"", ""LastOMValidatedDate"" FROM ""Entity"" WHERE ""EntityID"" IN ({0})", sqbArray.ToString.Trim(","c))
+        Dim strSql As String = String.Format("SELECT ""EntityID"", ""PrimaryClassificationItemID"", ""Suffix"", ""IsClassificationVisible"", ""QUAVOVEXPlusID"", ""Title"", ""Type"", ""BodyXml"", ""IdentifierTextValue"", ""IfcEntityID"", ""IfcGUID"", ""IfcIdentifierName"", ""IfcIdentifierValue"", ""GuidanceID"", ""CostGuidanceID"", ""LastModifiedQUAVOVEXAuthorID"", ""LastModifiedQUAVOVEXEditorID"", ""CreatedUserID"", ""LastModifiedUserID"", ""LastModifiedDate"", ""BodyLastModifiedDate"", ""CreatedDate"", ""QUAVOVEXPublicationLabel"", ""PreviousClauseID"", ""LinkedClauseID"", ""AnnotationText"", ""SortOrder"", ""CheckedOutUserId"", ""CheckedOutTime"", ""CheckedOutMachine"", ""CheckedOutLockCount"", ""Status01"", ""Status02"", ""Status03"", ""Status04"", ""Status05"", ""Excluded"", ""PrimarySourceDocumentID"", ""SourceEntityID"", ""IsHeading"", ""IsUserClause"", ""OfficeMasterID"", ""IsTemporaryValidate"", ""ValidatePollingID"", ""CreatedDateQUAVOVEX"", ""LastQUAVOVEXValidatedDate"", ""LastOMValidatedDate"" FROM ""Entity"" WHERE ""EntityID"" IN ({0})", sbArray.ToString.Trim(","c))
 
         Dim lst As New List(Of Entity)
         Try
