@@ -134,7 +134,7 @@ Public Class ClassificationItemRepository
                 End Using
             Catch objException As System.Data.SQLite.SQLiteException
 
-                If objException.ErrorCode = 19 Then
+                If objException.ErrorCode = SQLite.SQLiteErrorCode.Constraint Then
                     'As of 3.5.9 primary key constraint conflict now returns
                     'sqlite_errorcode = SQLITE_CONSTRAINT(19)
                     'http://www.sqlite.org/c3ref/c_abort.html

@@ -37,9 +37,9 @@ Public Class DrawingAndDocumentRepository
                 End Using
             End Using
         Catch oEx As SQLite.SQLiteException
-            If oEx.ResultCode = 6 Then 'database is locked
+            If oEx.ResultCode = SQLite.SQLiteErrorCode.Locked Then 'database is locked
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Warning, String.Format("DrawingAndDocumentRepository.GetAll() - Database is locked{0}{1}", Environment.NewLine, oEx.StackTrace))
-            ElseIf oEx.ResultCode = 5 Then
+            ElseIf oEx.ResultCode = SQLite.SQLiteErrorCode.Busy Then
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Warning, String.Format("DrawingAndDocumentRepository.GetAll() - Database is busy{0}{1}", Environment.NewLine, oEx.StackTrace))
             End If
         Catch ex As Exception

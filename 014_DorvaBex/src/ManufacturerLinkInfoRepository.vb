@@ -26,7 +26,7 @@ Public Class ManufacturerLinkInfoRepository
             Catch ex As System.Data.SQLite.SQLiteException
                 ' SQLite code 19 is a constraint violation, treated as "row already exists": it is
                 ' read back and cached like the found case.
-                If ex.ErrorCode = 19 Then
+                If ex.ErrorCode = SQLite.SQLiteErrorCode.Constraint Then
                     comp = Me.[Get](item)
                     m_objSpec.RaisePrimeCacheWithItems(Me, New PrimeCacheEventArgs(New ManufacturerLinkInfo() {comp}.ToList))
                 Else

@@ -22,7 +22,7 @@ Public Class ManufacturerRepository
             Catch ex As System.Data.SQLite.SQLiteException
                 ' Code 19 is SQLite's constraint violation; the existing row is read back and
                 ' cached.
-                If ex.ErrorCode = 19 Then
+                If ex.ErrorCode = SQLite.SQLiteErrorCode.Constraint Then
                     comp = Me.[Get](item)
                     m_objSpec.RaisePrimeCacheWithItems(Me, New PrimeCacheEventArgs(New Manufacturer() {comp}.ToList))
                 Else

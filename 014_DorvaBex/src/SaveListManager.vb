@@ -395,7 +395,7 @@ Public Class SaveListManager
             '
             'As of revision 1686 - begin tranny no longer fails when a save all or save editor is in process.
             ' As such the only time we should see a sql error indicating the db is busy is when doing a full save
-            If sqlEx.ResultCode = 5 Then
+            If sqlEx.ResultCode = SQLiteErrorCode.Busy Then
                 SaveStructure()
             Else
                 Throw

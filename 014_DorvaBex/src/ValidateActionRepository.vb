@@ -41,9 +41,9 @@ Public Class ValidateActionRepository
         Catch oEx As SQLite.SQLiteException
             ' SQLite result code 6 is SQLITE_LOCKED and 5 is SQLITE_BUSY. Any other SQLite result
             ' code is neither logged nor rethrown.
-            If oEx.ResultCode = 6 Then 'database is locked
+            If oEx.ResultCode = SQLite.SQLiteErrorCode.Locked Then 'database is locked
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Warning, String.Format("ValidateActionRepository.GetByParentSystemPrelimID() - Database is locked{0}{1}", Environment.NewLine, oEx.StackTrace))
-            ElseIf oEx.ResultCode = 5 Then
+            ElseIf oEx.ResultCode = SQLite.SQLiteErrorCode.Busy Then
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Warning, String.Format("ValidateActionRepository.GetByParentSystemPrelimID() - Database is busy{0}{1}", Environment.NewLine, oEx.StackTrace))
             End If
         Catch ex As Exception
@@ -77,9 +77,9 @@ Public Class ValidateActionRepository
                 End Using
             End Using
         Catch oEx As SQLite.SQLiteException
-            If oEx.ResultCode = 6 Then 'database is locked
+            If oEx.ResultCode = SQLite.SQLiteErrorCode.Locked Then 'database is locked
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Warning, String.Format("ValidateActionRepository.GetByParentSystemPrelimID() - Database is locked{0}{1}", Environment.NewLine, oEx.StackTrace))
-            ElseIf oEx.ResultCode = 5 Then
+            ElseIf oEx.ResultCode = SQLite.SQLiteErrorCode.Busy Then
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Warning, String.Format("ValidateActionRepository.GetByParentSystemPrelimID() - Database is busy{0}{1}", Environment.NewLine, oEx.StackTrace))
             End If
         Catch ex As Exception
@@ -113,9 +113,9 @@ Public Class ValidateActionRepository
                 End Using
             End Using
         Catch oEx As SQLite.SQLiteException
-            If oEx.ResultCode = 6 Then 'database is locked
+            If oEx.ResultCode = SQLite.SQLiteErrorCode.Locked Then 'database is locked
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Warning, String.Format("ValidateActionRepository.GetByParentSystemPrelimID() - Database is locked{0}{1}", Environment.NewLine, oEx.StackTrace))
-            ElseIf oEx.ResultCode = 5 Then
+            ElseIf oEx.ResultCode = SQLite.SQLiteErrorCode.Busy Then
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Warning, String.Format("ValidateActionRepository.GetByParentSystemPrelimID() - Database is busy{0}{1}", Environment.NewLine, oEx.StackTrace))
             End If
         Catch ex As Exception
