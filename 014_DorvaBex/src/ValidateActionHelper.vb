@@ -79,8 +79,8 @@ Public Class ValidateActionHelper
     '''' </summary>
     Public Sub RemoveValidateActionsForSystem()
         Dim collection = Specification.GetOutstandingValidateActions(ItemID)
-        For Each acell In collection
-            acell.Remove({ItemID}.ToList, True, True, True)
+        For Each action In collection
+            action.Remove({ItemID}.ToList, True, True, True)
         Next
     End Sub
 
