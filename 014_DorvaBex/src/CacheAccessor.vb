@@ -2133,11 +2133,11 @@ Partial Public Class CacheAccessor
         ''  Using the EntList sets up an initial list of entities to load and can be expanded on
         objEntIDs.Insert(0, objEntity.EntityID)
 
-        Dim objEntCount As Integer = objEntIDs.Count
+        Dim intEntCount As Integer = objEntIDs.Count
         increment = careAboutDict("clauses")
 
         ' The count is at least one after the insert. 80 points over 16 entities give 5 each.
-        If objEntCount > 0 Then increment = careAboutDict("clauses") / objEntIDs.Count
+        If intEntCount > 0 Then increment = careAboutDict("clauses") / objEntIDs.Count
         For Each entID As Guid In objEntIDs
 
             Dim checkEntityID As Guid = entID
@@ -2152,7 +2152,7 @@ Partial Public Class CacheAccessor
 
             Dim s As String = FormatNotation(objEntTest.GuidanceID, objEntTest.Title, objEntTest.DisplaySuffix)
             ' The message reads, for example, "Getting clauses: 3 of 16 (notation title)".
-            ReportProgress("clauses", increment, value, actionText, objEntIDs.IndexOf(entID) + 1, objEntCount, s)
+            ReportProgress("clauses", increment, value, actionText, objEntIDs.IndexOf(entID) + 1, intEntCount, s)
 
             CacheKeywordsForEntity(conn, objEntTest, False)
 
