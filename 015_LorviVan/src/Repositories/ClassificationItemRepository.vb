@@ -275,10 +275,8 @@ Namespace Repositories
                 ' NoTracking returns an object that this context does not track. Changes to it are
                 ' saved only by passing it back through UpdateClassificationItem. First throws
                 ' when the ID is not found.
-                Dim objClassificationItem As Domain.ClassificationItem = _
-                    objContext.ClassificationItems.Where("it.ClassificationItemID = @id", _
+                Return objContext.ClassificationItems.Where("it.ClassificationItemID = @id", _
                                                          New ObjectParameter("id", objID)).Include("ParentClassificationItem").Include("Classification").Execute(MergeOption.NoTracking).First
-                Return objClassificationItem
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
                 Throw New LorviVanException("Error getting classification item by id", ex)
@@ -292,10 +290,8 @@ Namespace Repositories
             Try
                 ' Unlike the lookup by ID, this returns Nothing when no item matches. The result
                 ' is tracked by the caller's context.
-                Dim objClassificationItem As Domain.ClassificationItem = _
-                    objContext.ClassificationItems.Where("it.SourceClassificationItemID = @id", _
+                Return objContext.ClassificationItems.Where("it.SourceClassificationItemID = @id", _
                                                          New ObjectParameter("id", objSourceID)).Include("ParentClassificationItem").Include("Classification").FirstOrDefault
-                Return objClassificationItem
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
                 Throw New LorviVanException("Error getting classification item by id", ex)
@@ -315,10 +311,8 @@ Namespace Repositories
 
             Try
                 Using objContext As Domain.emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
-                    Dim objClassificationItem As Domain.ClassificationItem = _
-                        objContext.ClassificationItems.Where("it.Notation LIKE @notation", _
+                    Return objContext.ClassificationItems.Where("it.Notation LIKE @notation", _
                                    New ObjectParameter("notation", strNotation)).Include("ParentClassificationItem").Include("Classification").Execute(MergeOption.NoTracking).First
-                    Return objClassificationItem
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -337,10 +331,8 @@ Namespace Repositories
                                                                ByVal strNotation As String) As Domain.ClassificationItem
 
             Try
-                Dim objClassificationItem As Domain.ClassificationItem = _
-                    objContext.ClassificationItems.Where("it.Notation LIKE @notation", _
+                Return objContext.ClassificationItems.Where("it.Notation LIKE @notation", _
                                New ObjectParameter("notation", strNotation)).Include("ParentClassificationItem").Include("Classification").Execute(MergeOption.NoTracking).First
-                Return objClassificationItem
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
                 Throw New LorviVanException("Error getting classification item by notation", ex)
@@ -505,10 +497,8 @@ Namespace Repositories
                     ' which has no Include in this Entity Framework version. The
                     ' ParentClassificationItem Is Nothing test keeps only top-level items of the
                     ' classification.
-                    Dim arrObjects As List(Of Domain.ClassificationItem) = _
-                        objContext.ClassificationItems.Include("ParentClassificationItem").Include("Classification").Where(Function(ci) ci.Classification.ClassificationID = objClassificationID AndAlso ci.ParentClassificationItem Is Nothing).ToList
+                    Return objContext.ClassificationItems.Include("ParentClassificationItem").Include("Classification").Where(Function(ci) ci.Classification.ClassificationID = objClassificationID AndAlso ci.ParentClassificationItem Is Nothing).ToList
 
-                    Return arrObjects
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -702,9 +692,8 @@ Namespace Repositories
                                Where e.EntityID = objEntityID _
                                Select ci
 
-                    Dim arrObjects As List(Of Domain.ClassificationItem) = items.ToList
+                    Return items.ToList
 
-                    Return arrObjects
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
@@ -756,10 +745,8 @@ Namespace Repositories
 
                     ' Only direct children are returned, not deeper descendants. Each child
                     ' carries its own children through the Include.
-                    Dim arrObjects As List(Of Domain.ClassificationItem) = _
-                        objContext.ClassificationItems.Include("Classification").Include("ChildClassificationItems").Where(Function(ci) ci.ParentClassificationItem.ClassificationItemID = objClassificationItemID).ToList
+                    Return objContext.ClassificationItems.Include("Classification").Include("ChildClassificationItems").Where(Function(ci) ci.ParentClassificationItem.ClassificationItemID = objClassificationItemID).ToList
 
-                    Return arrObjects
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Failure, "Error receiving notification " + ex.Message)
