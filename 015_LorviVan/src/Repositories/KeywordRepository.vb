@@ -1828,11 +1828,10 @@ Namespace Repositories
                     objContext.Keywords.MergeOption = Global.System.Data.Objects.MergeOption.NoTracking
 
 
-                    Dim lstKeywords = (From k In objContext.Keywords.Include("ParentKeyword").Include("Entity")
+                    Return (From k In objContext.Keywords.Include("ParentKeyword").Include("Entity")
                                  Where k.Entity.EntityID = objParentEntityID
                                  Order By k.SortOrder).ToList
 
-                    Return lstKeywords
                 End Using
             Catch ex As Exception
 
@@ -1930,7 +1929,6 @@ Namespace Repositories
             Try
 
                 Using objContext = ConnectionFactory.GetObjectContext(strConnectionUrl)
-                    Dim objParentKeyword As Keyword
                     Dim objChildKeyword As Keyword = objContext.Keywords.Where("it.KeywordID = @id", New ObjectParameter("id", objKeywordID)).
                                                      Include("ParentKeyword").
                                                      Execute(MergeOption.NoTracking).
@@ -1938,9 +1936,7 @@ Namespace Repositories
 
                     ' Nothing is returned for a top-level keyword, while First throws for an
                     ' unknown ID.
-                    objParentKeyword = objChildKeyword.ParentKeyword
-
-                    Return objParentKeyword
+                    Return objChildKeyword.ParentKeyword
                 End Using
 
             Catch ex As Exception

@@ -133,10 +133,9 @@ Namespace Repositories
                 Using context As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' The context is disposed on return, so the caller gets the link with only
                     ' what this query loaded.
-                    Dim objLab = context.LinkEntityToSchedules.Where("it.EntityID = @entityID AND it.ScheduleID = @scheduleID",
+                    Return context.LinkEntityToSchedules.Where("it.EntityID = @entityID AND it.ScheduleID = @scheduleID",
                                                                      New ObjectParameter("entityID", objEntityID),
                                                                      New ObjectParameter("scheduleID", objScheduleID)).First()
-                    Return objLab
                 End Using
             Catch Ex As Exception
                 WriteLogEntry(enumItemSeverity.Error, "Error receiving notification " + Ex.Message)

@@ -152,10 +152,8 @@ Public MustInherit Class ReportRepository
                 ' First throws when no report has this ID, so a missing report ends as an
                 ' LorviVanException and never as Nothing. Entities is not included, so it is not
                 ' loaded when the report leaves the disposed context.
-                Dim entry As LorviVan.Domain.Report = _
-                       context.Reports.Where("it.ReportID = @id", _
+                Return context.Reports.Where("it.ReportID = @id", _
                        New ObjectParameter("id", objID)).First()
-                Return entry
             End Using
 
         Catch ex As Exception
@@ -174,8 +172,7 @@ Public MustInherit Class ReportRepository
             Using context As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                 ' This loads every report in one query, without their linked entities. An empty
                 ' table gives an empty list.
-                Dim entry As List(Of LorviVan.Domain.Report) = context.Reports.ToList()
-                Return entry
+                Return context.Reports.ToList()
             End Using
 
         Catch ex As Exception
@@ -309,9 +306,7 @@ Public MustInherit Class ReportRepository
                 ' The linked reports are loaded by the Include above and copied into a list before
                 ' the context is disposed. An entity with no reports gives an empty list, and an
                 ' unknown entity ID throws.
-                Dim lstReports As List(Of LorviVan.Domain.Report) = _
-                    objEntity.Reports.ToList()
-                Return lstReports
+                Return objEntity.Reports.ToList()
             End Using
 
         Catch ex As Exception

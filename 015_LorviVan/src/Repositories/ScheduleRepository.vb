@@ -118,10 +118,8 @@ Public MustInherit Class ScheduleRepository
             Using context As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                 ' First throws when no schedule has this ID, so a missing schedule ends as an
                 ' LorviVanException and never as Nothing.
-                Dim entry As LorviVan.Domain.Schedule = _
-                       context.Schedules.Where("it.ScheduleID = @id", _
+                Return context.Schedules.Where("it.ScheduleID = @id", _
                        New ObjectParameter("id", objID)).First()
-                Return entry
             End Using
 
         Catch ex As Exception
@@ -369,8 +367,7 @@ Public MustInherit Class ScheduleRepository
             Using context As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                 ' This loads every schedule, locked or not, in one query. An empty table gives an
                 ' empty list.
-                Dim entry As List(Of LorviVan.Domain.Schedule) = context.Schedules.ToList()
-                Return entry
+                Return context.Schedules.ToList()
             End Using
 
         Catch ex As Exception
