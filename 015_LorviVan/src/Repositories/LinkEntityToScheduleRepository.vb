@@ -72,10 +72,10 @@ Namespace Repositories
                     ' A link is identified by its entity and schedule IDs together, and no other
                     ' property of the passed object is used. First throws when no such link
                     ' exists.
-                    Dim objLab = context.LinkEntityToSchedules.Where("it.EntityID = @entityID AND it.ScheduleID = @scheduleID",
+                    Dim objLink = context.LinkEntityToSchedules.Where("it.EntityID = @entityID AND it.ScheduleID = @scheduleID",
                                                                      New ObjectParameter("entityID", objLinkEntityToSchedule.EntityID),
                                                                      New ObjectParameter("scheduleID", objLinkEntityToSchedule.ScheduleID)).First()
-                    context.DeleteObject(objLab)
+                    context.DeleteObject(objLink)
                     context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch Ex As Exception
@@ -90,10 +90,10 @@ Namespace Repositories
         Public Shared Sub RemoveLinkEntityToSchedule(strConnectionUrl As String, objEntityID As Guid, objScheduleID As Guid)
             Try
                 Using context As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
-                    Dim objLab = context.LinkEntityToSchedules.Where("it.EntityID = @entityID AND it.ScheduleID = @scheduleID",
+                    Dim objLink = context.LinkEntityToSchedules.Where("it.EntityID = @entityID AND it.ScheduleID = @scheduleID",
                                                                      New ObjectParameter("entityID", objEntityID),
                                                                      New ObjectParameter("scheduleID", objScheduleID)).First()
-                    context.DeleteObject(objLab)
+                    context.DeleteObject(objLink)
                     context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch Ex As Exception
@@ -111,7 +111,7 @@ Namespace Repositories
                     ' The result is not used, but this query is still needed. It loads the stored
                     ' link into the context, and ApplyCurrentValues only updates an object with
                     ' the same key that the context already tracks.
-                    Dim objLab = context.LinkEntityToSchedules.Where("it.EntityID = @entityID AND it.ScheduleID = @scheduleID",
+                    Dim objLink = context.LinkEntityToSchedules.Where("it.EntityID = @entityID AND it.ScheduleID = @scheduleID",
                                                                      New ObjectParameter("entityID", objLinkEntityToSchedule.EntityID),
                                                                      New ObjectParameter("scheduleID", objLinkEntityToSchedule.ScheduleID)).First()
                     ' Copies the scalar values of the passed object onto the tracked link.

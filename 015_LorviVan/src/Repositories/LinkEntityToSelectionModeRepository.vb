@@ -37,10 +37,10 @@ Namespace Repositories
                     ' A link is identified by selection mode ID and entity ID together. First
                     ' throws when it does not exist, so removing a missing link fails rather than
                     ' doing nothing.
-                    Dim objLab = context.LinkEntityToSelectionModes.Where("it.SelectionModeID = @selectionModeID AND it.EntityID = @entityID",
+                    Dim objLink = context.LinkEntityToSelectionModes.Where("it.SelectionModeID = @selectionModeID AND it.EntityID = @entityID",
                                                                           New ObjectParameter("selectionModeID", objLinkEntityToSelectionMode.SelectionModeID),
                                                                           New ObjectParameter("entityID", objLinkEntityToSelectionMode.EntityID)).First()
-                    context.DeleteObject(objLab)
+                    context.DeleteObject(objLink)
                     context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch Ex As Exception
@@ -55,13 +55,13 @@ Namespace Repositories
         Public Shared Sub UpdateLinkEntityToSelectionMode(strConnectionUrl As String, objLinkEntityToSelectionMode As LinkEntityToSelectionMode)
             Try
                 Using context As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
-                    Dim objLab = context.LinkEntityToSelectionModes.Where("it.SelectionModeID = @selectionModeID AND it.EntityID = @entityID",
+                    Dim objLink = context.LinkEntityToSelectionModes.Where("it.SelectionModeID = @selectionModeID AND it.EntityID = @entityID",
                                                                           New ObjectParameter("selectionModeID", objLinkEntityToSelectionMode.SelectionModeID),
                                                                           New ObjectParameter("entityID", objLinkEntityToSelectionMode.EntityID)).First()
                     ' Only SelectionModeType is copied from the passed object, and any other
                     ' change on it is ignored. The stored link is changed inside this context so
                     ' that SaveChanges issues the update.
-                    objLab.SelectionModeType = objLinkEntityToSelectionMode.SelectionModeType
+                    objLink.SelectionModeType = objLinkEntityToSelectionMode.SelectionModeType
                     context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch Ex As Exception
