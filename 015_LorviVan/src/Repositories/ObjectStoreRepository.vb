@@ -50,12 +50,12 @@ Namespace Repositories
 
 
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
-                    Dim objCurrency As ObjectStore
+                    Dim objObjectStoreToRemove As ObjectStore
                     ' First throws when no store has this ID, so removing a missing store raises
                     ' an LorviVanException rather than doing nothing.
-                    objCurrency = objContext.ObjectStores.Where("it.ObjectID = @id", New ObjectParameter("id", objObjectStore.ObjectID)).First
+                    objObjectStoreToRemove = objContext.ObjectStores.Where("it.ObjectID = @id", New ObjectParameter("id", objObjectStore.ObjectID)).First
 
-                    objContext.DeleteObject(objCurrency)
+                    objContext.DeleteObject(objObjectStoreToRemove)
 
                     objContext.SaveChanges(strConnectionUrl, True)
                 End Using
