@@ -87,7 +87,7 @@ Namespace Repositories
             Dim xnsNames As XNamespace = XNamespace.Get("")
             Dim xnmEnts As XName = xnsNames.GetName("Ents")
             Dim xent As XName = xnsNames.GetName("Ent")
-            Dim xpath As XName = xnsNames.GetName("ID")
+            Dim xnmID As XName = xnsNames.GetName("ID")
 
             Try
                 ' Duplicates are tracked per call. An entity repeated within one list gets one
@@ -104,7 +104,7 @@ Namespace Repositories
                         ' check, so an unknown ID fails even when it repeats.
                         If Not (objXelm Is Nothing) Then
                             'Create the link object
-                            Dim objEntityID As Guid = Guid.Parse(objXelm.Elements(xpath).Value)
+                            Dim objEntityID As Guid = Guid.Parse(objXelm.Elements(xnmID).Value)
 
                             'Get the entity object
                             Dim objEntityFromDB As Entity = objContext.Entities.Where("it.EntityID = @id", _
