@@ -998,11 +998,11 @@ Namespace Repositories
         ''' <summary>
         ''' Checks wheather a keyword has empty value (Used as a criteria in a LINQ query)
         ''' </summary>
-        ''' <param name="objStage"></param>
+        ''' <param name="intStage"></param>
         ''' <param name="objKeyword"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Private Shared Function IgnoreFilteredKeywordsInReport(ByVal objStage As Integer, ByVal objKeyword As Keyword) As Boolean
+        Private Shared Function IgnoreFilteredKeywordsInReport(ByVal intStage As Integer, ByVal objKeyword As Keyword) As Boolean
             ' Returns True to leave the keyword out of the empty-value list. Only stages 1 and 2
             ' are handled. At any other stage every keyword returns True, so the list comes back
             ' empty. Return Nothing in the Catch yields False for a Boolean, so a keyword that
@@ -1013,7 +1013,7 @@ Namespace Repositories
 
                 Dim intKeywordStatus As Integer
 
-                Select Case objStage
+                Select Case intStage
                     Case 1
                         ' Only a status of exactly 1 on the keyword, or else on its parent entity,
                         ' is copied into intKeywordStatus. Other non-zero values do not drop the
