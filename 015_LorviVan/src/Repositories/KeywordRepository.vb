@@ -787,7 +787,7 @@ Namespace Repositories
         ''' <param name="strConnectionUrl" type="String">
         ''' <para>Connection string to SQL EmbeddedServices</para>
         ''' </param>
-        ''' <param name="objGuid" type="Guid">
+        ''' <param name="objKeywordID" type="Guid">
         ''' <para>Guid of the Keyword to return the level of.</para>
         ''' </param>
         ''' <returns type="Integer">
@@ -795,7 +795,7 @@ Namespace Repositories
         ''' </returns>
         ''' <remarks>
         ''' </remarks>
-        Public Shared Function GetKeywordLevel(ByVal strConnectionUrl As String, ByVal objGuid As Guid) As Integer
+        Public Shared Function GetKeywordLevel(ByVal strConnectionUrl As String, ByVal objKeywordID As Guid) As Integer
 
             ' Level 1 is top level. Only two parent steps are followed, so anything deeper still
             ' reports 3. An unknown ID returns 1.
@@ -806,7 +806,7 @@ Namespace Repositories
                 Using objContext = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     Dim objKeyword As Keyword
 
-                    objKeyword = objContext.Keywords.Where("it.KeywordID = @id", New ObjectParameter("id", objGuid)).
+                    objKeyword = objContext.Keywords.Where("it.KeywordID = @id", New ObjectParameter("id", objKeywordID)).
                                  Include("ParentKeyword").
                                  FirstOrDefault
                     If objKeyword IsNot Nothing Then
