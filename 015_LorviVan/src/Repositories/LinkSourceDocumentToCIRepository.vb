@@ -50,15 +50,15 @@ Namespace Repositories
 
                     ' All links added in one call share this single local timestamp.
                     Dim dtModificationTime = DateTime.Now
-                    For Each sCurSourceDoc In lstSourceDocuments
+                    For Each objSourceDocument In lstSourceDocuments
                         ' Documents not found in the database are skipped without error, unlike
                         ' the single add, which uses First and fails.
-                        Dim sCurSourceDocument = objContext.SourceDocuments.Where("it.SourceID = @id", New ObjectParameter("id", sCurSourceDoc.SourceID)).FirstOrDefault()
-                        If sCurSourceDocument IsNot Nothing Then
+                        Dim objSourceDocumentFromDB = objContext.SourceDocuments.Where("it.SourceID = @id", New ObjectParameter("id", objSourceDocument.SourceID)).FirstOrDefault()
+                        If objSourceDocumentFromDB IsNot Nothing Then
                             ' The keys are set explicitly and the navigation property is set as
                             ' well.
-                            Dim lkToAdd = New LinkClassificationItemToSourceDocument With {.SourceID = sCurSourceDoc.SourceID, .ClassificationItemID = objClassificationItemID, .DateModified = dtModificationTime}
-                            lkToAdd.SourceDocument = sCurSourceDocument
+                            Dim lkToAdd = New LinkClassificationItemToSourceDocument With {.SourceID = objSourceDocument.SourceID, .ClassificationItemID = objClassificationItemID, .DateModified = dtModificationTime}
+                            lkToAdd.SourceDocument = objSourceDocumentFromDB
                             objClassificationItem.LinkClassificationItemToSourceDocuments.Add(lkToAdd)
                         End If
                     Next
