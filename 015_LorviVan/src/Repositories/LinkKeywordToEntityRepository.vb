@@ -27,9 +27,9 @@ Public MustInherit Class LinkKeywordToEntityRepository
                                    New ObjectParameter("entityID", objChildEntityID)).FirstOrDefault()
 
                 Dim entsDetail As New Dictionary(Of Guid, Entity)
-                Dim entsNamedHierarchical As New Dictionary(Of Guid, Entity)
+                Dim entsPreFetched As New Dictionary(Of Guid, Entity)
                 Dim entsIgnored As New SortedList(Of String, Entity)(New StringComparer)
-                EntityRepository.SpiderEntity(objContext, objChildEntityID, entsIgnored, entsDetail, entsNamedHierarchical, 0, "", 0, True)
+                EntityRepository.SpiderEntity(objContext, objChildEntityID, entsIgnored, entsDetail, entsPreFetched, 0, "", 0, True)
                 ' objChildEntities receives every ID gathered into entsDetail while walking from
                 ' the child entity. This happens whether or not the link exists.
                 objChildEntities = entsDetail.Keys.ToArray()
