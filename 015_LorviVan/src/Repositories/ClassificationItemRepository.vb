@@ -227,7 +227,7 @@ Namespace Repositories
             If objParentClassificationItem.LinkEntityToClassificationItem.Any Then
                 For Each objEntity In objParentClassificationItem.LinkEntityToClassificationItem.ToArray
                     ' Only entities of type 0 or 8 are collected. Every other type is ignored.
-                    If objEntity.Type <> Domain.Entity.TYPE_SYSTEM AndAlso objEntity.Type <> 8 Then Continue For
+                    If objEntity.Type <> Domain.Entity.TYPE_SYSTEM AndAlso objEntity.Type <> DorvaBex.Entity.enumEntityType.Preliminary Then Continue For
                     If Not objEntities.ContainsKey(objEntity.EntityID) Then objEntities.Add(objEntity.EntityID, objEntity)
                 Next
             End If

@@ -1804,7 +1804,7 @@ Namespace Repositories
                     .IfcIdentifierValue = objOldEntity.IfcIdentifierValue
                     .IsClassificationVisible = objOldEntity.IsClassificationVisible
                     ' A clone of a type 8 entity is always marked as a user clause.
-                    If objOldEntity.Type = 8 Then
+                    If objOldEntity.Type = DorvaBex.Entity.enumEntityType.Preliminary Then
                         .IsUserClause = True
                     Else
                         .IsUserClause = objOldEntity.IsUserClause
