@@ -111,10 +111,9 @@ Namespace Repositories
             Try
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' First throws when the ID is not found, so this never returns Nothing.
-                    Dim objValidateAction As ValidateAction = objContext.ValidateActions.Where("it.ValidateActionID = @id", New ObjectParameter("id", objID)).First()
                     ' The returned entity comes from a disposed context, so related objects not
                     ' already loaded cannot be loaded from it afterwards.
-                    Return (objValidateAction)
+                    Return objContext.ValidateActions.Where("it.ValidateActionID = @id", New ObjectParameter("id", objID)).First()
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -130,8 +129,7 @@ Namespace Repositories
         Public Shared Function GetValidateActionsByValidateGuidanceID(ByVal strConnectionUrl As String, ByVal objValidateGuidanceID As Guid) As List(Of ValidateAction)
             Try
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
-                    Dim lstValidateAction As List(Of ValidateAction) = objContext.ValidateActions.Where("it.ValidateGuidanceID = @id", New ObjectParameter("id", objValidateGuidanceID)).ToList()
-                    Return (lstValidateAction)
+                    Return objContext.ValidateActions.Where("it.ValidateGuidanceID = @id", New ObjectParameter("id", objValidateGuidanceID)).ToList()
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -147,8 +145,7 @@ Namespace Repositories
             Try
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' NoTracking: the returned actions are not attached to any context.
-                    Dim objValidateActions As List(Of ValidateAction) = objContext.ValidateActions.Execute(MergeOption.NoTracking).ToList()
-                    Return (objValidateActions)
+                    Return objContext.ValidateActions.Execute(MergeOption.NoTracking).ToList()
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -474,14 +471,13 @@ Namespace Repositories
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' Returns every pending, non-parked action except those from the polling run
                     ' given as objCurrentIncompleteGUID.
-                    Dim lstValidateAction As List(Of ValidateAction) = objContext.ValidateActions _
+                    Return objContext.ValidateActions _
                                         .Where( _
                                             "it.ActionStatus = 0 And it.IsParked = False " & _
                                             "And it.ValidateGuidance.ValidatePollingID <> @incompletepollid", _
                                             New ObjectParameter("incompletepollid", objCurrentIncompleteGUID) _
                                          ) _
                                         .ToList()
-                    Return (lstValidateAction)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
