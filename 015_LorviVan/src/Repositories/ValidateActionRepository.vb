@@ -547,7 +547,7 @@ Namespace Repositories
         ''' Gets all ValidateActions that have an outstanding action type
         ''' </summary>
         Public Overloads Shared Function GetOutstandingValidateActions(ByVal strConnectionUrl As String, ByVal dicItems As Dictionary(Of Guid, Boolean), ByVal objCurrentIncompleteGUID As Guid) As List(Of ValidateAction)
-            Dim bIsParked As Boolean
+            Dim bIsBasedOnOfficeMaster As Boolean
             Dim lstAllValidateActions As List(Of ValidateAction) = New List(Of ValidateAction)
             Dim lstValidateAction As List(Of ValidateAction)
             Try
@@ -558,12 +558,12 @@ Namespace Repositories
                     For Each kvpItem As KeyValuePair(Of Guid, Boolean) In dicItems
                         lstValidateAction = New List(Of ValidateAction)
                         Dim pEntityID As Guid = kvpItem.Key
-                        bIsParked = kvpItem.Value
+                        bIsBasedOnOfficeMaster = kvpItem.Value
                         Dim pExpectedSourceType As Integer
                         ' The dictionary value only chooses the source: True selects OfficeMaster
                         ' guidance and False selects QUAVOVEX. IsParked is not part of this query,
                         ' so parked actions are returned as well.
-                        If bIsParked Then
+                        If bIsBasedOnOfficeMaster Then
                             pExpectedSourceType = Convert.ToInt32(SourceType.OfficeMaster)
                         Else
                             pExpectedSourceType = Convert.ToInt32(SourceType.QUAVOVEX)
