@@ -780,7 +780,7 @@ Namespace Repositories
             ' A non-empty clause ID resolves one pending added clause under the parent system or
             ' prelim given as objItemID.
             Try
-                Return AcceptOrRejectValidateAction(objContext, objItemID, bAcceptAllChildren, objCurrentIncompleteGUID, bCommitToDB, 1, strSourceOrOfficeMasterIDForPendingAddedClause)
+                Return AcceptOrRejectValidateAction(objContext, objItemID, bAcceptAllChildren, objCurrentIncompleteGUID, bCommitToDB, DorvaBex.ValidateAction.ValidateActionStatus.Accepted, strSourceOrOfficeMasterIDForPendingAddedClause)
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
                 'throw new exception
@@ -793,7 +793,7 @@ Namespace Repositories
         ''' </summary>
         Public Shared Function RejectAction(ByVal objContext As emSpecification, ByVal objItemID As Guid, ByVal bAcceptAllChildren As Boolean, ByVal objCurrentIncompleteGUID As Guid, ByVal bCommitToDB As Boolean, Optional ByVal strSourceOrOfficeMasterIDForPendingAddedClause As String = "") As Boolean
             Try
-                Return AcceptOrRejectValidateAction(objContext, objItemID, bAcceptAllChildren, objCurrentIncompleteGUID, bCommitToDB, 2, strSourceOrOfficeMasterIDForPendingAddedClause)
+                Return AcceptOrRejectValidateAction(objContext, objItemID, bAcceptAllChildren, objCurrentIncompleteGUID, bCommitToDB, DorvaBex.ValidateAction.ValidateActionStatus.Rejected, strSourceOrOfficeMasterIDForPendingAddedClause)
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
                 'throw new exception
