@@ -1103,16 +1103,16 @@ Namespace Repositories
         ''' The ValidateGuidance SourceItemID is the best indicator on the original source which triggered the validate action.
         ''' </summary>
         Public Shared Function GetSourceIDsInEntityWithOutstandingValidateActions(ByVal strConnectionUrl As String, ByVal objEntityID As Guid, ByRef bIsRenumber As Boolean, ByVal objCurrentIncompleteGUID As Guid) As List(Of Guid)
-            Dim lstSourceIDs As IQueryable(Of Nullable(Of Guid))
+            Dim qSourceIDs As IQueryable(Of Nullable(Of Guid))
 
             Try
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     Dim lstSourceID As List(Of Guid) = New List(Of Guid)
                     ' Duplicates are removed in the database. A null SourceItemID is returned as
                     ' Guid.Empty.
-                    lstSourceIDs = objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID Or a.ParentEntityID = objEntityID) And a.ActionStatus = 0 And a.IsParked = False _
+                    qSourceIDs = objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID Or a.ParentEntityID = objEntityID) And a.ActionStatus = 0 And a.IsParked = False _
                                             And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID)).Select(Function(a) a.ValidateGuidance.SourceItemID).Distinct()
-                    For Each objSourceID As Nullable(Of Guid) In lstSourceIDs
+                    For Each objSourceID As Nullable(Of Guid) In qSourceIDs
                         lstSourceID.Add(objSourceID.GetValueOrDefault)
                     Next
                     ' Reuses the same context, so bIsRenumber is set before the context is
