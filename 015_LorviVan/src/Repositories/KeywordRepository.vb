@@ -1231,7 +1231,7 @@ Namespace Repositories
                 Using objContext = ConnectionFactory.GetObjectContext(strConnectionUrl)
 
                     Dim objKeywords As IQueryable(Of Keyword) = (From k In objContext.Keywords
-                                                            Where k.KeywordType = 1)
+                                                            Where k.KeywordType = Keyword.eKeywordType.Text)
 
                     For Each objKeyword As Keyword In objKeywords
 
