@@ -58,7 +58,7 @@ Namespace Repositories
                     ' This query reads the database, not the context, so records queued for
                     ' deletion above but not yet saved still count here.
                     Dim bExists As Boolean = (From vg In objContext.ValidateGuidances _
-                            Where vg.ValidateFlagType = 10 And vg.SourceItemID = objValidateGuidance.SourceItemID).Any
+                            Where vg.ValidateFlagType = ValidateActionRepository.ActionType.UPDATE_CI_ADDED And vg.SourceItemID = objValidateGuidance.SourceItemID).Any
                     ' Returning here also skips SaveChanges. The deletions queued above stay
                     ' pending in the context and are written only if the caller saves it later.
                     If bExists = True Then Return
