@@ -38,14 +38,14 @@ Namespace Repositories
             Try
 
                 Using context = ConnectionFactory.GetObjectContext(strConnectionUrl)
-                    For Each objLinkKeywordToEntity In objLinkEntityToContract
+                    For Each objLink In objLinkEntityToContract
                         ' Here each link's own EntityID and ContractID select the rows; repeated
                         ' IDs return the instance this context already tracks.
-                        Dim objEntity = context.Entities.Where("it.EntityID = @id", New System.Data.Objects.ObjectParameter("id", objLinkKeywordToEntity.EntityID)).First()
-                        Dim objContract = context.Contracts.Where("it.ContractID = @id", New System.Data.Objects.ObjectParameter("id", objLinkKeywordToEntity.ContractID)).First()
-                        objLinkKeywordToEntity.Contract = objContract
-                        objLinkKeywordToEntity.Entity = objEntity
-                        objEntity.LinkEntityToContracts.Add(objLinkKeywordToEntity)
+                        Dim objEntity = context.Entities.Where("it.EntityID = @id", New System.Data.Objects.ObjectParameter("id", objLink.EntityID)).First()
+                        Dim objContract = context.Contracts.Where("it.ContractID = @id", New System.Data.Objects.ObjectParameter("id", objLink.ContractID)).First()
+                        objLink.Contract = objContract
+                        objLink.Entity = objEntity
+                        objEntity.LinkEntityToContracts.Add(objLink)
 
                     Next
                     context.SaveChanges(strConnectionUrl, True)
