@@ -64,8 +64,8 @@ Namespace Repositories
             Try
 
                 Using context = ConnectionFactory.GetObjectContext(strConnectionUrl)
-                    Dim objCurrentLinkLabelToEntity = context.LinkEntityToContracts.Where("it.EntityID = @entityID AND it.ContractID = @contractID", New System.Data.Objects.ObjectParameter("entityID", objLinkEntityToContract.EntityID), New System.Data.Objects.ObjectParameter("contractID", objLinkEntityToContract.ContractID)).First()
-                    context.DeleteObject(objCurrentLinkLabelToEntity)
+                    Dim objCurrentLinkEntityToContract = context.LinkEntityToContracts.Where("it.EntityID = @entityID AND it.ContractID = @contractID", New System.Data.Objects.ObjectParameter("entityID", objLinkEntityToContract.EntityID), New System.Data.Objects.ObjectParameter("contractID", objLinkEntityToContract.ContractID)).First()
+                    context.DeleteObject(objCurrentLinkEntityToContract)
                     context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
@@ -79,8 +79,8 @@ Namespace Repositories
             Try
 
                 Using context = ConnectionFactory.GetObjectContext(strConnectionUrl)
-                    Dim objCurrentLinkLabelToEntity = context.LinkEntityToContracts.Where("it.EntityID = @entityID AND it.ContractID = @contractID", New System.Data.Objects.ObjectParameter("entityID", objEntityID), New System.Data.Objects.ObjectParameter("contractID", objContractID)).First()
-                    context.DeleteObject(objCurrentLinkLabelToEntity)
+                    Dim objCurrentLinkEntityToContract = context.LinkEntityToContracts.Where("it.EntityID = @entityID AND it.ContractID = @contractID", New System.Data.Objects.ObjectParameter("entityID", objEntityID), New System.Data.Objects.ObjectParameter("contractID", objContractID)).First()
+                    context.DeleteObject(objCurrentLinkEntityToContract)
                     context.SaveChanges(strConnectionUrl, True)
                 End Using
             Catch ex As Exception
@@ -96,7 +96,7 @@ Namespace Repositories
                     ' The result goes unused, but the query attaches the stored link so
                     ' ApplyCurrentValues can find it by key; without it there is no tracked copy
                     ' to apply values to.
-                    Dim objCurrentLinkLabelToEntity = context.LinkEntityToContracts.Where("it.EntityID = @entityID AND it.ContractID = @contractID", New System.Data.Objects.ObjectParameter("entityID", objLinkEntityToContract.EntityID), New System.Data.Objects.ObjectParameter("contractID", objLinkEntityToContract.ContractID)).First()
+                    Dim objCurrentLinkEntityToContract = context.LinkEntityToContracts.Where("it.EntityID = @entityID AND it.ContractID = @contractID", New System.Data.Objects.ObjectParameter("entityID", objLinkEntityToContract.EntityID), New System.Data.Objects.ObjectParameter("contractID", objLinkEntityToContract.ContractID)).First()
                     context.ApplyCurrentValues(Of LinkEntityToContract)("LinkEntityToContracts", objLinkEntityToContract)
                     context.SaveChanges(strConnectionUrl, True)
                 End Using
