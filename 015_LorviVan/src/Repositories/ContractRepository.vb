@@ -51,16 +51,16 @@ Namespace Repositories
 		Public Shared Sub RemoveContract(ByVal strConnectionUrl As String, ByVal objContract As Domain.Contract)
 			Try
 				Using context = GetObjectContext(strConnectionUrl)
-					Dim objReport = context.Contracts.Where("it.ContractID = @id", New System.Data.Objects.ObjectParameter("id", objContract.ContractID)).First
+					Dim objCurrentContract = context.Contracts.Where("it.ContractID = @id", New System.Data.Objects.ObjectParameter("id", objContract.ContractID)).First
 
 					' Links are loaded first so Clear removes every link of the contract, not only
 					' those already in memory, before the contract is deleted in the same save.
-					If Not objReport.LinkEntityToContracts.IsLoaded Then
-						objReport.LinkEntityToContracts.Load()
+					If Not objCurrentContract.LinkEntityToContracts.IsLoaded Then
+						objCurrentContract.LinkEntityToContracts.Load()
 					End If
-					objReport.LinkEntityToContracts.Clear()
+					objCurrentContract.LinkEntityToContracts.Clear()
 
-					context.DeleteObject(objReport)
+					context.DeleteObject(objCurrentContract)
 					context.SaveChanges(strConnectionUrl, True)
 				End Using
 			Catch ex As Exception
@@ -79,7 +79,7 @@ Namespace Repositories
 				Using context = GetObjectContext(strConnectionUrl)
 					' The stored contract must be loaded so ApplyCurrentValues finds a tracked
 					' entity with the same key.
-					Dim objReport = context.Contracts.Where("it.ContractID = @id", New System.Data.Objects.ObjectParameter("id", objContract.ContractID)).First
+					Dim objCurrentContract = context.Contracts.Where("it.ContractID = @id", New System.Data.Objects.ObjectParameter("id", objContract.ContractID)).First
 					context.ApplyCurrentValues("Contracts", objContract)
 					context.SaveChanges(strConnectionUrl, True)
 				End Using
