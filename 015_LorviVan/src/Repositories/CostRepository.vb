@@ -31,8 +31,8 @@ Namespace Repositories
 			Try
 				Using context = GetObjectContext(strConnectionUrl)
 					' First throws when no cost has this ID.
-					Dim objReport = context.Costs.Where("it.CostID = @id", New System.Data.Objects.ObjectParameter("id", objCost.CostID)).First
-					context.DeleteObject(objReport)
+					Dim objCurrentCost = context.Costs.Where("it.CostID = @id", New System.Data.Objects.ObjectParameter("id", objCost.CostID)).First
+					context.DeleteObject(objCurrentCost)
 					context.SaveChanges(strConnectionUrl, True)
 				End Using
 			Catch ex As Exception
@@ -50,7 +50,7 @@ Namespace Repositories
 			Try
 				Using context = GetObjectContext(strConnectionUrl)
 					' Loaded first so ApplyCurrentValues has a tracked entity with the same key.
-					Dim objReport = context.Costs.Where("it.CostID = @id", New System.Data.Objects.ObjectParameter("id", objCost.CostID)).First
+					Dim objCurrentCost = context.Costs.Where("it.CostID = @id", New System.Data.Objects.ObjectParameter("id", objCost.CostID)).First
 					context.ApplyCurrentValues("Costs", objCost)
 					context.SaveChanges(strConnectionUrl, True)
 				End Using
