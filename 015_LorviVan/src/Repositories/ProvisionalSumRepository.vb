@@ -199,11 +199,11 @@ Namespace Repositories
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' Include loads the linked sums while the context is still open. An unknown
                     ' keyword makes First throw.
-                    Dim objReport As Keyword = objContext.Keywords.Where("it.KeywordID = @id", New ObjectParameter("id", objKeywordID)).Include("ProvisionalSums").First
+                    Dim objKeyword As Keyword = objContext.Keywords.Where("it.KeywordID = @id", New ObjectParameter("id", objKeywordID)).Include("ProvisionalSums").First
 
                     ' The sums are copied into a list before the context is disposed. A keyword
                     ' with no sums gives an empty list.
-                    objProvisionalSum = objReport.ProvisionalSums.ToList()
+                    objProvisionalSum = objKeyword.ProvisionalSums.ToList()
                 End Using
 
             Catch ex As Exception
