@@ -393,7 +393,7 @@ Public Class SaveListManager
             ' This will occur if the user is attempting a multiple editor save
             ' or a save all process
             '
-            'As of revision 1686 - begin tranny no longer fails when a save all or save editor is in process.
+            'Begin tranny no longer fails when a save all or save editor is in process.
             ' As such the only time we should see a sql error indicating the db is busy is when doing a full save
             If sqlEx.ResultCode = SQLiteErrorCode.Busy Then
                 SaveStructure()
