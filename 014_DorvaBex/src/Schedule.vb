@@ -1251,7 +1251,7 @@ Partial Public Class Schedule
             ' included), its status is 0 and it is not parked. A missing ParentEntityID
             ' becomes Guid.Empty, and a Nothing condition counts as not outstanding.
             Return ParentSpec.CacheAccessor.Read(Of ValidateAction)() _
-                                                    .Where(Function(s) ((slEntIds.Contains(s.ItemID) Or slEntIds.Contains(s.ParentEntityID.GetValueOrDefault)) AndAlso s.ActionStatus = 0 AndAlso Not s.IsParked).GetValueOrDefault).Any
+                                                    .Where(Function(s) ((slEntIds.Contains(s.ItemID) Or slEntIds.Contains(s.ParentEntityID.GetValueOrDefault)) AndAlso s.ActionStatus = ValidateAction.ValidateActionStatus.Pending AndAlso Not s.IsParked).GetValueOrDefault).Any
 
         Catch ex As Exception
             Throw

@@ -402,7 +402,7 @@ Namespace Repositories
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' Prefix match on the notation: "05" matches every notation that begins with
                     ' "05". An action with no notation never matches.
-                    bResult = objContext.ValidateActions.Where(Function(a) a.ParentSystemOrPrelimNotation.StartsWith(strNotation) And a.ActionStatus = 0 And a.IsParked = False And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID).Select(Function(a) a.ParentSystemOrPrelimNotation).Any()
+                    bResult = objContext.ValidateActions.Where(Function(a) a.ParentSystemOrPrelimNotation.StartsWith(strNotation) And a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID).Select(Function(a) a.ParentSystemOrPrelimNotation).Any()
                 End Using
                 Return bResult
             Catch ex As Exception
@@ -449,7 +449,7 @@ Namespace Repositories
             Try
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' Distinct runs in the database, before the null filter below.
-                    lstSystemOrPrelimID = objContext.ValidateActions.Where(Function(a) a.ActionStatus = 0 And a.IsParked = False And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID).Select(Function(a) a.ParentSystemOrPrelimID).Distinct().ToList()
+                    lstSystemOrPrelimID = objContext.ValidateActions.Where(Function(a) a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID).Select(Function(a) a.ParentSystemOrPrelimID).Distinct().ToList()
                 End Using
                 ' GetValueOrDefault turns Nothing into Guid.Empty, so one test drops both null and
                 ' empty parent IDs.
@@ -502,7 +502,7 @@ Namespace Repositories
                     ' memory after the context is closed.
                     lstValidateAction = (From a As ValidateAction In objContext.ValidateActions _
                                         Where _
-                                            (a.ActionStatus = 0 And
+                                            (a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And
                                              a.IsParked = False And
                                              a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID) _
                                             And
@@ -570,7 +570,7 @@ Namespace Repositories
                         End If
 
                         lstValidateAction = objContext.ValidateActions _
-                                                .Where(Function(a) a.ActionStatus = 0 _
+                                                .Where(Function(a) a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending _
                                                        And (a.ItemID = pEntityID Or a.ParentEntityID = pEntityID) _
                                                        And a.ValidateGuidance.SourceType = pExpectedSourceType _
                                                        And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID) _
@@ -638,7 +638,7 @@ Namespace Repositories
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' Unlike the parent-ID list, a null UpdateID is not dropped. It is added to
                     ' the result as Guid.Empty.
-                    Dim qUpdateIDs As IQueryable(Of Nullable(Of Guid)) = objContext.ValidateActions.Where(Function(a) a.ActionStatus = 0 And a.IsParked = False And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID).Select(Function(a) a.ValidateGuidance.UpdateID).Distinct()
+                    Dim qUpdateIDs As IQueryable(Of Nullable(Of Guid)) = objContext.ValidateActions.Where(Function(a) a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID).Select(Function(a) a.ValidateGuidance.UpdateID).Distinct()
                     For Each objUpdateID As Nullable(Of Guid) In qUpdateIDs
                         lstUpdateIDs.Add(objUpdateID.GetValueOrDefault)
                     Next
@@ -702,7 +702,7 @@ Namespace Repositories
                     Dim qValidateActions As IQueryable(Of ValidateAction) = objContext.ValidateActions _
                                         .Where(Function(a) a.ParentSystemOrPrelimID = objPrelimClassificationItemID _
                                                And a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_NEW _
-                                               And a.ActionStatus = 0 And a.IsParked = False _
+                                               And a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False _
                                                And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID)
                     lstAddedClauseInfo = GetPendingAddedXML(qValidateActions)
                 End Using
@@ -724,7 +724,7 @@ Namespace Repositories
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     Dim qValidateActions As IQueryable(Of ValidateAction) = objContext.ValidateActions _
                                         .Where(Function(a) a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_NEW _
-                                               And a.ActionStatus = 0 And a.IsParked = False _
+                                               And a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False _
                                                And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID)
 
                     lstAddedClauseInfo = GetPendingAddedXML(qValidateActions)
@@ -850,7 +850,7 @@ Namespace Repositories
                                     (a.ParentSystemOrPrelimID = objItemID) _
                                     And (a.AdditionalInfo.Contains(strSourceOrOfficeMasterIDForPendingAddedClause)) _
                                     And (a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_NEW) _
-                                    And (a.ActionStatus = 0) And (a.IsParked = False) _
+                                    And (a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending) And (a.IsParked = False) _
                                     And (a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID) _
                                 Order By a.ValidateGuidance.LastModifiedDate
 
@@ -1018,7 +1018,7 @@ Namespace Repositories
                 Return objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID) _
                                          And ((a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_RENUMBERED) _
                                         Or (a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_RECLASSIFIED_NEW)) _
-                                        And (a.ActionStatus = 0) And (a.IsParked = False) _
+                                        And (a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending) And (a.IsParked = False) _
                                         And (a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID))).Any()
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -1047,7 +1047,7 @@ Namespace Repositories
                 ' Only pending, non-parked actions for the entity and its children are copied,
                 ' once for each item, guidance and parent entity, so copies already made for other
                 ' parents add no further copies.
-                Dim lstValidateAction = objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID Or a.ParentEntityID = objEntityID) And a.ActionStatus = 0 And a.IsParked = False)).ToList() _
+                Dim lstValidateAction = objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID Or a.ParentEntityID = objEntityID) And a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False)).ToList() _
                                         .GroupBy(Function(a) New With {Key a.ItemID, Key a.ValidateGuidanceID, Key a.ParentEntityID}) _
                                         .Select(Function(g) g.First()).ToList()
                 ' All copies made in one call share the same creation and modification timestamp.
@@ -1110,7 +1110,7 @@ Namespace Repositories
                     Dim lstSourceID As List(Of Guid) = New List(Of Guid)
                     ' Duplicates are removed in the database. A null SourceItemID is returned as
                     ' Guid.Empty.
-                    qSourceIDs = objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID Or a.ParentEntityID = objEntityID) And a.ActionStatus = 0 And a.IsParked = False _
+                    qSourceIDs = objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID Or a.ParentEntityID = objEntityID) And a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False _
                                             And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID)).Select(Function(a) a.ValidateGuidance.SourceItemID).Distinct()
                     For Each objSourceID As Nullable(Of Guid) In qSourceIDs
                         lstSourceID.Add(objSourceID.GetValueOrDefault)
@@ -1144,7 +1144,7 @@ Namespace Repositories
                     Dim objValidateAction As ValidateAction = objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID) _
                                             And ((a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_RENUMBERED) _
                                             Or (a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_RECLASSIFIED_NEW)) _
-                                            And (a.ActionStatus = 0) And (a.IsParked = False) _
+                                            And (a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending) And (a.IsParked = False) _
                                             And (a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID))) _
                                             .OrderByDescending(Function(a) a.DateLastModified).FirstOrDefault()
                     strNotation = ""
