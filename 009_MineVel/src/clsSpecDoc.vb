@@ -257,19 +257,19 @@ Friend Class clsSpecDoc
                 If objNode.GetAttribute("isScheduleGroup") = "1" Then
                     Return ImageIndexes.EsQuavovexSchedOpenFolder
                 Else    'node didn't return a pie diagram value therefore set mid open folder
-                    Dim d As Double
-                    Dim f As Integer
+                    Dim dblFractComplete As Double
+                    Dim intPieIndex As Integer
                     Try
-                        d = Convert.ToDouble(objNode.GetAttribute("fractcomplete"))
+                        dblFractComplete = Convert.ToDouble(objNode.GetAttribute("fractcomplete"))
                         'turn into int
                         If objNode.GetAttribute("signedoff") = "1" Then
                             Return ImageIndexes.Exclude 'needs signed-off pie chart
                         Else
                             'gives us a range from 0 to 8, a not quite complete value stays below the full pie
-                            f = CInt(d * 8)
-                            If f = 8 And d < 1 Then Return ImageIndexes.MidPie7
+                            intPieIndex = CInt(dblFractComplete * 8)
+                            If intPieIndex = 8 And dblFractComplete < 1 Then Return ImageIndexes.MidPie7
 
-                            Return CType(Convert.ToInt32(ImageIndexes.MidPie0) + f, ImageIndexes)
+                            Return CType(Convert.ToInt32(ImageIndexes.MidPie0) + intPieIndex, ImageIndexes)
                         End If
                     Catch ex As Exception
                         Return ImageIndexes.MidPie0
@@ -279,19 +279,19 @@ Friend Class clsSpecDoc
                 If objNode.GetAttribute("isExcelTable") = "1" Then
                     Return ImageIndexes.EsQuavovexSchedFolder
                 Else
-                    Dim d As Double
-                    Dim f As Integer
+                    Dim dblFractComplete As Double
+                    Dim intPieIndex As Integer
                     Try
-                        d = Convert.ToDouble(objNode.GetAttribute("fractcomplete"))
+                        dblFractComplete = Convert.ToDouble(objNode.GetAttribute("fractcomplete"))
                         'turn into int
                         If objNode.GetAttribute("signedoff") = "1" Then
                             Return ImageIndexes.SignedOffSmall
                         Else
                             'gives us a range from 0 to 8, a not quite complete value stays below the full pie
-                            f = CInt(d * 8)
-                            If f = 8 And d < 1 Then Return ImageIndexes.SmPie7
+                            intPieIndex = CInt(dblFractComplete * 8)
+                            If intPieIndex = 8 And dblFractComplete < 1 Then Return ImageIndexes.SmPie7
 
-                            Return CType(Convert.ToInt32(ImageIndexes.SmPie0) + f, ImageIndexes)
+                            Return CType(Convert.ToInt32(ImageIndexes.SmPie0) + intPieIndex, ImageIndexes)
                         End If
                     Catch ex As Exception
                         Return ImageIndexes.SmPie0
@@ -377,20 +377,20 @@ Friend Class clsSpecDoc
             Dim strResultPath As String = ""
             Dim strLocatePath As String = ""
 
-            Dim m_strRegKey As String = "" 'registry key
+            Dim strRegKey As String = "" 'registry key
             'registry key
             Select Case GetSpecType(m_strFileName)
                 Case SpecFileTypes.Building
-                    m_strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Building\Options"
+                    strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Building\Options"
                     Dim RK As Microsoft.Win32.RegistryKey = Nothing
                     Try
 
-                        RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
+                        RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                         If RK Is Nothing Then
                             'try the Wow six-four path
-                            m_strRegKey = "SOFTWARE\Wow6432Node\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Building\Options"
+                            strRegKey = "SOFTWARE\Wow6432Node\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Building\Options"
 
-                            RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
+                            RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
 
                             If RK Is Nothing Then
                                 'no reg key or registry sorted now
@@ -453,7 +453,7 @@ Friend Class clsSpecDoc
                                 strLocatePath = strLocatePath.Replace("%2", strCode)
                             Case clsNodeTag.NodeTypes.SpecClause
 
-                                Dim int As Integer = 0
+                                Dim intClauseNumber As Integer = 0
                                 If strCode.EndsWith("!") Then
                                     strLocatePath = "SV/%1/%2/%1%2s_Contents.htm"
 
@@ -477,14 +477,14 @@ Friend Class clsSpecDoc
                                         Case "3"
                                             strLocatePath = "MW/%1/%2/Cl/%1%2M_Cl_%3.htm"
                                     End Select
-                                    If Integer.TryParse(strCode, int) = False Then
+                                    If Integer.TryParse(strCode, intClauseNumber) = False Then
                                         strLocatePath = "QUAVOVEXGuidance_Bd_Full.htm"
                                         Exit Select
                                     End If
                                 End If
                                 strLocatePath = strLocatePath.Replace("%1", objNodeTagwd.XmlAttributes("groupCode"))
                                 strLocatePath = strLocatePath.Replace("%2", objNodeTagwd.XmlAttributes("wsCode"))
-                                strLocatePath = strLocatePath.Replace("%3", int.ToString("D5"))
+                                strLocatePath = strLocatePath.Replace("%3", intClauseNumber.ToString("D5"))
                         End Select
 
                     End If
@@ -493,15 +493,15 @@ Friend Class clsSpecDoc
                     Return strResultPath & strLocatePath
 
                 Case SpecFileTypes.ES
-                    m_strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\Engineering Services\Options"
+                    strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\Engineering Services\Options"
 
                     Dim RK As Microsoft.Win32.RegistryKey = Nothing
                     Try
-                        RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
+                        RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                         If RK Is Nothing Then
                             'try the Wow six-four path
-                            m_strRegKey = "SOFTWARE\Wow6432Node\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Engineering Services\Options"
-                            RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
+                            strRegKey = "SOFTWARE\Wow6432Node\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Engineering Services\Options"
+                            RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                             If RK Is Nothing Then
                                 'no reg key or registry sorted now
                                 Return "InvalidRegistry"
@@ -573,7 +573,7 @@ Friend Class clsSpecDoc
                                 End If
                             Case clsNodeTag.NodeTypes.SpecClause
 
-                                Dim int As Integer = 0
+                                Dim intClauseNumber As Integer = 0
                                 If strCode.EndsWith("!") Then
                                     strLocatePath = "ESC/%1/%2/%1%2c_Contents.htm"
                                     'change code to contents file
@@ -596,14 +596,14 @@ Friend Class clsSpecDoc
                                             strLocatePath = "ESC/%1/%2/Cl/%1%2C_Cl_%3.htm"
                                     End Select
 
-                                    If Integer.TryParse(strCode, int) = False Then
+                                    If Integer.TryParse(strCode, intClauseNumber) = False Then
                                         strLocatePath = "QUAVOVEXGuidance_ES_Full.htm"
                                         Exit Select
                                     End If
                                 End If
                                 strLocatePath = strLocatePath.Replace("%1", objNodeTagES.XmlAttributes("groupCode"))
                                 strLocatePath = strLocatePath.Replace("%2", objNodeTagES.XmlAttributes("wsCode"))
-                                strLocatePath = strLocatePath.Replace("%3", int.ToString("D5"))
+                                strLocatePath = strLocatePath.Replace("%3", intClauseNumber.ToString("D5"))
                         End Select
                     End If
 
@@ -611,15 +611,15 @@ Friend Class clsSpecDoc
                     Return strResultPath & strLocatePath
 
                 Case SpecFileTypes.Landscape
-                    m_strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Landscape\Options"
+                    strRegKey = "Software\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Landscape\Options"
 
                     Dim RK As Microsoft.Win32.RegistryKey = Nothing
                     Try
-                        RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
+                        RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                         If RK Is Nothing Then
                             'try the Wow six-four path
-                            m_strRegKey = "SOFTWARE\Wow6432Node\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Landscape\Options"
-                            RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(m_strRegKey, False)
+                            strRegKey = "SOFTWARE\Wow6432Node\QUAVABEX Ltd.\QUAVOVEX Specifier\QUAVOVEX Landscape\Options"
+                            RK = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strRegKey, False)
                             If RK Is Nothing Then
                                 'no reg key or registry sorted now
                                 Return "InvalidRegistry"
@@ -665,19 +665,19 @@ Friend Class clsSpecDoc
                                 strLocatePath = strLocatePath.Replace("%2", strCode)
                             Case clsNodeTag.NodeTypes.SpecClause
 
-                                Dim int As Integer = 0
+                                Dim intClauseNumber As Integer = 0
                                 If strCode.EndsWith("!") Then
                                     strLocatePath = "IV/%1/%2/%1%2I_Contents.htm"
                                 Else
                                     strLocatePath = "IV/%1/%2/Cl/%1%2I_Cl_%3.htm"
-                                    If Integer.TryParse(strCode, int) = False Then
+                                    If Integer.TryParse(strCode, intClauseNumber) = False Then
                                         strLocatePath = "QUAVOVEXGuidance_LS.htm"
                                         Exit Select
                                     End If
                                 End If
                                 strLocatePath = strLocatePath.Replace("%1", objNodeTagLS.XmlAttributes("groupCode"))
                                 strLocatePath = strLocatePath.Replace("%2", objNodeTagLS.XmlAttributes("wsCode"))
-                                strLocatePath = strLocatePath.Replace("%3", int.ToString("D5"))
+                                strLocatePath = strLocatePath.Replace("%3", intClauseNumber.ToString("D5"))
                         End Select
 
                     End If
@@ -832,13 +832,13 @@ Friend Class clsSpecDoc
         Dim strOutput As String = ""
         Dim strDefault As String = value
         Dim lPointer As Long
-        Dim strL3Test As String = ""
+        Dim strChar As String = ""
         Try
             value = Trim(value)
             For lPointer = 1 To Len(value)
-                strL3Test = Mid(value, CInt(lPointer), 1)
+                strChar = Mid(value, CInt(lPointer), 1)
                 If IsNumeric(Mid(value, CInt(lPointer), 1)) Then
-                    strOutput &= strL3Test
+                    strOutput &= strChar
                 End If
             Next
 

@@ -931,14 +931,14 @@ Public Class SpreadSheetManager
                     If m_objSchedule.ProgressPeriods.Count = 0 Then
                         'remove the variations and the PS variation values
                         Dim _Keys As ArrayList = New ArrayList
-                        For Each objVar As ProgressDetail In m_objSchedule.ProgressDetails
-                            If objVar.ItemType = SchedulerPriceableItemType.Variation OrElse _
-                               objVar.ItemType = SchedulerPriceableItemType.AdditionalPayment Then
+                        For Each objProgDetail As ProgressDetail In m_objSchedule.ProgressDetails
+                            If objProgDetail.ItemType = SchedulerPriceableItemType.Variation OrElse _
+                               objProgDetail.ItemType = SchedulerPriceableItemType.AdditionalPayment Then
 
                                 ' A detail's key is "<item key>_<period key>", for example
                                 ' "3_1". The added newline is removed again by TrimEnd before
                                 ' Remove.
-                                _Keys.Add(objVar.PriceableItemKey & "_" & objVar.ProgressPeriodKey & vbNewLine)
+                                _Keys.Add(objProgDetail.PriceableItemKey & "_" & objProgDetail.ProgressPeriodKey & vbNewLine)
                             End If
                         Next
                         For Each key As String In _Keys
@@ -1435,7 +1435,7 @@ Public Class SpreadSheetManager
         Dim elm As HtmlElement = m_SSViewMain.HTMLDocument.GetElementById(strItemId)
         elm.DomElement.className = "inpCost"
         Dim strItemKey, strFormat As String
-        Dim crctItem As Construction
+        Dim objConstruction As Construction
         ' The box is refilled from the model so that it shows the stored amount, formatted.
         If strItemId = "con_PS" Then
             elm.SetAttribute("value", CostTrackingSpreadSheet.ReturnFormatedNumberAsString(m_objSchedule.ProvisionalSumsContractCost))
@@ -1444,8 +1444,8 @@ Public Class SpreadSheetManager
             ' flag and menus untouched.
             If strItemId.IndexOf("_") <> -1 Then
                 strItemKey = Split(strItemId, "_")(1)
-                crctItem = m_objSchedule.Constructions.Item(strItemKey)
-                strFormat = CostTrackingSpreadSheet.ReturnFormatedNumberAsString(crctItem.AgreedCost)
+                objConstruction = m_objSchedule.Constructions.Item(strItemKey)
+                strFormat = CostTrackingSpreadSheet.ReturnFormatedNumberAsString(objConstruction.AgreedCost)
                 elm.SetAttribute("value", strFormat)
             Else
                 Exit Sub
@@ -1485,7 +1485,7 @@ Public Class SpreadSheetManager
             elm.DomElement.title = ""
             'store it in the object
             Dim strItemKey As String
-            Dim crctItem As Construction
+            Dim objConstruction As Construction
             ' "con_PS" is the provisional sums tender box. It is backed by
             ' ProvisionalSumsContractCost rather than by a construction item.
             If value = "con_PS" Then
@@ -1493,8 +1493,8 @@ Public Class SpreadSheetManager
             Else
                 If value.IndexOf("_") <> -1 Then
                     strItemKey = Split(value, "_")(1)
-                    crctItem = m_objSchedule.Constructions.Item(strItemKey)
-                    crctItem.AgreedCost = dblAmount
+                    objConstruction = m_objSchedule.Constructions.Item(strItemKey)
+                    objConstruction.AgreedCost = dblAmount
                 Else
                     Exit Sub
                 End If
@@ -2176,9 +2176,9 @@ Public Class SpreadSheetManager
                             Else
                                 'remove all the per and costs in the progress periods for the variation
                                 Dim _Keys As ArrayList = New ArrayList
-                                For Each objVariation As ProgressDetail In m_objSchedule.ProgressDetails
-                                    If objVariation.ItemType = SchedulerPriceableItemType.Variation AndAlso objVariation.PriceableItemKey = objVar.Key Then
-                                        _Keys.Add(objVariation.PriceableItemKey & "_" & objVariation.ProgressPeriodKey & vbNewLine)
+                                For Each objProgDetail As ProgressDetail In m_objSchedule.ProgressDetails
+                                    If objProgDetail.ItemType = SchedulerPriceableItemType.Variation AndAlso objProgDetail.PriceableItemKey = objVar.Key Then
+                                        _Keys.Add(objProgDetail.PriceableItemKey & "_" & objProgDetail.ProgressPeriodKey & vbNewLine)
                                     End If
                                 Next
                                 For Each key As String In _Keys
@@ -2883,9 +2883,9 @@ Public Class SpreadSheetManager
     ''' <summary>
     ''' raised when to enable the remove menu item
     ''' </summary>
-    ''' <param name="strItemId">the name of the item so we can pass it to the message/menu</param>
+    ''' <param name="strItemTitle">the name of the item so we can pass it to the message/menu</param>
     ''' <remarks></remarks>
-    Public Event EnableRemoveMenuItem(ByVal strItemId As String)
+    Public Event EnableRemoveMenuItem(ByVal strItemTitle As String)
     ''' <summary>
     ''' An empty value or Nothing means there is no current period to remove.
     ''' </summary>

@@ -600,7 +600,6 @@ Public Class ucMain
 
     Private Function GetMRU() As ArrayList
         Dim sMaxSize As Integer = 0
-        Dim objMruList As New ArrayList
 
 
         If Not Integer.TryParse(NBSCTShared.GetKeyValue(CONST_REG_MRUKEY, "MRUTotal", False), sMaxSize) Then
@@ -608,9 +607,7 @@ Public Class ucMain
             sMaxSize = 8
             NBSCTShared.SetKeyValue(CONST_REG_MRUKEY, "MRUTotal", sMaxSize, REG_SZ)
         End If
-        objMruList = NBSCTShared.ReturnMRUCollection(sMaxSize, CONST_REG_MRUKEY)
-
-        Return objMruList
+        Return NBSCTShared.ReturnMRUCollection(sMaxSize, CONST_REG_MRUKEY)
     End Function
     Private Sub AddItemToMRU(ByVal strFilePath As String)
         Dim strMax As String = NBSCTShared.GetKeyValue(CONST_REG_MRUKEY, "MRUTotal", False)
@@ -1222,10 +1219,10 @@ Public Class ucMain
                 'Export to location here
                 m_objSpreadSheetManager.ExportSpreadSheet(filename)
 
-                Dim strResult As MsgBoxResult
+                Dim enmResult As MsgBoxResult
                 Const strStart As String = "Data successfully exported." & ControlChars.CrLf & ControlChars.CrLf
-                strResult = MessageBox.Show(strStart & "Would you like to open this file?", My.Settings.NBSCT_APPLICATION_TITLE, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-                If strResult = MsgBoxResult.Yes Then
+                enmResult = MessageBox.Show(strStart & "Would you like to open this file?", My.Settings.NBSCT_APPLICATION_TITLE, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                If enmResult = MsgBoxResult.Yes Then
                     Dim ProcessProperites As System.Diagnostics.Process
                     ProcessProperites = New System.Diagnostics.Process
                     Try
@@ -1312,9 +1309,7 @@ Public Class ucMain
     End Sub
 
     Public Function CloseSpreadSheet(Optional ByVal doNotAllowCancel As Boolean = False) As Boolean
-        Dim boolResult As Object
-        boolResult = m_objSpreadSheetManager.CloseSpreadSheet(doNotAllowCancel)
-        If boolResult Then
+        If m_objSpreadSheetManager.CloseSpreadSheet(doNotAllowCancel) Then
             If m_boolExiting Then
                 Return True
             Else

@@ -88,14 +88,14 @@ Public Class arPrelims : Inherits ActiveReport
         Me.ghTitle.Visible = False
         ' 0 hides the title group; 1 and 2 both show it.
         Select Case sStyleSheet.DisplayTitlePage
-            Case 0
+            Case TitlePageStatus.None
                 'nothing to do here
                 Me.ghTitle.Visible = False
-            Case 1
+            Case TitlePageStatus.Prepended
                 'Title and TOC
                 Me.ghTitle.Visible = True
 
-            Case 2
+            Case TitlePageStatus.Separate
                 Me.ghTitle.Visible = True
         End Select
 
@@ -109,8 +109,7 @@ Public Class arPrelims : Inherits ActiveReport
 
         If Me.m_printStyleSheet.DisplayTOC Then
             'lets try to create this report link it to TOC sub-report, so that when we preview it has the correct pages
-            Dim TOCReport As New arTOC(Me.m_listSectionPages, xslDoc, sStyleSheet, Nothing, 0, 0)
-            Me.srTOC.Report = TOCReport
+            Me.srTOC.Report = New arTOC(Me.m_listSectionPages, xslDoc, sStyleSheet, Nothing, 0, 0)
             Me.m_intTocEnd = Me.Document.Pages.Count
         Else
             Me.ghTOC.Visible = False
@@ -191,12 +190,12 @@ Public Class arPrelims : Inherits ActiveReport
     Private Sub SetControlsSize()
         Dim pgSettings As DataDynamics.ActiveReports.PageSettings = Me.PageSettings
 
-        Dim maxScale As Single = (pgSettings.PaperWidth - (pgSettings.Margins.Right + pgSettings.Margins.Left))
-        If maxScale > 0 Then
-            Me.PrintWidth = maxScale
+        Dim printableWidth As Single = (pgSettings.PaperWidth - (pgSettings.Margins.Right + pgSettings.Margins.Left))
+        If printableWidth > 0 Then
+            Me.PrintWidth = printableWidth
             Me.srSections.Width = Me.PrintWidth
-            Me.srTitlePage.Width = maxScale
-            Me.srTOC.Width = maxScale
+            Me.srTitlePage.Width = printableWidth
+            Me.srTOC.Width = printableWidth
 
             ' Headers and footers are split in thirds up to the true right margin, not the
             ' page margin. Example: an 8.27 in page with 0.975 in margins on both sides gives
@@ -533,20 +532,20 @@ Public Class arPrelims : Inherits ActiveReport
         Me.m_boolHideHFonThisPage = False
 
         If Me.m_intCurrent < Me.m_listSections.Count Then
-            Dim printElementArray As SchedData.clsPrelimSection = Me.m_listSections.Item(m_intCurrent)
+            Dim objSection As SchedData.clsPrelimSection = Me.m_listSections.Item(m_intCurrent)
             ' Sections are read from m_listSections by position, one per detail, in list
             ' order.
             m_intCurrent += 1
-            Me.Fields("Section").Value = printElementArray.SectionKey
-            Me.Fields("Section Title").Value = printElementArray.SectionTitle
+            Me.Fields("Section").Value = objSection.SectionKey
+            Me.Fields("Section Title").Value = objSection.SectionTitle
             ' The page part is left empty until Detail_BeforePrint knows the printed page.
-            Me.m_quePendingSectionPages.Enqueue(printElementArray.SectionKey & "||" & printElementArray.SectionTitle & "||")
+            Me.m_quePendingSectionPages.Enqueue(objSection.SectionKey & "||" & objSection.SectionTitle & "||")
             ' Cancelling stops the run before the section's subreport is attached.
             If ProgressCanceled() Then
                 Me.Cancel()
                 Exit Sub
             End If
-            Me.Detail.AddBookmark(printElementArray.SectionKey & " " & printElementArray.SectionTitle)
+            Me.Detail.AddBookmark(objSection.SectionKey & " " & objSection.SectionTitle)
 
             If (Me.m_printStyleSheet.CashColumnTotal > 0 And Not Me.m_printStyleSheet.StartSectionOnNewPage) Then
                 Me.m_boolStartCountingPages = True
@@ -560,18 +559,18 @@ Public Class arPrelims : Inherits ActiveReport
                 Me.m_objCurrentCashColumnSectionInfo = New CashColumnSectionInfo
                 ' The section's first page is the page counter when its detail formats.
                 Me.m_objCurrentCashColumnSectionInfo.FirstPage = Me.m_intPageNumber
-                Me.m_objCurrentCashColumnSectionInfo.SectionNumber = printElementArray.SectionKey
-                Me.m_objCurrentCashColumnSectionInfo.SectionTitle = printElementArray.SectionKey & " " & printElementArray.SectionTitle
+                Me.m_objCurrentCashColumnSectionInfo.SectionNumber = objSection.SectionKey
+                Me.m_objCurrentCashColumnSectionInfo.SectionTitle = objSection.SectionKey & " " & objSection.SectionTitle
 
                 ' Dictionary.Add throws if two sections share a SectionKey. The key must be
                 ' added here before Detail_AfterPrint looks it up.
-                Me.m_listCashColumnSections.Add(printElementArray.SectionKey, Me.m_objCurrentCashColumnSectionInfo)
+                Me.m_listCashColumnSections.Add(objSection.SectionKey, Me.m_objCurrentCashColumnSectionInfo)
             End If
 
-            printElementArray.SetStyleSheetElement(Me.m_printStyleSheet.RetrieveStyleSheet.DocumentElement)
-            UpdateProgress("Processing section: " & printElementArray.SectionKey)
+            objSection.SetStyleSheetElement(Me.m_printStyleSheet.RetrieveStyleSheet.DocumentElement)
+            UpdateProgress("Processing section: " & objSection.SectionKey)
             Me.repSectionHeading = New arPrelimsSectionHeading(Me.m_xslDoc, Me.m_printStyleSheet)
-            Me.repSectionHeading.ReInitalise(printElementArray)
+            Me.repSectionHeading.ReInitalise(objSection)
             Me.srSections.Report = Me.repSectionHeading
         End If
     End Sub
@@ -580,7 +579,7 @@ Public Class arPrelims : Inherits ActiveReport
         Me.m_intStartCashColumnsPage = 0
 
         'Calculate the Title Page
-        If Me.m_printStyleSheet.DisplayTitlePage > 0 Then
+        If Me.m_printStyleSheet.DisplayTitlePage > TitlePageStatus.None Then
             ' Re-runs the title page with the final page count. Its page count is the first
             ' part of the front-matter length that cash columns must skip.
             Dim titleReport As New arTitlePage(Me.m_xslDoc, Me.m_printStyleSheet, Me.m_xmlHeadersFootersRTFOutDoc, 1, Me.Document.Pages.Count)
@@ -654,9 +653,7 @@ Public Class arPrelims : Inherits ActiveReport
                         Dim objPageTmp As DataDynamics.ActiveReports.Document.Page = Me.Document.Pages(p - 1)
                         If Me.m_cashColmStyle IsNot Nothing Then
                             'Format styling
-                            Dim strTmp As SchedData.clsPrintStyleElement
-                            strTmp = Me.m_cashColmStyle
-                            With strTmp
+                            With Me.m_cashColmStyle
                                 strccFamily = .FontFamily.ToString
                                 FontStyl = FontStyle.Regular
                                 FontSize = .FontSize
@@ -761,9 +758,7 @@ Public Class arPrelims : Inherits ActiveReport
                 Dim objPageTmp As DataDynamics.ActiveReports.Document.Page = Me.Document.Pages(p)
                 If Me.m_cashColmStyle IsNot Nothing Then
                     'Format styling
-                    Dim strTmp As SchedData.clsPrintStyleElement
-                    strTmp = Me.m_cashColmStyle
-                    With strTmp
+                    With Me.m_cashColmStyle
                         strccFamily = .FontFamily.ToString
                         FontStyl = FontStyle.Regular
                         FontSize = .FontSize
@@ -886,11 +881,11 @@ Public Class arPrelims : Inherits ActiveReport
             End If
         End If
 
-        Dim objSectTmp As New List(Of CashColumnSectionInfo)
-        objSectTmp.AddRange(Me.m_listCashColumnSections.Values)
+        Dim listSections As New List(Of CashColumnSectionInfo)
+        listSections.AddRange(Me.m_listCashColumnSections.Values)
         ' List.Sort uses CashColumnSectionInfo's default comparison, so that type must
         ' implement IComparable or Sort throws.
-        objSectTmp.Sort() 'the right order now
+        listSections.Sort() 'the right order now
         If intHowManyPages = 1 Then
             'Draw the single summary page
             Me.DrawGeneralSummaryPage(Me.Document.Pages(Me.m_intPageOfGeneralSummary - 1))
@@ -899,15 +894,15 @@ Public Class arPrelims : Inherits ActiveReport
             Dim intCurrentPage As Integer = Me.m_intPageOfGeneralSummary - intHowManyPages
 
             For x As Integer = 1 To (intHowManyPages - 1)
-                Me.DrawContinuingSummaryPage(Me.Document.Pages(intCurrentPage), objSectTmp.GetRange(0, Me.m_intCCDevisor), x, intHowManyPages, (x = 1))
+                Me.DrawContinuingSummaryPage(Me.Document.Pages(intCurrentPage), listSections.GetRange(0, Me.m_intCCDevisor), x, intHowManyPages, (x = 1))
                 intCurrentPage += 1
                 ' Entries are consumed from the front, so the last page gets whatever is left
                 ' over.
-                objSectTmp.RemoveRange(0, Me.m_intCCDevisor)
+                listSections.RemoveRange(0, Me.m_intCCDevisor)
             Next
 
             'draw last page
-            Me.DrawContinuingSummaryPage(Me.Document.Pages(Me.m_intPageOfGeneralSummary - 1), objSectTmp, intHowManyPages, intHowManyPages, False, True)
+            Me.DrawContinuingSummaryPage(Me.Document.Pages(Me.m_intPageOfGeneralSummary - 1), listSections, intHowManyPages, intHowManyPages, False, True)
         End If
     End Sub
 
@@ -1169,8 +1164,7 @@ Public Class arPrelims : Inherits ActiveReport
         'draw the grand total on the general summary page
         If Me.m_printStyleSheet.CashColumnTotal > 0 Then
             ' In continuous mode the dictionary holds one entry per page printed so far.
-            Dim sectionSummaryreport As New arSummaryCollections(Me.m_printStyleSheet, Me.m_listCashColumnSections)
-            Me.srGeneralSummary.Report = sectionSummaryreport
+            Me.srGeneralSummary.Report = New arSummaryCollections(Me.m_printStyleSheet, Me.m_listCashColumnSections)
             Me.gfSectionBasedGeneralSummary.Visible = True
         Else
             Me.srGeneralSummary.Visible = False

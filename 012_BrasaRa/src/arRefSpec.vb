@@ -77,8 +77,7 @@ Public Class arRefSpec
         'only add TOC control is necessary
         If Me.m_printStyleSheet.DisplayTOC Then
             ' Instantiate the TOC subreport with it's datasource
-            Dim aToc As New arTOC(Me.m_listSectionPages, xslDoc, sStyleSheet, Nothing, 0, 0)
-            Me.srTOC.Report = aToc
+            Me.srTOC.Report = New arTOC(Me.m_listSectionPages, xslDoc, sStyleSheet, Nothing, 0, 0)
             m_intTocEnd = Document.Pages.Count
         Else
             Me.ghTOC.Visible = False
@@ -94,8 +93,8 @@ Public Class arRefSpec
 
         SetHeadersFooters()
 
-        ' A new list replaces the placeholder one, which aToc keeps. Detail_BeforePrint fills this
-        ' new list with the real page numbers.
+        ' A new list replaces the placeholder one, which the TOC subreport keeps.
+        ' Detail_BeforePrint fills this new list with the real page numbers.
         Me.m_listSectionPages = New List(Of String)
         Me.m_boolHideHFonThisPage = False
         ' Sets the flag for the first page: the title page when shown, otherwise the contents
@@ -182,21 +181,21 @@ Public Class arRefSpec
             ' An empty RTF slot is detected by its Text being a single vbCr. A single non-empty
             ' slot is stretched to the full PrintWidth. Left plus right with no centre share it in
             ' halves. Any other mix keeps the layout from the rpx.
-            Dim mtrTemp As New DataDynamics.ActiveReports.RichTextBox
-            mtrTemp.RTF = m_printStyleSheet.HeaderLeft
-            If mtrTemp.Text = vbCr Then
-                mtrTemp.RTF = m_printStyleSheet.HeaderCentre
-                If mtrTemp.Text = vbCr Then
-                    mtrTemp.RTF = m_printStyleSheet.HeaderRight
-                    If mtrTemp.Text <> vbCr Then
+            Dim rtfTemp As New DataDynamics.ActiveReports.RichTextBox
+            rtfTemp.RTF = m_printStyleSheet.HeaderLeft
+            If rtfTemp.Text = vbCr Then
+                rtfTemp.RTF = m_printStyleSheet.HeaderCentre
+                If rtfTemp.Text = vbCr Then
+                    rtfTemp.RTF = m_printStyleSheet.HeaderRight
+                    If rtfTemp.Text <> vbCr Then
                         Me.rtfHeaderRight.Left = Me.rtfHeaderLeft.Left
                         Me.rtfHeaderRight.Width = Me.PrintWidth
                         Me.rtfHeaderLeft.Visible = False
                         Me.rtfHeaderCentre.Visible = False
                     End If
                 Else
-                    mtrTemp.RTF = m_printStyleSheet.HeaderRight
-                    If mtrTemp.Text = vbCr Then
+                    rtfTemp.RTF = m_printStyleSheet.HeaderRight
+                    If rtfTemp.Text = vbCr Then
                         Me.rtfHeaderCentre.Left = Me.rtfHeaderLeft.Left
                         Me.rtfHeaderCentre.Width = Me.PrintWidth
                         Me.rtfHeaderLeft.Visible = False
@@ -204,10 +203,10 @@ Public Class arRefSpec
                     End If
                 End If
             Else
-                mtrTemp.RTF = m_printStyleSheet.HeaderCentre
-                If mtrTemp.Text = vbCr Then
-                    mtrTemp.RTF = m_printStyleSheet.HeaderRight
-                    If mtrTemp.Text = vbCr Then
+                rtfTemp.RTF = m_printStyleSheet.HeaderCentre
+                If rtfTemp.Text = vbCr Then
+                    rtfTemp.RTF = m_printStyleSheet.HeaderRight
+                    If rtfTemp.Text = vbCr Then
                         Me.rtfHeaderLeft.Width = Me.PrintWidth
                         Me.rtfHeaderCentre.Visible = False
                         Me.rtfHeaderRight.Visible = False
@@ -222,20 +221,20 @@ Public Class arRefSpec
                 End If
             End If
             ' The footer follows the same rules as the header above.
-            mtrTemp.RTF = m_printStyleSheet.FooterLeft
-            If mtrTemp.Text = vbCr Then
-                mtrTemp.RTF = m_printStyleSheet.FooterCentre
-                If mtrTemp.Text = vbCr Then
-                    mtrTemp.RTF = m_printStyleSheet.FooterRight
-                    If mtrTemp.Text <> vbCr Then
+            rtfTemp.RTF = m_printStyleSheet.FooterLeft
+            If rtfTemp.Text = vbCr Then
+                rtfTemp.RTF = m_printStyleSheet.FooterCentre
+                If rtfTemp.Text = vbCr Then
+                    rtfTemp.RTF = m_printStyleSheet.FooterRight
+                    If rtfTemp.Text <> vbCr Then
                         Me.rtfFooterRight.Left = Me.rtfFooterLeft.Left
                         Me.rtfFooterRight.Width = Me.PrintWidth
                         Me.rtfFooterLeft.Visible = False
                         Me.rtfFooterCentre.Visible = False
                     End If
                 Else
-                    mtrTemp.RTF = m_printStyleSheet.FooterRight
-                    If mtrTemp.Text = vbCr Then
+                    rtfTemp.RTF = m_printStyleSheet.FooterRight
+                    If rtfTemp.Text = vbCr Then
                         Me.rtfFooterCentre.Left = Me.rtfFooterLeft.Left
                         Me.rtfFooterCentre.Width = Me.PrintWidth
                         Me.rtfFooterLeft.Visible = False
@@ -243,10 +242,10 @@ Public Class arRefSpec
                     End If
                 End If
             Else
-                mtrTemp.RTF = m_printStyleSheet.FooterCentre
-                If mtrTemp.Text = vbCr Then
-                    mtrTemp.RTF = m_printStyleSheet.FooterRight
-                    If mtrTemp.Text = vbCr Then
+                rtfTemp.RTF = m_printStyleSheet.FooterCentre
+                If rtfTemp.Text = vbCr Then
+                    rtfTemp.RTF = m_printStyleSheet.FooterRight
+                    If rtfTemp.Text = vbCr Then
                         Me.rtfFooterLeft.Width = Me.PrintWidth
                         Me.rtfFooterCentre.Visible = False
                         Me.rtfFooterRight.Visible = False

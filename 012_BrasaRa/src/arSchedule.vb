@@ -110,9 +110,7 @@ Public Class arSchedule
         m_listSections = lstSect
         m_printStyleSheet = sStyleSheet
 
-        Dim objDataSource As DataDynamics.ActiveReports.DataSources.ListDataSource
-        objDataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(lstSect)
-        DataSource = objDataSource
+        DataSource = New DataDynamics.ActiveReports.DataSources.ListDataSource(lstSect)
 
         'Size the controls on the report based on parameters returned from the print stylesheet
         SetMargins()
@@ -127,11 +125,11 @@ Public Class arSchedule
         Me.ghTitle.Visible = False
         ' Values 1 and 2 both show the title page; any other value leaves it hidden.
         Select Case sStyleSheet.DisplayTitlePage
-            Case 0
+            Case TitlePageStatus.None
                 Me.ghTitle.Visible = False
-            Case 1
+            Case TitlePageStatus.Prepended
                 Me.ghTitle.Visible = True
-            Case 2
+            Case TitlePageStatus.Separate
                 Me.ghTitle.Visible = True
         End Select
 
@@ -288,20 +286,20 @@ Public Class arSchedule
                 ',i.e. formfeed
 
                 'Do initial formattign for each
-                Dim twThird As Single
+                Dim sngThird As Single
                 ' Example: paper 8.27 with left and pseudo right margins of 0.975 gives thirds of
                 ' about 2.107.
-                twThird = (.PaperWidth - (m_singPseudoRightMargin + .Margins.Left)) / 3
-                Me.rtfHeaderLeft.Width = twThird
+                sngThird = (.PaperWidth - (m_singPseudoRightMargin + .Margins.Left)) / 3
+                Me.rtfHeaderLeft.Width = sngThird
                 Me.rtfHeaderCentre.Left = Me.rtfHeaderLeft.Left + Me.rtfHeaderLeft.Width
-                Me.rtfHeaderCentre.Width = twThird
+                Me.rtfHeaderCentre.Width = sngThird
                 Me.rtfHeaderRight.Left = Me.rtfHeaderCentre.Left + Me.rtfHeaderCentre.Width
-                Me.rtfHeaderRight.Width = twThird
-                Me.rtfFooterLeft.Width = twThird
+                Me.rtfHeaderRight.Width = sngThird
+                Me.rtfFooterLeft.Width = sngThird
                 Me.rtfFooterCentre.Left = Me.rtfFooterLeft.Left + Me.rtfFooterLeft.Width
-                Me.rtfFooterCentre.Width = twThird
+                Me.rtfFooterCentre.Width = sngThird
                 Me.rtfFooterRight.Left = Me.rtfFooterCentre.Left + Me.rtfFooterCentre.Width
-                Me.rtfFooterRight.Width = twThird
+                Me.rtfFooterRight.Width = sngThird
                 Me.lnHeadLine.Left = Me.rtfHeaderLeft.Left
                 Me.lnHeadLine.Width = Me.PrintWidth
                 Me.lnFooterLine.Left = Me.rtfFooterLeft.Left
@@ -867,11 +865,11 @@ Public Class arSchedule
             ' takes the remainder with signatures. The summary subreport must have produced at
             ' least n pages.
             Dim intStartPage As Integer = (m_intPageOfGeneralSummary - intPagesOfContSumm)
-            For it3 As Integer = 1 To intPagesOfContSumm - 1
+            For intSummaryPage As Integer = 1 To intPagesOfContSumm - 1
                 ' Each page but the last takes exactly m_intCCDevisor entries. Because the count
                 ' exceeds the divisor and the page count rounds up, the last page gets between 1
                 ' and the divisor.
-                DrawContinuingSummaryPage(Me.Document.Pages(intStartPage), objListCCTmp.GetRange(0, m_intCCDevisor), it3, intPagesOfContSumm, (it3 = 1))
+                DrawContinuingSummaryPage(Me.Document.Pages(intStartPage), objListCCTmp.GetRange(0, m_intCCDevisor), intSummaryPage, intPagesOfContSumm, (intSummaryPage = 1))
                 intStartPage += 1
                 objListCCTmp.RemoveRange(0, m_intCCDevisor)
             Next
@@ -1154,7 +1152,7 @@ Public Class arSchedule
         '*Here we place the text linking the collection data 
         '*************************
 
-        Dim dblBottomPageStart As Single
+        Dim sngBottomPageStart As Single
         Dim strTotalText As String
         Dim strCarryForwardText As String
         If Not bMultiPageSectionCollectionOveride Then
@@ -1205,16 +1203,16 @@ Public Class arSchedule
             .ForeColor = Color.Black
             .Font = CashColumnFont(8, FontStyle.Bold)
             .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
-            dblBottomPageStart = .Height - (.Margins.Bottom + Me.PageFooter.Height)
+            sngBottomPageStart = .Height - (.Margins.Bottom + Me.PageFooter.Height)
             ' Both lines sit just below the footer-top rule, at 0.05 and 0.25, left of the
             ' rightmost cash column.
             .DrawText(strTotalText, _
-              0, dblBottomPageStart + 0.05, _
+              0, sngBottomPageStart + 0.05, _
               .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
             .Font = CashColumnFont(8, FontStyle.Regular)
 
             .DrawText(strCarryForwardText, _
-              0, dblBottomPageStart + 0.25, _
+              0, sngBottomPageStart + 0.25, _
               .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
         End With
 
@@ -1239,8 +1237,8 @@ Public Class arSchedule
         intCountOfSectionPages = 1
         If Not intStartPage = intEndPage Then 'src same page
             'src label on the one page
-            intCountOfSectionPages = (intEndPage - intStartPage + 1) \ 33
-            If (intEndPage - intStartPage + 1) Mod 33 > 0 Then
+            intCountOfSectionPages = (intEndPage - intStartPage + 1) \ MOD_SECTION_COLLECTIONS
+            If (intEndPage - intStartPage + 1) Mod MOD_SECTION_COLLECTIONS > 0 Then
                 intCountOfSectionPages += 1
             End If
 
@@ -1252,13 +1250,13 @@ Public Class arSchedule
 
                 If i > 0 Then
                     intStartPage = intEndPage + 1
-                    If (objSectTmp.LastPage - intStartPage) >= 33 Then
+                    If (objSectTmp.LastPage - intStartPage) >= MOD_SECTION_COLLECTIONS Then
                         intEndPage = (intStartPage + 32)
                     Else
                         intEndPage = objSectTmp.LastPage
                     End If
                 Else
-                    If (objSectTmp.LastPage - intStartPage) >= 33 Then
+                    If (objSectTmp.LastPage - intStartPage) >= MOD_SECTION_COLLECTIONS Then
                         intEndPage = (intStartPage + 32)
                     Else
                         intEndPage = objSectTmp.LastPage
@@ -1280,11 +1278,11 @@ Public Class arSchedule
                 .ForeColor = Color.Black
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
 
-                Dim dblBottomPageStart As Single
+                Dim sngBottomPageStart As Single
                 Dim strCollectionText As String
 
-                dblBottomPageStart = .Height - (.Margins.Bottom + Me.PageFooter.Height)
-                .DrawLine(.Margins.Left, dblBottomPageStart, .Width - m_singPseudoRightMargin, dblBottomPageStart)
+                sngBottomPageStart = .Height - (.Margins.Bottom + Me.PageFooter.Height)
+                .DrawLine(.Margins.Left, sngBottomPageStart, .Width - m_singPseudoRightMargin, sngBottomPageStart)
                 'Draw the column for the current total for each page
 
                 If Not intCountOfSectionPages = 1 Then
@@ -1308,10 +1306,10 @@ Public Class arSchedule
                         'now place the collection total
                         'Draw a line from the bottom back 1" to seperate the totals
                         ' and then place the page number, description and collection amount for that page
-                        .DrawLine(.Margins.Left, dblBottomPageStart, .Width - m_singPseudoRightMargin, dblBottomPageStart)
-                        dblBottomPageStart -= 0.25
+                        .DrawLine(.Margins.Left, sngBottomPageStart, .Width - m_singPseudoRightMargin, sngBottomPageStart)
+                        sngBottomPageStart -= 0.25
                         .DrawText("Page " & (j + m_intPageOffset), _
-                        0, dblBottomPageStart + 0.05, _
+                        0, sngBottomPageStart + 0.05, _
                         .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
 
                     End If
@@ -1320,31 +1318,31 @@ Public Class arSchedule
                 Next
                 ' Only collection pages after the first carry a brought-forward row.
                 If i > 0 Then
-                    .DrawLine(.Margins.Left, dblBottomPageStart, .Width - m_singPseudoRightMargin, dblBottomPageStart)
-                    dblBottomPageStart -= 0.25
+                    .DrawLine(.Margins.Left, sngBottomPageStart, .Width - m_singPseudoRightMargin, sngBottomPageStart)
+                    sngBottomPageStart -= 0.25
 
                     .DrawText("Total carried forward from previous page ", _
-                        0, dblBottomPageStart + 0.05, _
+                        0, sngBottomPageStart + 0.05, _
                         .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
                 End If
 
-                dblBottomPageStart -= 0.25
+                sngBottomPageStart -= 0.25
 
                 sngLeft = .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39) + 0.05
-                sngTop = dblBottomPageStart + 0.05
+                sngTop = sngBottomPageStart + 0.05
                 sngWidth = Me.m_printStyleSheet.CashColumnWidth * 0.39 - 0.05
                 sngHeight = 0.25
                 strCollectionText = "Collection for Section " & objSectTmp.SectionTitle
                 'Draw vertical line to left of column
-                .DrawLine(.Width - m_singPseudoRightMargin, dblBottomPageStart, .Width - m_singPseudoRightMargin, .Height - (.Margins.Bottom + Me.PageFooter.Height / 2))
+                .DrawLine(.Width - m_singPseudoRightMargin, sngBottomPageStart, .Width - m_singPseudoRightMargin, .Height - (.Margins.Bottom + Me.PageFooter.Height / 2))
 
-                .DrawLine(.Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39), dblBottomPageStart, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39), .Height - (.Margins.Bottom + Me.PageFooter.Height / 2))
+                .DrawLine(.Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39), sngBottomPageStart, .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39), .Height - (.Margins.Bottom + Me.PageFooter.Height / 2))
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Center
                 .DrawText(m_printStyleSheet.GetCashColumnTitle(m_printStyleSheet.CashColumnTotal - 1), sngLeft, sngTop, sngWidth, sngHeight)
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
                 .Font = CashColumnFont(8, FontStyle.Bold)
                 .DrawText(strCollectionText, _
-                  0, dblBottomPageStart + 0.05, _
+                  0, sngBottomPageStart + 0.05, _
                   .Width - (m_singPseudoRightMargin + Me.m_printStyleSheet.CashColumnWidth * 0.39 + 0.1), 1)
 
             End With
@@ -1449,7 +1447,7 @@ Public Class arSchedule
         m_intStartCashColumnsPage = 0
 
 
-        If m_printStyleSheet.DisplayTitlePage > 0 Then
+        If m_printStyleSheet.DisplayTitlePage > TitlePageStatus.None Then
 
             Dim tmpTitle As arTitlePage
             tmpTitle = New arTitlePage(m_xslDoc, m_printStyleSheet, m_xmlHeadersFootersRTFOutDoc, 1, Me.Document.Pages.Count)
@@ -1477,7 +1475,7 @@ Public Class arSchedule
 
             If Me.ghTOC.Visible Then
                 intTocPageCount = tocTmp.Document.Pages.Count
-                For intJj As Integer = 0 To intTocPageCount - 1
+                For intTocPage As Integer = 0 To intTocPageCount - 1
                     ' The number of pages removed is the final TOC's page count. The provisional
                     ' TOC built in the constructor must therefore have the same length, or the
                     ' body pages shift and every cash column index lands on the wrong page.
@@ -1523,8 +1521,8 @@ Public Class arSchedule
         ' Rows are estimated at 33 per collection page. Each page beyond the first adds 10 to the
         ' footer height so the collection spills onto further pages. Example: 40 section pages
         ' gives 2 pages and a height of 10.
-        intCountOfSectionPages = intCount \ 33
-        intCountOfExtraRows = intCount Mod 33
+        intCountOfSectionPages = intCount \ MOD_SECTION_COLLECTIONS
+        intCountOfExtraRows = intCount Mod MOD_SECTION_COLLECTIONS
         If intCountOfExtraRows > 0 Then
             intCountOfSectionPages += 1
         End If

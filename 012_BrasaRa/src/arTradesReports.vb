@@ -415,7 +415,6 @@ Partial Public Class arTradesReport
         Dim strDefaultDate As String = ""
         Dim dateIssue As Date
 
-        '' Date Task - 20 Dec 11
         If m_printStyleSheet.SpecifyIssueDate Then
             dateIssue = m_printStyleSheet.IssueDate
             strDefaultDate = dateIssue.ToString(m_printStyleSheet.DateFormat)
@@ -587,8 +586,8 @@ Partial Public Class arTradesReport
         m_cashColmStyle = m_printStyleSheet.GetSelectedStyle("Cash Column")
 
         Dim fntStyle As System.Drawing.FontStyle
-        Dim singIndent As Double
-        Dim singIndentWidth As Double
+        Dim dblIndent As Double
+        Dim dblIndentWidth As Double
         Dim dblBottomLine As Double
         Dim singStartHeadingX As Single
         Dim StartHeadingY As Single
@@ -661,14 +660,14 @@ Partial Public Class arTradesReport
                         For intColumnCounter As Integer = 2 To m_printStyleSheet.CashColumnTotal
                             '' Work out indent for width.
                             '' Cash column changes - 31 Jan 12
-                            singIndentWidth = intColumnCounter * (m_printStyleSheet.CashColumnWidth * 0.39)
-                            singIndent = m_singPseudoRightMargin + singIndentWidth
+                            dblIndentWidth = intColumnCounter * (m_printStyleSheet.CashColumnWidth * 0.39)
+                            dblIndent = m_singPseudoRightMargin + dblIndentWidth
 
                             '' Draw internal boundary.
-                            pageToDrawOn.DrawLine(CSng(pageToDrawOn.Width - singIndent), pageToDrawOn.Margins.Top + Me.PageHeader.Height, CSng(pageToDrawOn.Width - singIndent), pageToDrawOn.Height - (pageToDrawOn.Margins.Bottom + Me.PageFooter.Height))
+                            pageToDrawOn.DrawLine(CSng(pageToDrawOn.Width - dblIndent), pageToDrawOn.Margins.Top + Me.PageHeader.Height, CSng(pageToDrawOn.Width - dblIndent), pageToDrawOn.Height - (pageToDrawOn.Margins.Bottom + Me.PageFooter.Height))
 
                             '' Cash column changes - 31 Jan 12
-                            singStartHeadingX = CSng(pageToDrawOn.Width - singIndent + 0.05)
+                            singStartHeadingX = CSng(pageToDrawOn.Width - dblIndent + 0.05)
 
                             pageToDrawOn.DrawText(m_printStyleSheet.GetCashColumnTitle(m_printStyleSheet.CashColumnTotal - intColumnCounter), singStartHeadingX, StartHeadingY, singHeadingDrawWidth, singHeadingWidth)
                         Next
@@ -753,13 +752,13 @@ Partial Public Class arTradesReport
 
                     '' Work out indent for width.
                     '' Cash column changes - 31 Jan 12
-                    singIndentWidth = intColumnCounter * (m_printStyleSheet.CashColumnWidth * 0.39)
-                    singIndent = m_singPseudoRightMargin + singIndentWidth
+                    dblIndentWidth = intColumnCounter * (m_printStyleSheet.CashColumnWidth * 0.39)
+                    dblIndent = m_singPseudoRightMargin + dblIndentWidth
 
                     '' Cash column changes - 31 Jan 12
-                    pageToDrawOn.DrawLine(CSng(pageToDrawOn.Width - singIndent), pageToDrawOn.Margins.Top + Me.PageHeader.Height, CSng(pageToDrawOn.Width - singIndent), pageToDrawOn.Height - (pageToDrawOn.Margins.Bottom + Me.PageFooter.Height))
+                    pageToDrawOn.DrawLine(CSng(pageToDrawOn.Width - dblIndent), pageToDrawOn.Margins.Top + Me.PageHeader.Height, CSng(pageToDrawOn.Width - dblIndent), pageToDrawOn.Height - (pageToDrawOn.Margins.Bottom + Me.PageFooter.Height))
 
-                    singStartHeadingX = CSng(pageToDrawOn.Width - singIndent + 0.05)
+                    singStartHeadingX = CSng(pageToDrawOn.Width - dblIndent + 0.05)
 
                     pageToDrawOn.DrawText(m_printStyleSheet.GetCashColumnTitle(m_printStyleSheet.CashColumnTotal - intColumnCounter), singStartHeadingX, StartHeadingY, singHeadingDrawWidth, singHeadingWidth)
                 Next
@@ -810,12 +809,12 @@ Partial Public Class arTradesReport
             End If
         End If
 
-        Dim m_listCashColumnSectionList As List(Of CashColumnSectionInfo) = New List(Of CashColumnSectionInfo)
+        Dim listCashColumnSectionList As List(Of CashColumnSectionInfo) = New List(Of CashColumnSectionInfo)
 
-        m_listCashColumnSectionList.AddRange(m_listCashColumnSections.Values)
+        listCashColumnSectionList.AddRange(m_listCashColumnSections.Values)
         ' Sort uses the default comparer, so CashColumnSectionInfo must be comparable, or Sort
         ' throws InvalidOperationException.
-        m_listCashColumnSectionList.Sort()
+        listCashColumnSectionList.Sort()
 
         If intNoOfSummaryPages = 1 Then
             DrawGeneralSummaryPage(Me.Document.Pages.Item(m_intPageOfGeneralSummary - 1))
@@ -829,12 +828,12 @@ Partial Public Class arTradesReport
                 ' Every page before the last takes exactly m_intCCDevisor entries from the
                 ' front of the ascending list. The ceiling count guarantees that many remain,
                 ' so GetRange never runs short; the last page gets the rest.
-                DrawContinuingSummaryPage(Me.Document.Pages.Item(intCurrentPage), m_listCashColumnSectionList.GetRange(0, m_intCCDevisor), intMainCount, intNoOfSummaryPages, (intMainCount = 1))
+                DrawContinuingSummaryPage(Me.Document.Pages.Item(intCurrentPage), listCashColumnSectionList.GetRange(0, m_intCCDevisor), intMainCount, intNoOfSummaryPages, (intMainCount = 1))
                 intCurrentPage = intCurrentPage + 1
-                m_listCashColumnSectionList.RemoveRange(0, m_intCCDevisor)
+                listCashColumnSectionList.RemoveRange(0, m_intCCDevisor)
             Next
 
-            DrawContinuingSummaryPage(Me.Document.Pages.Item(m_intPageOfGeneralSummary - 1), m_listCashColumnSectionList, intNoOfSummaryPages, intNoOfSummaryPages, False, True)
+            DrawContinuingSummaryPage(Me.Document.Pages.Item(m_intPageOfGeneralSummary - 1), listCashColumnSectionList, intNoOfSummaryPages, intNoOfSummaryPages, False, True)
         End If
 
     End Sub
@@ -858,7 +857,7 @@ Partial Public Class arTradesReport
             .Font = CashColumnFont(8, FontStyle.Regular)
 
             ' Start at the bottom working up
-            startSigLine = CSng(.Height - (.Margins.Bottom + Me.PageFooter.Height))
+            startSigLine = .Height - (.Margins.Bottom + Me.PageFooter.Height)
 
             If boolIsLastPage Then
                 ' Draw the first line
@@ -1009,7 +1008,7 @@ Partial Public Class arTradesReport
             .Font = CashColumnFont(8, FontStyle.Regular)
 
             ' Start at the bottom working up
-            startSigLine = CSng(.Height - (.Margins.Bottom + Me.PageFooter.Height))
+            startSigLine = .Height - (.Margins.Bottom + Me.PageFooter.Height)
             ' Draw the first line
             .DrawLine(startColumn, startSigLine, .Width - m_singPseudoRightMargin, startSigLine)
             ' text
@@ -1218,7 +1217,7 @@ Partial Public Class arTradesReport
             .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
 
             ' Start at the bottom working up
-            startSigLine = CSng(.Height - (.Margins.Bottom + Me.PageFooter.Height))
+            startSigLine = .Height - (.Margins.Bottom + Me.PageFooter.Height)
 
             ' Both lines are drawn below the body's bottom edge, inside the footer band. The
             ' right-aligned box ends 0.1 in left of the first cash column.
@@ -1248,8 +1247,8 @@ Partial Public Class arTradesReport
             ' Each collection page lists up to 33 section pages. Example: FirstPage 5 and
             ' LastPage 80 give 76 \ 33 = 2, remainder 10, so 3 collection pages. A one-page
             ' section gets 1.
-            intPages = (intLastPage - intFirstPage + 1) \ 33
-            intSectionsRemainder = (intLastPage - intFirstPage + 1) Mod 33
+            intPages = (intLastPage - intFirstPage + 1) \ MOD_SECTION_COLLECTIONS
+            intSectionsRemainder = (intLastPage - intFirstPage + 1) Mod MOD_SECTION_COLLECTIONS
             If intSectionsRemainder > 0 Then intPages = intPages + 1
         End If
 
@@ -1263,7 +1262,7 @@ Partial Public Class arTradesReport
 
                     intFirstPage = intLastPage + 1
                     '' Cash column changes - 31 Jan 12
-                    If objSectTmp.LastPage - intFirstPage >= 33 Then
+                    If objSectTmp.LastPage - intFirstPage >= MOD_SECTION_COLLECTIONS Then
                         intLastPage = intFirstPage + 32
                     Else
                         intLastPage = objSectTmp.LastPage
@@ -1271,7 +1270,7 @@ Partial Public Class arTradesReport
                 Else
 
                     '' Cash column changes - 31 Jan 12
-                    If objSectTmp.LastPage - intFirstPage >= 33 Then
+                    If objSectTmp.LastPage - intFirstPage >= MOD_SECTION_COLLECTIONS Then
                         intLastPage = intFirstPage + 32
                     Else
                         intLastPage = objSectTmp.LastPage
@@ -1291,9 +1290,9 @@ Partial Public Class arTradesReport
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
 
                 '' Start at the bottom working up
-                Dim dblStartSigLine As Single = CSng(.Height - (.Margins.Bottom + Me.PageFooter.Height))
+                Dim singStartSigLine As Single = .Height - (.Margins.Bottom + Me.PageFooter.Height)
 
-                .DrawLine(.Margins.Left, dblStartSigLine, .Width - m_singPseudoRightMargin, dblStartSigLine)
+                .DrawLine(.Margins.Left, singStartSigLine, .Width - m_singPseudoRightMargin, singStartSigLine)
 
                 ' Every collection page but the last says the total goes to the next page. The
                 ' last one carries the section total on.
@@ -1317,13 +1316,13 @@ Partial Public Class arTradesReport
 
                         '' Cash column changes - 31 Jan 12
                         ' Draw the second line
-                        .DrawLine(.Margins.Left, dblStartSigLine, .Width - m_singPseudoRightMargin, dblStartSigLine)
+                        .DrawLine(.Margins.Left, singStartSigLine, .Width - m_singPseudoRightMargin, singStartSigLine)
 
                         ' space line
                         '' Cash column changes - 01 Mar 12
-                        dblStartSigLine = CSng(dblStartSigLine - 0.25)
+                        singStartSigLine = CSng(singStartSigLine - 0.25)
 
-                        .DrawText("Page " & CStr(intPageCount + m_intPageOffset), 0, dblStartSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
+                        .DrawText("Page " & CStr(intPageCount + m_intPageOffset), 0, singStartSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
 
                     End If
 
@@ -1333,26 +1332,26 @@ Partial Public Class arTradesReport
                 ' previous collection page.
                 If intPageCounter > 0 Then
                     ' Draw the second line
-                    .DrawLine(.Margins.Left, dblStartSigLine, .Width - m_singPseudoRightMargin, dblStartSigLine)
+                    .DrawLine(.Margins.Left, singStartSigLine, .Width - m_singPseudoRightMargin, singStartSigLine)
 
                     '' Cash column changes - 01 Mar 12
-                    dblStartSigLine = CSng(dblStartSigLine - 0.25)
+                    singStartSigLine = CSng(singStartSigLine - 0.25)
 
-                    .DrawText("Total carried forward from previous page ", 0, dblStartSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1) '' - Cash column changes - 08 Mar 12 Text wider so easier to view page numbers
+                    .DrawText("Total carried forward from previous page ", 0, singStartSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1) '' - Cash column changes - 08 Mar 12 Text wider so easier to view page numbers
 
                 End If
 
                 '' Cash column changes - 31 Jan 12
                 '' Cash column changes - 01 Mar 12
                 ' space line
-                dblStartSigLine = CSng(dblStartSigLine - 0.25)
+                singStartSigLine = CSng(singStartSigLine - 0.25)
 
                 Dim singStartHeadingX As Single
                 Dim StartHeadingY As Single
                 Dim singHeadingDrawWidth As Single
                 Dim singHeadingWidth As Single
                 singStartHeadingX = CSng(.Width - (m_singPseudoRightMargin + (m_printStyleSheet.CashColumnWidth * 0.39)) + 0.05)
-                StartHeadingY = dblStartSigLine + 0.05
+                StartHeadingY = singStartSigLine + 0.05
                 singHeadingDrawWidth = CSng((m_printStyleSheet.CashColumnWidth * 0.39) - 0.05)
                 singHeadingWidth = 0.25
 
@@ -1360,8 +1359,8 @@ Partial Public Class arTradesReport
 
                 ' Draw lines/boxes.
                 '' Cash column changes - 02 Feb 12
-                .DrawLine(.Width - m_singPseudoRightMargin, dblStartSigLine, .Width - m_singPseudoRightMargin, CSng(.Height - (.Margins.Bottom + (Me.PageFooter.Height / 2))))
-                .DrawLine(CSng(.Width - (m_singPseudoRightMargin + (m_printStyleSheet.CashColumnWidth * 0.39))), dblStartSigLine, CSng(.Width - (m_singPseudoRightMargin + (m_printStyleSheet.CashColumnWidth * 0.39))), CSng(.Height - (.Margins.Bottom + (Me.PageFooter.Height / 2))))
+                .DrawLine(.Width - m_singPseudoRightMargin, singStartSigLine, .Width - m_singPseudoRightMargin, CSng(.Height - (.Margins.Bottom + (Me.PageFooter.Height / 2))))
+                .DrawLine(CSng(.Width - (m_singPseudoRightMargin + (m_printStyleSheet.CashColumnWidth * 0.39))), singStartSigLine, CSng(.Width - (m_singPseudoRightMargin + (m_printStyleSheet.CashColumnWidth * 0.39))), CSng(.Height - (.Margins.Bottom + (Me.PageFooter.Height / 2))))
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Center
                 .DrawText(m_printStyleSheet.GetCashColumnTitle(m_printStyleSheet.CashColumnTotal - 1), singStartHeadingX, StartHeadingY, singHeadingDrawWidth, singHeadingWidth)
 
@@ -1369,7 +1368,7 @@ Partial Public Class arTradesReport
                 .TextAlignment = DataDynamics.ActiveReports.TextAlignment.Right
                 .Font = CashColumnFont(8, FontStyle.Bold)
                 '' Cash column changes - 09 Mar 12 Textbox size extended to look better
-                .DrawText(strTextTmp, 0, dblStartSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
+                .DrawText(strTextTmp, 0, singStartSigLine + 0.05, .Width - (m_singPseudoRightMargin + CSng(m_printStyleSheet.CashColumnWidth * 0.39) + 0.1), 1)
 
             End With
 
@@ -1386,7 +1385,7 @@ Partial Public Class arTradesReport
     ''' Extra fields can only be added here. ghSectionCollections groups on "Section", so its
     ''' footer breaks after each section.
     ''' </summary>
-    Private Sub arSchedule_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.DataInitialize
+    Private Sub arTradesReport_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.DataInitialize
         '' Can only use extra fields within the data section.
         Me.Fields.Add("Section") '' Add extra field for group by.
         Me.ghSectionCollections.DataField = "Section" '' Set group field to this.
@@ -1472,7 +1471,7 @@ Partial Public Class arTradesReport
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub arSchedule_ReportEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ReportEnd
+    Private Sub arTradesReport_ReportEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ReportEnd
         '' Find out the actual page number of the Cash Columns Page
         m_intStartCashColumnsPage = 0
         '' Check the page numbering used for the headers/footers.

@@ -393,9 +393,9 @@ Public Class SaveListManager
             ' This will occur if the user is attempting a multiple editor save
             ' or a save all process
             '
-            'As of revision 1686 - begin tranny no longer fails when a save all or save editor is in process.
+            'Begin tranny no longer fails when a save all or save editor is in process.
             ' As such the only time we should see a sql error indicating the db is busy is when doing a full save
-            If sqlEx.ResultCode = 5 Then
+            If sqlEx.ResultCode = SQLiteErrorCode.Busy Then
                 SaveStructure()
             Else
                 Throw
@@ -824,7 +824,7 @@ Public Class SaveListManager
             'Then try and cancel any item checked out for creation that was discarded.. 
             Dim listOfRelatedRecordsToClean As List(Of ICheckoutItem) = (From x In saveListItems
                                                                         Where TypeOf x.Item Is Entity AndAlso x.Action = ActionTypes.Create
-                                                                        Select DirectCast(x.Item, Entity)).Cast(Of Entity)().
+                                                                        Select DirectCast(x.Item, Entity)).
                                                                         Select(Function(x) m_objSpec.MultiplayerManager.CreateCheckoutItem(x.EntityID, String.Empty)).ToList()
 
             ' Runs only on discard: created entities that are thrown away have their checkouts

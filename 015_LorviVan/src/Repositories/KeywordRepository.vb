@@ -787,7 +787,7 @@ Namespace Repositories
         ''' <param name="strConnectionUrl" type="String">
         ''' <para>Connection string to SQL EmbeddedServices</para>
         ''' </param>
-        ''' <param name="objGuid" type="Guid">
+        ''' <param name="objKeywordID" type="Guid">
         ''' <para>Guid of the Keyword to return the level of.</para>
         ''' </param>
         ''' <returns type="Integer">
@@ -795,7 +795,7 @@ Namespace Repositories
         ''' </returns>
         ''' <remarks>
         ''' </remarks>
-        Public Shared Function GetKeywordLevel(ByVal strConnectionUrl As String, ByVal objGuid As Guid) As Integer
+        Public Shared Function GetKeywordLevel(ByVal strConnectionUrl As String, ByVal objKeywordID As Guid) As Integer
 
             ' Level 1 is top level. Only two parent steps are followed, so anything deeper still
             ' reports 3. An unknown ID returns 1.
@@ -806,7 +806,7 @@ Namespace Repositories
                 Using objContext = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     Dim objKeyword As Keyword
 
-                    objKeyword = objContext.Keywords.Where("it.KeywordID = @id", New ObjectParameter("id", objGuid)).
+                    objKeyword = objContext.Keywords.Where("it.KeywordID = @id", New ObjectParameter("id", objKeywordID)).
                                  Include("ParentKeyword").
                                  FirstOrDefault
                     If objKeyword IsNot Nothing Then
@@ -998,11 +998,11 @@ Namespace Repositories
         ''' <summary>
         ''' Checks wheather a keyword has empty value (Used as a criteria in a LINQ query)
         ''' </summary>
-        ''' <param name="objStage"></param>
+        ''' <param name="intStage"></param>
         ''' <param name="objKeyword"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Private Shared Function IgnoreFilteredKeywordsInReport(ByVal objStage As Integer, ByVal objKeyword As Keyword) As Boolean
+        Private Shared Function IgnoreFilteredKeywordsInReport(ByVal intStage As Integer, ByVal objKeyword As Keyword) As Boolean
             ' Returns True to leave the keyword out of the empty-value list. Only stages 1 and 2
             ' are handled. At any other stage every keyword returns True, so the list comes back
             ' empty. Return Nothing in the Catch yields False for a Boolean, so a keyword that
@@ -1013,7 +1013,7 @@ Namespace Repositories
 
                 Dim intKeywordStatus As Integer
 
-                Select Case objStage
+                Select Case intStage
                     Case 1
                         ' Only a status of exactly 1 on the keyword, or else on its parent entity,
                         ' is copied into intKeywordStatus. Other non-zero values do not drop the
@@ -1231,7 +1231,7 @@ Namespace Repositories
                 Using objContext = ConnectionFactory.GetObjectContext(strConnectionUrl)
 
                     Dim objKeywords As IQueryable(Of Keyword) = (From k In objContext.Keywords
-                                                            Where k.KeywordType = 1)
+                                                            Where k.KeywordType = Keyword.eKeywordType.Text)
 
                     For Each objKeyword As Keyword In objKeywords
 
@@ -1828,11 +1828,10 @@ Namespace Repositories
                     objContext.Keywords.MergeOption = Global.System.Data.Objects.MergeOption.NoTracking
 
 
-                    Dim lstKeywords = (From k In objContext.Keywords.Include("ParentKeyword").Include("Entity")
+                    Return (From k In objContext.Keywords.Include("ParentKeyword").Include("Entity")
                                  Where k.Entity.EntityID = objParentEntityID
                                  Order By k.SortOrder).ToList
 
-                    Return lstKeywords
                 End Using
             Catch ex As Exception
 
@@ -1930,7 +1929,6 @@ Namespace Repositories
             Try
 
                 Using objContext = ConnectionFactory.GetObjectContext(strConnectionUrl)
-                    Dim objParentKeyword As Keyword
                     Dim objChildKeyword As Keyword = objContext.Keywords.Where("it.KeywordID = @id", New ObjectParameter("id", objKeywordID)).
                                                      Include("ParentKeyword").
                                                      Execute(MergeOption.NoTracking).
@@ -1938,9 +1936,7 @@ Namespace Repositories
 
                     ' Nothing is returned for a top-level keyword, while First throws for an
                     ' unknown ID.
-                    objParentKeyword = objChildKeyword.ParentKeyword
-
-                    Return objParentKeyword
+                    Return objChildKeyword.ParentKeyword
                 End Using
 
             Catch ex As Exception

@@ -111,10 +111,9 @@ Namespace Repositories
             Try
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' First throws when the ID is not found, so this never returns Nothing.
-                    Dim objValidateAction As ValidateAction = objContext.ValidateActions.Where("it.ValidateActionID = @id", New ObjectParameter("id", objID)).First()
                     ' The returned entity comes from a disposed context, so related objects not
                     ' already loaded cannot be loaded from it afterwards.
-                    Return (objValidateAction)
+                    Return objContext.ValidateActions.Where("it.ValidateActionID = @id", New ObjectParameter("id", objID)).First()
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -130,8 +129,7 @@ Namespace Repositories
         Public Shared Function GetValidateActionsByValidateGuidanceID(ByVal strConnectionUrl As String, ByVal objValidateGuidanceID As Guid) As List(Of ValidateAction)
             Try
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
-                    Dim lstValidateAction As List(Of ValidateAction) = objContext.ValidateActions.Where("it.ValidateGuidanceID = @id", New ObjectParameter("id", objValidateGuidanceID)).ToList()
-                    Return (lstValidateAction)
+                    Return objContext.ValidateActions.Where("it.ValidateGuidanceID = @id", New ObjectParameter("id", objValidateGuidanceID)).ToList()
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -147,8 +145,7 @@ Namespace Repositories
             Try
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' NoTracking: the returned actions are not attached to any context.
-                    Dim objValidateActions As List(Of ValidateAction) = objContext.ValidateActions.Execute(MergeOption.NoTracking).ToList()
-                    Return (objValidateActions)
+                    Return objContext.ValidateActions.Execute(MergeOption.NoTracking).ToList()
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -405,7 +402,7 @@ Namespace Repositories
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' Prefix match on the notation: "05" matches every notation that begins with
                     ' "05". An action with no notation never matches.
-                    bResult = objContext.ValidateActions.Where(Function(a) a.ParentSystemOrPrelimNotation.StartsWith(strNotation) And a.ActionStatus = 0 And a.IsParked = False And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID).Select(Function(a) a.ParentSystemOrPrelimNotation).Any()
+                    bResult = objContext.ValidateActions.Where(Function(a) a.ParentSystemOrPrelimNotation.StartsWith(strNotation) And a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID).Select(Function(a) a.ParentSystemOrPrelimNotation).Any()
                 End Using
                 Return bResult
             Catch ex As Exception
@@ -452,7 +449,7 @@ Namespace Repositories
             Try
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' Distinct runs in the database, before the null filter below.
-                    lstSystemOrPrelimID = objContext.ValidateActions.Where(Function(a) a.ActionStatus = 0 And a.IsParked = False And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID).Select(Function(a) a.ParentSystemOrPrelimID).Distinct().ToList()
+                    lstSystemOrPrelimID = objContext.ValidateActions.Where(Function(a) a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID).Select(Function(a) a.ParentSystemOrPrelimID).Distinct().ToList()
                 End Using
                 ' GetValueOrDefault turns Nothing into Guid.Empty, so one test drops both null and
                 ' empty parent IDs.
@@ -474,14 +471,13 @@ Namespace Repositories
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' Returns every pending, non-parked action except those from the polling run
                     ' given as objCurrentIncompleteGUID.
-                    Dim lstValidateAction As List(Of ValidateAction) = objContext.ValidateActions _
+                    Return objContext.ValidateActions _
                                         .Where( _
                                             "it.ActionStatus = 0 And it.IsParked = False " & _
                                             "And it.ValidateGuidance.ValidatePollingID <> @incompletepollid", _
                                             New ObjectParameter("incompletepollid", objCurrentIncompleteGUID) _
                                          ) _
                                         .ToList()
-                    Return (lstValidateAction)
                 End Using
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -506,7 +502,7 @@ Namespace Repositories
                     ' memory after the context is closed.
                     lstValidateAction = (From a As ValidateAction In objContext.ValidateActions _
                                         Where _
-                                            (a.ActionStatus = 0 And
+                                            (a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And
                                              a.IsParked = False And
                                              a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID) _
                                             And
@@ -551,7 +547,7 @@ Namespace Repositories
         ''' Gets all ValidateActions that have an outstanding action type
         ''' </summary>
         Public Overloads Shared Function GetOutstandingValidateActions(ByVal strConnectionUrl As String, ByVal dicItems As Dictionary(Of Guid, Boolean), ByVal objCurrentIncompleteGUID As Guid) As List(Of ValidateAction)
-            Dim bIsParked As Boolean
+            Dim bIsBasedOnOfficeMaster As Boolean
             Dim lstAllValidateActions As List(Of ValidateAction) = New List(Of ValidateAction)
             Dim lstValidateAction As List(Of ValidateAction)
             Try
@@ -562,19 +558,19 @@ Namespace Repositories
                     For Each kvpItem As KeyValuePair(Of Guid, Boolean) In dicItems
                         lstValidateAction = New List(Of ValidateAction)
                         Dim pEntityID As Guid = kvpItem.Key
-                        bIsParked = kvpItem.Value
+                        bIsBasedOnOfficeMaster = kvpItem.Value
                         Dim pExpectedSourceType As Integer
                         ' The dictionary value only chooses the source: True selects OfficeMaster
                         ' guidance and False selects QUAVOVEX. IsParked is not part of this query,
                         ' so parked actions are returned as well.
-                        If bIsParked Then
+                        If bIsBasedOnOfficeMaster Then
                             pExpectedSourceType = Convert.ToInt32(SourceType.OfficeMaster)
                         Else
                             pExpectedSourceType = Convert.ToInt32(SourceType.QUAVOVEX)
                         End If
 
                         lstValidateAction = objContext.ValidateActions _
-                                                .Where(Function(a) a.ActionStatus = 0 _
+                                                .Where(Function(a) a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending _
                                                        And (a.ItemID = pEntityID Or a.ParentEntityID = pEntityID) _
                                                        And a.ValidateGuidance.SourceType = pExpectedSourceType _
                                                        And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID) _
@@ -642,7 +638,7 @@ Namespace Repositories
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     ' Unlike the parent-ID list, a null UpdateID is not dropped. It is added to
                     ' the result as Guid.Empty.
-                    Dim qUpdateIDs As IQueryable(Of Nullable(Of Guid)) = objContext.ValidateActions.Where(Function(a) a.ActionStatus = 0 And a.IsParked = False And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID).Select(Function(a) a.ValidateGuidance.UpdateID).Distinct()
+                    Dim qUpdateIDs As IQueryable(Of Nullable(Of Guid)) = objContext.ValidateActions.Where(Function(a) a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID).Select(Function(a) a.ValidateGuidance.UpdateID).Distinct()
                     For Each objUpdateID As Nullable(Of Guid) In qUpdateIDs
                         lstUpdateIDs.Add(objUpdateID.GetValueOrDefault)
                     Next
@@ -706,7 +702,7 @@ Namespace Repositories
                     Dim qValidateActions As IQueryable(Of ValidateAction) = objContext.ValidateActions _
                                         .Where(Function(a) a.ParentSystemOrPrelimID = objPrelimClassificationItemID _
                                                And a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_NEW _
-                                               And a.ActionStatus = 0 And a.IsParked = False _
+                                               And a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False _
                                                And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID)
                     lstAddedClauseInfo = GetPendingAddedXML(qValidateActions)
                 End Using
@@ -728,7 +724,7 @@ Namespace Repositories
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     Dim qValidateActions As IQueryable(Of ValidateAction) = objContext.ValidateActions _
                                         .Where(Function(a) a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_NEW _
-                                               And a.ActionStatus = 0 And a.IsParked = False _
+                                               And a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False _
                                                And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID)
 
                     lstAddedClauseInfo = GetPendingAddedXML(qValidateActions)
@@ -784,7 +780,7 @@ Namespace Repositories
             ' A non-empty clause ID resolves one pending added clause under the parent system or
             ' prelim given as objItemID.
             Try
-                Return AcceptOrRejectValidateAction(objContext, objItemID, bAcceptAllChildren, objCurrentIncompleteGUID, bCommitToDB, 1, strSourceOrOfficeMasterIDForPendingAddedClause)
+                Return AcceptOrRejectValidateAction(objContext, objItemID, bAcceptAllChildren, objCurrentIncompleteGUID, bCommitToDB, DorvaBex.ValidateAction.ValidateActionStatus.Accepted, strSourceOrOfficeMasterIDForPendingAddedClause)
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
                 'throw new exception
@@ -797,7 +793,7 @@ Namespace Repositories
         ''' </summary>
         Public Shared Function RejectAction(ByVal objContext As emSpecification, ByVal objItemID As Guid, ByVal bAcceptAllChildren As Boolean, ByVal objCurrentIncompleteGUID As Guid, ByVal bCommitToDB As Boolean, Optional ByVal strSourceOrOfficeMasterIDForPendingAddedClause As String = "") As Boolean
             Try
-                Return AcceptOrRejectValidateAction(objContext, objItemID, bAcceptAllChildren, objCurrentIncompleteGUID, bCommitToDB, 2, strSourceOrOfficeMasterIDForPendingAddedClause)
+                Return AcceptOrRejectValidateAction(objContext, objItemID, bAcceptAllChildren, objCurrentIncompleteGUID, bCommitToDB, DorvaBex.ValidateAction.ValidateActionStatus.Rejected, strSourceOrOfficeMasterIDForPendingAddedClause)
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
                 'throw new exception
@@ -854,7 +850,7 @@ Namespace Repositories
                                     (a.ParentSystemOrPrelimID = objItemID) _
                                     And (a.AdditionalInfo.Contains(strSourceOrOfficeMasterIDForPendingAddedClause)) _
                                     And (a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_NEW) _
-                                    And (a.ActionStatus = 0) And (a.IsParked = False) _
+                                    And (a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending) And (a.IsParked = False) _
                                     And (a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID) _
                                 Order By a.ValidateGuidance.LastModifiedDate
 
@@ -1022,7 +1018,7 @@ Namespace Repositories
                 Return objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID) _
                                          And ((a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_RENUMBERED) _
                                         Or (a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_RECLASSIFIED_NEW)) _
-                                        And (a.ActionStatus = 0) And (a.IsParked = False) _
+                                        And (a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending) And (a.IsParked = False) _
                                         And (a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID))).Any()
             Catch ex As Exception
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Error, "Error receiving notification " & ex.Message)
@@ -1051,7 +1047,7 @@ Namespace Repositories
                 ' Only pending, non-parked actions for the entity and its children are copied,
                 ' once for each item, guidance and parent entity, so copies already made for other
                 ' parents add no further copies.
-                Dim lstValidateAction = objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID Or a.ParentEntityID = objEntityID) And a.ActionStatus = 0 And a.IsParked = False)).ToList() _
+                Dim lstValidateAction = objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID Or a.ParentEntityID = objEntityID) And a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False)).ToList() _
                                         .GroupBy(Function(a) New With {Key a.ItemID, Key a.ValidateGuidanceID, Key a.ParentEntityID}) _
                                         .Select(Function(g) g.First()).ToList()
                 ' All copies made in one call share the same creation and modification timestamp.
@@ -1107,16 +1103,16 @@ Namespace Repositories
         ''' The ValidateGuidance SourceItemID is the best indicator on the original source which triggered the validate action.
         ''' </summary>
         Public Shared Function GetSourceIDsInEntityWithOutstandingValidateActions(ByVal strConnectionUrl As String, ByVal objEntityID As Guid, ByRef bIsRenumber As Boolean, ByVal objCurrentIncompleteGUID As Guid) As List(Of Guid)
-            Dim lstSourceIDs As IQueryable(Of Nullable(Of Guid))
+            Dim qSourceIDs As IQueryable(Of Nullable(Of Guid))
 
             Try
                 Using objContext As emSpecification = ConnectionFactory.GetObjectContext(strConnectionUrl)
                     Dim lstSourceID As List(Of Guid) = New List(Of Guid)
                     ' Duplicates are removed in the database. A null SourceItemID is returned as
                     ' Guid.Empty.
-                    lstSourceIDs = objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID Or a.ParentEntityID = objEntityID) And a.ActionStatus = 0 And a.IsParked = False _
+                    qSourceIDs = objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID Or a.ParentEntityID = objEntityID) And a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending And a.IsParked = False _
                                             And a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID)).Select(Function(a) a.ValidateGuidance.SourceItemID).Distinct()
-                    For Each objSourceID As Nullable(Of Guid) In lstSourceIDs
+                    For Each objSourceID As Nullable(Of Guid) In qSourceIDs
                         lstSourceID.Add(objSourceID.GetValueOrDefault)
                     Next
                     ' Reuses the same context, so bIsRenumber is set before the context is
@@ -1148,7 +1144,7 @@ Namespace Repositories
                     Dim objValidateAction As ValidateAction = objContext.ValidateActions.Where(Function(a) ((a.ItemID = objEntityID) _
                                             And ((a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_RENUMBERED) _
                                             Or (a.ValidateGuidance.ValidateFlagType = ActionType.UPDATE_CLS_RECLASSIFIED_NEW)) _
-                                            And (a.ActionStatus = 0) And (a.IsParked = False) _
+                                            And (a.ActionStatus = DorvaBex.ValidateAction.ValidateActionStatus.Pending) And (a.IsParked = False) _
                                             And (a.ValidateGuidance.ValidatePollingID <> objCurrentIncompleteGUID))) _
                                             .OrderByDescending(Function(a) a.DateLastModified).FirstOrDefault()
                     strNotation = ""
