@@ -45,9 +45,7 @@ Public Class clsQUAVOVEXPerspectiveCommon
 
         Catch ex As Exception
 
-            If Not objException Is Nothing Then
-                objException = ex
-            End If
+            objException = ex
 
             If bShowErrorMessage Then
                 MessageBox.Show("Error launching application. Error message: " & ex.Message, _

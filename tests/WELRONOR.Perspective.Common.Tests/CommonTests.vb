@@ -9,7 +9,9 @@ Public Class CommonTests
     Public Sub LaunchExternalApp_StartsAProgramAndReportsAMissingOne()
         Assert.True(clsQUAVOVEXPerspectiveCommon.LaunchExternalApp("/bin/true", False))
         Dim missing As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".nothere")
-        Assert.False(clsQUAVOVEXPerspectiveCommon.LaunchExternalApp(missing, "", False))
+        Dim err As Exception = Nothing
+        Assert.False(clsQUAVOVEXPerspectiveCommon.LaunchExternalApp(missing, "", False, err))
+        Assert.NotNull(err)
     End Sub
 
     <Fact>
