@@ -177,7 +177,7 @@ Public Class clsPrelimDocument
 
         ' Versions compare as strings, not numbers: "10" sorts before "9". Only styles absent from
         ' the stored sheet are added, and they stay in memory until SavePrintSettingsToFile.
-        If strVersion = "" OrElse strVersion > xnCurPS.GetAttribute("version") Then
+        If strVersion = "" OrElse strVersion < xnCurPS.GetAttribute("version") Then
             For Each xe As XmlElement In xnCurPS.SelectNodes("//StyleSheet[@id='Prelims']/Styles/StyleElement")
                 If sheet.GetSelectedStyle(xe.GetAttribute("id")) Is Nothing Then
                     Dim PS As New clsPrintStyleElement(xe)

@@ -251,7 +251,7 @@ Public Class clsScheduleDocument
         xmlMasterOfWork = xmlMasterDoc.SelectSingleNode("//StyleSheet[@id='ScheduleOfWork']")
 
         ' Migration
-        If strVersion = "" OrElse strVersion > xmlMasterOfWork.GetAttribute("version") Then
+        If strVersion = "" OrElse strVersion < xmlMasterOfWork.GetAttribute("version") Then
             ' add any new styles
             For Each xmlMasterOfWorkLine In xmlMasterDoc.SelectNodes("//StyleSheet[@id='ScheduleOfWork']/Styles/StyleElement")
                 ' Styles already in the file are never overwritten. Only master ids the sheet
@@ -279,7 +279,7 @@ Public Class clsScheduleDocument
         xmlMasterRefSpec = xmlMasterDoc.SelectSingleNode("//StyleSheet[@id='RefSpec']")
 
         ' Migration
-        If strVersion = "" OrElse strVersion > xmlMasterRefSpec.GetAttribute("version") Then
+        If strVersion = "" OrElse strVersion < xmlMasterRefSpec.GetAttribute("version") Then
             ' add any new styles
             For Each xmlMasterRefSpecLine In xmlMasterRefSpec.SelectNodes("//StyleSheet[@id='RefSpec']/Styles/StyleElement")
                 If sRefSpecStyleSheet.GetSelectedStyle(xmlMasterRefSpecLine.GetAttribute("id")) Is Nothing Then

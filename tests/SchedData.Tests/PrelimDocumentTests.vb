@@ -68,4 +68,22 @@ Public Class PrelimDocumentTests
         File.Delete(strFile)
     End Sub
 
+    <Fact>
+    Public Sub PrintStyleSheet_AnOlderSheetGetsTheMasterStylesItLacks()
+        Dim strFile As String = MakePrelims(True)
+        Dim sheet As XmlElement
+        Using doc As New clsPrelimDocument(strFile)
+            sheet = DirectCast(doc.GetPrintStyleSheets().SelectSingleNode("//StyleSheet[@id='Prelims']"), XmlElement)
+        End Using
+        sheet.SetAttribute("version", "1.0.8")
+        sheet.SelectSingleNode("Styles").RemoveChild(sheet.SelectSingleNode("Styles/StyleElement[@id='Title']"))
+        Using fa As New clsFileAccessor(strFile)
+            fa.StreamSave("Prelims/PrintSettings", "Prelims", sheet.OuterXml)
+        End Using
+        Using doc As New clsPrelimDocument(strFile)
+            Assert.NotNull(doc.GetNamedPrintStyleSheet("Prelims").GetSelectedStyle("Title"))
+        End Using
+        File.Delete(strFile)
+    End Sub
+
 End Class

@@ -188,4 +188,27 @@ Public Class ScheduleDocumentTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub PrintStyleSheets_AnOlderSheetGetsTheMasterStylesItLacks()
+        Dim strFile As String = MakeSchedule(True)
+        Dim master As XmlDocument
+        Using doc As New clsScheduleDocument(strFile)
+            master = doc.GetPrintStyleSheets()
+        End Using
+        Using fa As New clsFileAccessor(strFile)
+            For Each strId As String In {"ScheduleOfWork", "RefSpec"}
+                Dim sheet As XmlElement = DirectCast(master.SelectSingleNode("//StyleSheet[@id='" & strId & "']"), XmlElement)
+                sheet.SetAttribute("version", "1.0.8")
+                sheet.SelectSingleNode("Styles").RemoveChild(sheet.SelectSingleNode("Styles/StyleElement[@id='Title']"))
+                fa.StreamSave("Schedules/default/PrintSettings", strId, sheet.OuterXml)
+                fa.CleanUp()
+            Next
+        End Using
+        Using doc As New clsScheduleDocument(strFile)
+            Assert.NotNull(doc.GetNamedPrintStyleSheet("ScheduleOfWork").GetSelectedStyle("Title"))
+            Assert.NotNull(doc.GetNamedPrintStyleSheet("RefSpec").GetSelectedStyle("Title"))
+        End Using
+        File.Delete(strFile)
+    End Sub
+
 End Class
