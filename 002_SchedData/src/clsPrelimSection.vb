@@ -84,7 +84,7 @@ Public Class clsPrelimSection
 
     ''' <summary>
     ''' A heading's id is included only if a later sibling before the next heading is checked with
-    ''' disabled exactly "0". Example: heading H then clause A (chk=1, disabled=0) gives H and A; if
+    ''' disabled other than "1". Example: heading H then clause A (chk=1, disabled=0) gives H and A; if
     ''' H is followed only by unchecked clauses, it gives neither.
     ''' </summary>
     Public ReadOnly Property ListOfClauseIDsToPrint() As List(Of String)
@@ -104,7 +104,7 @@ Public Class clsPrelimSection
                             Dim boolheading As Boolean = True
 
                             While eleChild IsNot Nothing
-                                If eleChild.GetAttribute("chk") = "1" AndAlso eleChild.GetAttribute("disabled") = "0" Then
+                                If eleChild.GetAttribute("chk") = "1" AndAlso eleChild.GetAttribute("disabled") <> "1" Then
                                     boolheading = False
                                     Exit While
                                 Else
@@ -150,19 +150,19 @@ Public Class clsPrelimSection
 
     ''' <summary>
     ''' Prefers a checked, enabled clause with this title, otherwise a heading with it. disabled
-    ''' must be exactly "0". If neither matches, OuterXml is read on Nothing and throws. The result
+    ''' must not be "1". If neither matches, OuterXml is read on Nothing and throws. The result
     ''' is &lt;Fragment&gt; holding the StyleSheet followed by the clause.
     ''' </summary>
     Public Function GetNamedClause(ByVal strClauseTitle As String) As XmlDocument
         Dim clauseXML As New XmlDocument
         Dim strStylesheet As String
-        Dim strClausePath As String = "//Clause[@title=%1][@chk='1'][@disabled='0']"
+        Dim strClausePath As String = "//Clause[@title=%1][@chk='1'][not(@disabled='1')]"
         strClausePath = strClausePath.Replace("%1", XPathLiteral(strClauseTitle))
         strStylesheet = m_xmlDoc.SelectSingleNode("//StyleSheet").OuterXml
 
         'if the Selection is 0 then check if the clause is a heading
         If m_xmlDoc.SelectSingleNode(strClausePath) Is Nothing Then
-            strClausePath = "//Clause[@title=%1][@heading='1'][@disabled='0']"
+            strClausePath = "//Clause[@title=%1][@heading='1'][not(@disabled='1')]"
             strClausePath = strClausePath.Replace("%1", XPathLiteral(strClauseTitle))
             strStylesheet = m_xmlDoc.SelectSingleNode("//StyleSheet").OuterXml
         End If
@@ -179,12 +179,12 @@ Public Class clsPrelimSection
     Public Function GetNamedClauseFromID(ByVal strClauseID As String) As XmlDocument
         Dim clauseXML As New XmlDocument
         Dim strStylesheet As String
-        Dim strClausePath As String = "//Clause[@id='%1'][@chk='1'][@disabled='0']"
+        Dim strClausePath As String = "//Clause[@id='%1'][@chk='1'][not(@disabled='1')]"
         strClausePath = strClausePath.Replace("%1", strClauseID)
         strStylesheet = m_xmlDoc.SelectSingleNode("//StyleSheet").OuterXml
 
         If m_xmlDoc.SelectSingleNode(strClausePath) Is Nothing Then
-            strClausePath = "//Clause[@id='%1'][@heading='1'][@disabled='0']"
+            strClausePath = "//Clause[@id='%1'][@heading='1'][not(@disabled='1')]"
             strClausePath = strClausePath.Replace("%1", strClauseID)
         End If
 

@@ -35,6 +35,21 @@ Public Class PrelimDocumentTests
     End Sub
 
     <Fact>
+    Public Sub PrelimSection_ClausesWithNoDisabledAttributeAreListedAndFetched()
+        Dim xml As New XmlDocument
+        xml.LoadXml("<SectionHeading key='A10' title='Project particulars' chk='1'>" &
+            "<Clause id='c1' title='Heading one' heading='1' chk='0'/><Clause id='c2' title='Site address' chk='1'/></SectionHeading>")
+        Dim sect As New clsPrelimSection(xml.DocumentElement)
+        Assert.Equal(New String() {"c1", "c2"}, sect.ListOfClauseIDsToPrint.ToArray())
+        For Each strId As String In sect.ListOfClauseIDsToPrint
+            Assert.Equal(strId, sect.GetNamedClauseFromID(strId).SelectSingleNode("/Fragment/Clause/@id").Value)
+        Next
+        For Each strTitle As String In sect.ListOfClauseTitlesToPrint
+            Assert.Equal(strTitle, sect.GetNamedClause(strTitle).SelectSingleNode("/Fragment/Clause/@title").Value)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub BuildFromXml_Reload_AndTextExportKeepsOnlyChosenClauses()
         Dim strFile As String = MakePrelims(False)
         Dim raw As New XmlDocument
