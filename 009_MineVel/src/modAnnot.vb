@@ -540,13 +540,11 @@ Module modAnnot
             'Check for Namespace using xml object
             Dim xmlNamespace As String = ""
 
-            ' Only the first node is read. If the file opens with an XML declaration or a comment,
-            ' that node has no Attributes and the namespace stays "". If the root has no xmlns
-            ' attribute, ItemOf returns Nothing, and the exception goes to the general Catch, whose
-            ' message is returned.
-            If (Not doc.FirstChild Is Nothing) Then
-                If (Not doc.FirstChild.Attributes Is Nothing) Then
-                    xmlNamespace = doc.FirstChild.Attributes.ItemOf(CONST_XMLNAMESPACE).InnerText
+            ' The root element's xmlns attribute is read, past any XML declaration or comment
+            ' before it. A root with no xmlns attribute gives "".
+            If (Not doc.DocumentElement Is Nothing) Then
+                If (Not doc.DocumentElement.Attributes Is Nothing) Then
+                    xmlNamespace = doc.DocumentElement.GetAttribute(CONST_XMLNAMESPACE)
                 End If
             End If
 

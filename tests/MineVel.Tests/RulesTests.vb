@@ -42,6 +42,13 @@ Public Class RulesTests
     End Sub
 
     <Fact>
+    Public Sub TheSchemaCheckReadsTheNamespaceOfTheRootElement()
+        Dim strSchema As String = "<xs:schema xmlns:xs='http://www.w3.org/2001/XMLSchema' targetNamespace='urn:cmd'><xs:element name='nbsCommand'/></xs:schema>"
+        Assert.Equal("", modAnnot.ValidateXML(ResourceFile("declared.xml", "<nbsCommand xmlns='urn:cmd'/>"), strSchema))
+        Assert.Equal("", modAnnot.ValidateXML(Write("plain.xml", "<nbsCommand><selectSpecification commandID='1'/></nbsCommand>"), AnnotationManager.XSD_NBSCommands()))
+    End Sub
+
+    <Fact>
     Public Sub ARecentFileMovesToTheTopWithoutRepeating()
         Dim strFolder As String = NewFolder()
         Dim lstFiles As List(Of String) = {"a", "b", "c", "d", "e"}.Select(Function(n) Path.Combine(strFolder, n & ".spec")).ToList()
