@@ -102,7 +102,7 @@ Public Class AnnotationManager
     ''' <returns>True or False depending on whether the function is successful.</returns>
     Public Function LaunchSpecification(ByVal filepath As String) As Boolean
         ' Empty group, section key and number are passed, so no clause is targeted.
-        modAnnot.LaunchSpecificationAtClause(filepath, "", "", "")
+        Return modAnnot.LaunchSpecificationAtClause(filepath, "", "", "")
     End Function
 
     ''' <summary>
@@ -114,9 +114,9 @@ Public Class AnnotationManager
         ' A Nothing annotation launches the document the same way as the overload with no
         ' clause.
         If Not objAnn Is Nothing Then
-            modAnnot.LaunchSpecificationAtClause(filepath, objAnn.Group, objAnn.SectionKey, objAnn.Number)
+            Return modAnnot.LaunchSpecificationAtClause(filepath, objAnn.Group, objAnn.SectionKey, objAnn.Number)
         Else
-            modAnnot.LaunchSpecificationAtClause(filepath, "", "", "")
+            Return modAnnot.LaunchSpecificationAtClause(filepath, "", "", "")
         End If
     End Function
 

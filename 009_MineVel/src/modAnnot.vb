@@ -331,7 +331,7 @@ Module modAnnot
 
 #Region "Process Commandline arguments"
 
-    Public Sub LaunchSpecificationAtClause(ByVal fileName As String, Optional ByVal groupKey As String = "", Optional ByVal sectionKey As String = "", Optional ByVal clauseKey As String = "")
+    Public Function LaunchSpecificationAtClause(ByVal fileName As String, Optional ByVal groupKey As String = "", Optional ByVal sectionKey As String = "", Optional ByVal clauseKey As String = "") As Boolean
 
         Dim appToUse As String = ""
         Dim fileType As FileTypes = GetDocType(fileName)
@@ -371,7 +371,7 @@ Module modAnnot
                     appToUse = ReturnViewerPath()
                     If Not File.Exists(appToUse) Then
                         MessageBox.Show("No suitable application was found to view the document in")
-                        Exit Sub
+                        Exit Function
                     End If
                 End If
 
@@ -392,6 +392,7 @@ Module modAnnot
                 proc.StartInfo.UseShellExecute = True
                 proc.StartInfo.CreateNoWindow = False
                 proc.Start()
+                Return True
 
             Case FileTypes.Scheduler
 
@@ -410,11 +411,11 @@ Module modAnnot
                             .StartInfo.CreateNoWindow = False
                             .Start()
                         End With
-                        Exit Sub
+                        Return True
                     End If
                 End If
                 'If gets here then Scheduler install not located
-                FallbackToViewer(fileName)
+                Return FallbackToViewer(fileName)
 
             Case FileTypes.QUAVOVEXCreate
 
@@ -450,20 +451,20 @@ Module modAnnot
                         myProcess.StartInfo.UseShellExecute = True
                         myProcess.StartInfo.CreateNoWindow = False
                         myProcess.Start()
-                        Exit Sub
+                        Return True
                     End If
                 End If
                 'If gets here then QUAVOVEX Create install not located
                 MessageBox.Show("No suitable application was found to view the document in")
 
             Case Else
-                FallbackToViewer(fileName)
+                Return FallbackToViewer(fileName)
 
         End Select
 
-    End Sub
+    End Function
 
-    Private Sub FallbackToViewer(ByVal strViewerArgs As String)
+    Private Function FallbackToViewer(ByVal strViewerArgs As String) As Boolean
         Dim appToUse As String = ReturnViewerPath()
         If Not File.Exists(appToUse) Then
             MessageBox.Show("No suitable application was found to view the document in")
@@ -478,8 +479,9 @@ Module modAnnot
                 .StartInfo.CreateNoWindow = False
                 .Start()
             End With
+            Return True
         End If
-    End Sub
+    End Function
 
     Private Function ReturnViewerPath() As String
         Try

@@ -407,6 +407,13 @@ Public Class AnnotationManagerTests
     End Sub
 
     <Fact>
+    Public Sub LaunchSpecificationSaysSoWhenTheViewerStarts()
+        Dim bLaunched As Boolean
+        ViewerArguments(Sub() bLaunched = New AnnotationManager().LaunchSpecification(Write("Office.spec", SPEC)))
+        Assert.True(bLaunched)
+    End Sub
+
+    <Fact>
     Public Sub UpdateAnnotationsRefreshesTitlesAndBlanksLostClauses()
         Dim objAnnotations As New Annotations
         objAnnotations.Add(New Annotation With {.HiddenNumber = "F_10_110", .NBSTitle = "old"})
