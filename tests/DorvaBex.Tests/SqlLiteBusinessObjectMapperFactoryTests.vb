@@ -14,4 +14,18 @@ Public Class SqlLiteBusinessObjectMapperFactoryTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ClassificationItem_LoadsItsOwnOfficeMasterValidatedDate()
+        Using job As New TestJob()
+            job.Scalar("UPDATE ClassificationItem SET LastQUAVOVEXValidatedDate = @q, LastOMValidatedDate = @om WHERE ClassificationItemID = @id",
+                       "@q", New Date(2021, 3, 1), "@om", New Date(2022, 6, 15), "@id", TestJob.WorkSectionID)
+            Dim spec As Specification = job.Open()
+
+            Dim workSection As ClassificationItem = spec.GetClassificationItemByID(TestJob.WorkSectionID)
+            Assert.Equal(New Date?(New Date(2021, 3, 1)), workSection.LastQUAVOVEXValidatedDate)
+            Assert.Equal(New Date?(New Date(2022, 6, 15)), workSection.LastOMValidatedDate)
+            spec.Close()
+        End Using
+    End Sub
+
 End Class

@@ -226,7 +226,7 @@ Public Class SqlLiteBusinessObjectMapperFactory
                                        objDALObject.Item("SourceClassificationItemID"))
                 .CreatedDate = If(IsDBNull(objDALObject.Item("CreatedDate")), Nothing, objDALObject.Item("CreatedDate"))
                 .LastQUAVOVEXValidatedDate = If(IsDBNull(objDALObject.Item("LastQUAVOVEXValidatedDate")), Nothing, objDALObject.Item("LastQUAVOVEXValidatedDate"))
-                .LastOMValidatedDate = If(IsDBNull(objDALObject.Item("LastQUAVOVEXValidatedDate")), Nothing, objDALObject.Item("LastQUAVOVEXValidatedDate"))
+                .LastOMValidatedDate = If(IsDBNull(objDALObject.Item("LastOMValidatedDate")), Nothing, objDALObject.Item("LastOMValidatedDate"))
 
                 .ClassificationID = If(IsDBNull(objDALObject.Item("ClassificationID")), Nothing,
                                        objDALObject.Item("ClassificationID"))
