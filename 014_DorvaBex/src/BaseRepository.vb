@@ -231,6 +231,8 @@ Public Class BaseRepository(Of T As Class)
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Warning, String.Format("BaseRepository.Delete() - Database is locked{0}{1}", Environment.NewLine, ex.StackTrace))
             ElseIf ex.ResultCode = SQLiteErrorCode.Busy Then
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Warning, String.Format("BaseRepository.Delete() - Database is busy{0}{1}", Environment.NewLine, ex.StackTrace))
+            Else
+                QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Warning, String.Format("BaseRepository.ExecuteWithExistingCmd() - {0}{1}{2}", ex.Message, Environment.NewLine, ex.StackTrace))
             End If
         End Try
     End Sub
@@ -249,6 +251,8 @@ Public Class BaseRepository(Of T As Class)
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Warning, String.Format("BaseRepository.Delete() - Database is locked{0}{1}", Environment.NewLine, ex.StackTrace))
             ElseIf ex.ResultCode = SQLiteErrorCode.Busy Then
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Warning, String.Format("BaseRepository.Delete() - Database is busy{0}{1}", Environment.NewLine, ex.StackTrace))
+            Else
+                QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Warning, String.Format("BaseRepository.ExecuteWithNewCmd() - {0}{1}{2}", ex.Message, Environment.NewLine, ex.StackTrace))
             End If
         End Try
     End Sub

@@ -22,6 +22,23 @@ Public Class EditAndSaveTests
     End Sub
 
     <Fact>
+    Public Sub EditRefusedByTheJobFile_SaveAll_LogsTheFailure()
+        Using job As New TestJob()
+            job.Scalar("CREATE UNIQUE INDEX EntityTitle ON Entity (Title)")
+            Dim spec As Specification = job.Open()
+            Dim clause As Entity = spec.GetEntityByID(TestJob.ClauseID)
+            clause.Title = "Masonry wall system"
+            clause.Update()
+
+            spec.SaveListManager.SaveAll(New CacheListener())
+
+            Assert.Equal("Facing brickwork", job.Scalar("SELECT Title FROM Entity WHERE EntityID = @id", "@id", TestJob.ClauseID))
+            Assert.Contains(job.LoggedProblems, Function(p) p.Contains("UNIQUE constraint failed"))
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CreateEntityAndKeyword_SaveAll_InsertsRows()
         Using job As New TestJob()
             Dim spec As Specification = job.Open()
