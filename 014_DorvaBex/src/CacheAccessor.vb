@@ -40,7 +40,9 @@ Partial Public Class CacheAccessor
     ''' <summary>
     ''' Indicates if the message was cancelled
     ''' </summary>
-    ''' <remarks></remarks>
+    ''' <remarks>A cancelled load leaves this set, and its listener with it. The loads that run
+    ''' outside a worker and can follow one reset both first, so that they read the store in
+    ''' full.</remarks>
     Dim _hasCancelled As Boolean
 
 #Region " Constructors "
@@ -400,6 +402,8 @@ Partial Public Class CacheAccessor
     ''' kept and only missing keys are added.
     ''' </summary>
     Public Sub PrimeCacheForMilestones()
+        _hasCancelled = False
+        _objListener = Nothing
         Try
             Using conn As IDbConnection = ConnectionFactory.GetIDBConnection(_objSpec.URL)
 
@@ -440,6 +444,7 @@ Partial Public Class CacheAccessor
                 conn.Open()
 
                 _objListener = Nothing
+                _hasCancelled = False
                 LoadWorkSectionIntoCache(conn, prelim, False)
 
                 conn.Close()
@@ -661,6 +666,8 @@ Partial Public Class CacheAccessor
     Public Sub PrimeCacheForLabels()
         ' Labels are cleared first so ones removed from the store drop out. When the save list
         ' holds labels, cached labels still in the save queue stay.
+        _hasCancelled = False
+        _objListener = Nothing
         Me.ClearCache(Of Label)()
         Using conn As IDbConnection = ConnectionFactory.GetIDBConnection(_objSpec.URL)
             conn.Open()
@@ -1137,6 +1144,8 @@ Partial Public Class CacheAccessor
     End Sub
 
     Public Sub PrimeSpaceLinks()
+        _hasCancelled = False
+        _objListener = Nothing
         Me.ClearCache(Of SpaceEntityLinkInfo)()
         Using conn As IDbConnection = ConnectionFactory.GetIDBConnection(_objSpec.URL)
             conn.Open()
@@ -1145,6 +1154,8 @@ Partial Public Class CacheAccessor
         End Using
     End Sub
     Public Sub PrimeSpaces()
+        _hasCancelled = False
+        _objListener = Nothing
         Me.ClearCache(Of Space)()
 
         Using conn As IDbConnection = ConnectionFactory.GetIDBConnection(_objSpec.URL)
@@ -1155,6 +1166,8 @@ Partial Public Class CacheAccessor
     End Sub
 
     Public Sub PrimeDrawingAndDocumentLinks()
+        _hasCancelled = False
+        _objListener = Nothing
         Me.ClearCache(Of DrawingAndDocumentLinkInfo)()
 
         Using conn As IDbConnection = ConnectionFactory.GetIDBConnection(_objSpec.URL)
@@ -1165,6 +1178,8 @@ Partial Public Class CacheAccessor
     End Sub
 
     Public Sub PrimeDrawingAndDocumentLinks(ByVal docID As Guid)
+        _hasCancelled = False
+        _objListener = Nothing
         Me.ClearCache(Of DrawingAndDocumentLinkInfo)(Function(docLinks) docLinks.DocumentID = docID)
 
         Using conn As IDbConnection = ConnectionFactory.GetIDBConnection(_objSpec.URL)
@@ -1216,6 +1231,8 @@ Partial Public Class CacheAccessor
     Public Sub PrimeCacheForMissingLinks()
 
         Dim linkedKeywords As New List(Of Keyword)
+        _hasCancelled = False
+        _objListener = Nothing
 
         Try
             Using conn As IDbConnection = ConnectionFactory.GetIDBConnection(_objSpec.URL)
@@ -1269,8 +1286,8 @@ Partial Public Class CacheAccessor
                                                           Optional ByVal replaceExistingObject As Boolean = False,
                                                           Optional ByVal predicate As Func(Of T, Boolean) = Nothing)
 
-        ' Once a cancellation has been recorded, every later call loads nothing. That is why
-        ' the long runs of calls in the priming methods need no check between them.
+        ' Once a cancellation has been recorded, every later call of that load loads nothing. That
+        ' is why the long runs of calls in the priming methods need no check between them.
         If _hasCancelled Then
 
             ''  If we know the parent thread is stopped don't keep running the process
@@ -1749,6 +1766,11 @@ Partial Public Class CacheAccessor
     End Sub
 
     Private Sub LoadEntityIntoCache(ByRef objEntity As Entity, ByVal makeProvisional As Boolean, ByVal doCheckout As Boolean, ByVal forceRefresh As Boolean, ByVal showProgress As Boolean)
+        ' Only the deletion worker asks for progress; every other caller loads outside a worker.
+        If Not showProgress Then
+            _hasCancelled = False
+            _objListener = Nothing
+        End If
         Try
             Dim lstEntities As New List(Of Entity)
             Using conn As IDbConnection = ConnectionFactory.GetIDBConnection(_objSpec.URL)
@@ -1869,6 +1891,8 @@ Partial Public Class CacheAccessor
 
     Public Sub ReloadValidateActionsForSystemPrelim(ByVal parentSystemPrelimID As Guid)
         Logging.WriteLogEntry(Logging.enumItemSeverity.Information, "Reloading validate actions for entity " & parentSystemPrelimID.ToString & " from " & _objSpec.URL)
+        _hasCancelled = False
+        _objListener = Nothing
 
         Try
 

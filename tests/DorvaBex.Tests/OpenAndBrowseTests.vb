@@ -36,4 +36,25 @@ Public Class OpenAndBrowseTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub CancelledOpenOfAClause_LeavesLaterReloadsReadingTheJob()
+        Using job As New TestJob()
+            For Each reason As String In {"Tender issue", "Construction issue"}
+                job.Scalar("INSERT INTO Label (LabelID, Reason) VALUES (@id, @r)", "@id", Guid.NewGuid(), "@r", reason)
+            Next
+            Dim spec As Specification = job.Open()
+            Dim clause As Entity = spec.GetEntityByID(TestJob.ClauseID)
+            Dim listener As New CacheListener()
+            listener.Worker.CancelAsync()
+            Dim args As New ComponentModel.DoWorkEventArgs(New Object() {listener, clause})
+            spec.CacheAccessor.LoadEntityIntoCache(Me, args)
+            Assert.True(args.Cancel)
+
+            Assert.Equal(2, spec.GetAllRevisionLabels().Length)
+            spec.CacheAccessor.LoadEntityIntoCache(clause)
+            Assert.Contains(spec.CacheAccessor.Read(Of EntityParentSystemLinkInfo)(), Function(l) l.EntityID = TestJob.ClauseID)
+            spec.Close()
+        End Using
+    End Sub
+
 End Class
