@@ -58,6 +58,27 @@ Public Class ConnectionTests
     End Sub
 
     <Fact>
+    Public Sub SecondThreadsSaveWaitsForTheFirstThreadsWriteLock()
+        Using job As New JobFile
+            Dim strNetworkUrl As String = "/" & job.Url
+            Dim strLock As String = Path.ChangeExtension(job.Url, ".lock")
+            ConnectionFactory.GetWriteLock(strNetworkUrl)
+            Dim otherSave As Task
+            Try
+                otherSave = Task.Run(Sub()
+                                         ConnectionFactory.GetWriteLock(strNetworkUrl)
+                                         ConnectionFactory.CloseLockFile()
+                                     End Sub)
+                otherSave.Wait(500)
+                Assert.Throws(Of IOException)(Sub() File.Open(strLock, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Dispose())
+            Finally
+                ConnectionFactory.CloseLockFile()
+            End Try
+            Assert.True(otherSave.Wait(10000))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub NetworkWriteLockSitsBesideTheJobFileAndIsFreedWhenASaveFails()
         Using job As New JobFile(Path.Combine(Path.GetTempPath(), "LorviVanTests", "Site's job " & Guid.NewGuid().ToString("N")))
             Dim strJob As String = Path.Combine(job.Folder, "JOB.SPEX")

@@ -8,13 +8,13 @@ Namespace Repositories
 
 	''' <summary>
 	''' Shared caches keyed by the lower-cased, quote-escaped URL: one for connection strings and
-	''' two for open connections. Only one lock file is held at a time across all databases.
+	''' two for open connections. Each thread holds at most one lock file at a time, for any database.
 	''' </summary>
 	Public MustInherit Class ConnectionFactory
 		Private Shared m_objConnectionStrings As Dictionary(Of String, String)
 		Private Shared m_objConnections As Dictionary(Of String, EntityConnection)
 		Private Shared m_objConnectionsBackgroundValidate As Dictionary(Of String, EntityConnection) 'Special Connections for Background Validation imports
-		Private Shared m_objLockFile As FileStream
+		<ThreadStatic> Private Shared m_objLockFile As FileStream
 
 		Public Shared Function GetObjectContext(ByVal strUrl As String) As emSpecification
 			If String.IsNullOrEmpty(strUrl) Then Throw New ArgumentException("Connection string cannot be blank")
@@ -141,29 +141,28 @@ Namespace Repositories
 			If Not strUrl.Contains("|") Then
 				'Only need write locks for SQLite databases on a shared file system
 				If WinAPI.PathIsNetworkPath(strUrl) = True Then
-					SyncLock (GetType(ConnectionFactory))
-						' A lock left by an earlier write is released first.
-						If (m_objLockFile IsNot Nothing) Then
-							m_objLockFile.Close()
-							m_objLockFile.Dispose()
-							m_objLockFile = Nothing
-						End If
+					' A lock left by an earlier write on this thread is released first.
+					If (m_objLockFile IsNot Nothing) Then
+						m_objLockFile.Close()
+						m_objLockFile.Dispose()
+						m_objLockFile = Nothing
+					End If
 
-						' e.g. Job.spex gives Job.lock beside it. Replace is case-sensitive and
-						' changes every ".spex" in the path.
-						Dim strLockFile As String = strUrl.Replace(".spex", ".lock")
-						If String.Equals(Path.GetExtension(strLockFile), ".spex", StringComparison.OrdinalIgnoreCase) Then strLockFile = Path.ChangeExtension(strLockFile, ".lock")
+					' e.g. Job.spex gives Job.lock beside it. Replace is case-sensitive and
+					' changes every ".spex" in the path.
+					Dim strLockFile As String = strUrl.Replace(".spex", ".lock")
+					If String.Equals(Path.GetExtension(strLockFile), ".spex", StringComparison.OrdinalIgnoreCase) Then strLockFile = Path.ChangeExtension(strLockFile, ".lock")
 
-						' Waits up to one minute; Nothing means the lock file could not be opened.
-						m_objLockFile = TryOpenFile.WaitAndOpenFileForWriting(strLockFile, TimeSpan.FromMinutes(1))
-						If (m_objLockFile Is Nothing) Then Throw New LorviVanException("Could not obtain lock on database")
-					End SyncLock
+					' Waits up to one minute, also while another thread saves; Nothing means the lock
+					' file could not be opened.
+					m_objLockFile = TryOpenFile.WaitAndOpenFileForWriting(strLockFile, TimeSpan.FromMinutes(1))
+					If (m_objLockFile Is Nothing) Then Throw New LorviVanException("Could not obtain lock on database")
 				End If
 			End If
 		End Sub
 
 		''' <summary>
-		''' Releases whichever lock is held, for any database; does nothing when none is held and
+		''' Releases the lock this thread holds, for any database; does nothing when none is held and
 		''' ignores close errors.
 		''' </summary>
 		Public Shared Sub CloseLockFile()
