@@ -34,6 +34,9 @@ Public Class ProjectInfoTests
 
             Assert.Equal("A-101", job.Scalar("SELECT Reference FROM DrawingAndDocument WHERE DocumentID = @id", "@id", drawing.DocumentID))
             Assert.Equal("Tender issue", job.Scalar("SELECT Reason FROM Label WHERE LabelID = @id", "@id", label.LabelID))
+            job.Scalar("INSERT INTO LinkKeywordToDrawingAndDocument (KeywordID, DocumentID) VALUES (@k, @d)", "@k", TestJob.ClauseKeywordID, "@d", drawing.DocumentID)
+            spec.CacheAccessor.PrimeDrawingAndDocumentLinks()
+            Assert.Single(spec.CacheAccessor.Read(Of DrawingAndDocumentLinkInfo)())
             job.AssertNoProblems()
             spec.Close()
         End Using

@@ -79,6 +79,11 @@ CREATE TABLE "DrawingAndDocument" (
     "Purpose" INT
 );
 
+CREATE TABLE "LinkKeywordToDrawingAndDocument" (
+    "KeywordID" GUID,
+    "DocumentID" GUID
+);
+
 CREATE TABLE "Entity" (
     "EntityID" GUID,
     "PrimaryClassificationItemID" GUID,

@@ -1,6 +1,6 @@
 -- The tables of a job file that only this data layer uses, run after the job-file schema that
 -- 014_DorvaBex ships (014_DorvaBex/src/Schema/Specification.sql). Their columns are the ones the
--- repositories query; the two join tables hold the keyword links to documents and provisional sums.
+-- repositories query; the join table holds the keyword links to provisional sums.
 -- Schedules are checked out like classification items, in three more columns.
 
 ALTER TABLE "Schedule" ADD COLUMN "CheckedOutDate" DATETIME;
@@ -27,11 +27,6 @@ CREATE TABLE IF NOT EXISTS "ProvisionalSum" (
 CREATE TABLE IF NOT EXISTS "LinkKeywordToProvisionalSum" (
     "KeywordID" GUID,
     "ProvisionalSumID" GUID
-);
-
-CREATE TABLE IF NOT EXISTS "LinkKeywordToDrawingAndDocument" (
-    "KeywordID" GUID,
-    "DocumentID" GUID
 );
 
 CREATE TABLE IF NOT EXISTS "User" (
