@@ -21,8 +21,8 @@ Public Class frmExportOptions
     End Enum
 
     ''' <summary>
-    ''' Set only by the radio buttons' Click handlers. It stays ExportUndefined until one is
-    ''' clicked, and btnOK_Click checks for that.
+    ''' Set by the radio buttons' Click handlers, and to the spec option that New preselects
+    ''' where it is shown. It stays ExportUndefined until then, and btnOK_Click checks for that.
     ''' </summary>
     Private m_enExportType As ExportType
     Private m_boolPDFNotPossible As Boolean = False
@@ -55,6 +55,7 @@ Public Class frmExportOptions
         End If
         radSpec.Text = String.Format(CStr(radSpec.Tag), GetProductName, GetFileExtSpec(ApplicationType).ToUpper.Replace(".", ""))
         Me.radSpec.Checked = True
+        If ApplicationType <> 6 Then m_enExportType = ExportType.ExportSpec
     End Sub
 
     Friend ReadOnly Property ExportChosenType() As  _

@@ -12,13 +12,14 @@ Public Class ExportTests
             objModal.Run(Sub() objPublisher.Export(New SpecData2.Workspace(), Options.Defaults(), Nothing),
                 Sub(f As Form)
                     If TypeOf f Is frmExportOptions Then
-                        Modal.Find(Of RadioButton)(f, strOption).PerformClick()
+                        If strOption <> "" Then Modal.Find(Of RadioButton)(f, strOption).PerformClick()
                         If strPassword <> "" Then
                             Modal.Find(Of CheckBox)(f, "chkPdfPasswordProtect").Checked = True
                             Modal.Find(Of TextBox)(f, "txtPdfPassword").Text = strPassword
                             Modal.Find(Of TextBox)(f, "txtPdfPassword2").Text = strPassword
                         End If
-                        Modal.Find(Of Button)(f, "btnOK").PerformClick()
+                        ' Pressed once the tick is over, so that a message box it opens is answered too.
+                        f.BeginInvoke(New MethodInvoker(AddressOf Modal.Find(Of Button)(f, "btnOK").PerformClick))
                     ElseIf f.GetType().Name = "DialogForm" Then
                         Modal.ChooseFile(f, strTarget)
                     ElseIf f.GetType().Name = "MessageBoxForm" Then
@@ -63,6 +64,14 @@ Public Class ExportTests
         Assert.Contains("PROJECT PARTICULARS", strText)
         Assert.Contains("A10/110", strText)
         Assert.Contains("THE PROJECT", strText)
+    End Sub
+
+    ' The specification copy is the option selected when the dialog opens: OK takes it as it is.
+    <Fact>
+    Public Sub SpecificationCopy_AsPreselected_IsWrittenOnOK()
+        Dim strFile As String = Target(".spec")
+        RunExport("", strFile)
+        Assert.True(File.Exists(strFile))
     End Sub
 
     <Fact>
