@@ -216,7 +216,7 @@ Public Class frmCreateNewSpreadsheet
                 Exit Sub
             End If
         Else
-            Dim lFile As New IO.FileInfo(txtBrowseSched.Text)
+            Dim lFile As IO.FileInfo = If(IO.File.Exists(txtBrowseSched.Text), New IO.FileInfo(txtBrowseSched.Text), Nothing)
             Dim lDirectory As New IO.DirectoryInfo(lblSaveLocation2.Text)
 
             ' An empty file name still gives a non-empty name here, because the extension is
@@ -234,7 +234,7 @@ Public Class frmCreateNewSpreadsheet
                 End If
             End If
             'File does not exists
-            If Not lFile.Exists OrElse Not lDirectory.Exists Then
+            If lFile Is Nothing OrElse Not lDirectory.Exists Then
                 MessageBox.Show("Please select a valid Schedule file and save location.", My.Settings.NBSCT_APPLICATION_TITLE, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 txtFileName.SelectAll()
                 txtFileName.Focus()

@@ -103,6 +103,21 @@ Public Class NewSpreadsheetTests
         End Using
     End Sub
 
+    ' From a file, with the path box cleared after Create was enabled: Create asks for a valid file.
+    <Fact>
+    Public Sub FromAFile_WithThePathCleared_AsksForAValidFile()
+        Using d As New Dialogs, frm As New frmCreateNewSpreadsheet
+            frm.Show()
+            frm.rbBrowse.Checked = True
+            frm.txtFileName.Text = "Job.sdlx"
+            frm.txtBrowseSched.Text = "job.sdl"
+            frm.txtBrowseSched.Text = ""
+            frm.btnCreate.PerformClick()
+            Assert.Contains(d.Shown, Function(s) s.Contains("Please select a valid Schedule file"))
+            Assert.True(frm.Visible)
+        End Using
+    End Sub
+
     Private Shared Function MakeSchedule(ByVal strFolder As String) As String
         Dim strFile As String = Path.Combine(strFolder, "job.sdl")
         OpenMcdf.RootStorage.Create(strFile, OpenMcdf.Version.V3, OpenMcdf.StorageModeFlags.None).Dispose()
