@@ -214,6 +214,7 @@ Public Class ucMain
         If boolClose = True Then
             RaiseEvent CloseApplication()
         End If
+        m_boolExiting = False
         My.Settings.Save()
     End Sub
 

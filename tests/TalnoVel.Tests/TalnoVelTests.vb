@@ -167,6 +167,20 @@ Public Class FileTests
         End Using
     End Sub
 
+    ' Exit, then Cancel at the save prompt: the sheet stays open, and a later Close returns to the start page.
+    <Fact>
+    Public Sub Exit_CancelledAtTheSavePrompt_ThenCloseReturnsToTheStartPage()
+        Using p As New Program, d As New Dialogs
+            p.Open(SampleSheet())
+            SetMember(p.Manager, "m_boolIsDirty", True)
+            d.MessageAnswer = DialogResult.Cancel
+            Run(p.Main, "tsm_File_Exit_Click", Nothing, EventArgs.Empty)
+            d.MessageAnswer = DialogResult.No
+            Assert.True(p.Main.CloseSpreadSheet())
+            Assert.Equal(TalnoVel.My.MySettings.Default.NBSCT_APPLICATION_TITLE, p.Titles.Last())
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ExportToCsv_WritesTheItemsThatANewSheetCanBeMadeFrom()
         Using p As New Program
