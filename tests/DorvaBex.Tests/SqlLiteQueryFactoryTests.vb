@@ -27,4 +27,23 @@ Public Class SqlLiteQueryFactoryTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Options_GetFromJobFileWithoutOptionsTable_LogsTheFailedRead()
+        Using job As New TestJob()
+            job.Scalar("DROP TABLE Options")
+            Dim spec As Specification = job.Open(prime:=False)
+
+            Using conn As IDbConnection = ConnectionFactory.GetIDBConnection(spec.URL)
+                conn.Open()
+                Using repo As New OptionsRepository(spec, conn)
+                    Assert.Null(repo.Get(New Options With {.OptionKey = "Numbering"}))
+                End Using
+                conn.Close()
+            End Using
+
+            Assert.Contains(job.LoggedProblems, Function(p) p.Contains("no such table: Options"))
+            spec.Close()
+        End Using
+    End Sub
+
 End Class
