@@ -109,6 +109,8 @@ Public Class BaseRepository(Of T As Class)
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Warning, String.Format("BaseRepository.GetAll() - Database is locked{0}{1}", Environment.NewLine, ex.StackTrace))
             ElseIf ex.ResultCode = SQLiteErrorCode.Busy Then
                 QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Warning, String.Format("BaseRepository.GetAll() - Database is busy{0}{1}", Environment.NewLine, ex.StackTrace))
+            Else
+                QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Warning, String.Format("BaseRepository.GetAll() - {0}{1}{2}", ex.Message, Environment.NewLine, ex.StackTrace))
             End If
         Catch ex As Exception
             QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Warning, String.Format("BaseRepository.GetAll() - Exception thrown{0}{1}", Environment.NewLine, ex.StackTrace))

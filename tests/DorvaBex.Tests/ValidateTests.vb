@@ -109,4 +109,16 @@ Public Class ValidateTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ValidateOptions_JobFileWithoutOptionsTable_LogsTheFailedRead()
+        Using job As New TestJob()
+            job.Scalar("DROP TABLE Options")
+            Dim spec As Specification = job.Open(prime:=False)
+
+            Assert.Equal("", spec.GetValidateOptionsFromDb())
+            Assert.Contains(job.LoggedProblems, Function(p) p.Contains("no such table: Options"))
+            spec.Close()
+        End Using
+    End Sub
+
 End Class
