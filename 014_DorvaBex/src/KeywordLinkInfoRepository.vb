@@ -52,6 +52,8 @@ Public Class KeywordLinkInfoRepository
         QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("KeywordLinkInfoRepository.GetByParentKeywordID() - Database is locked" + Environment.NewLine + "{0}", objException.StackTrace))
       ElseIf objException.ResultCode = SQLiteErrorCode.Busy Then
         QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("KeywordLinkInfoRepository.GetByParentKeywordID() - Database is busy" + Environment.NewLine + "{0}", objException.StackTrace))
+      Else
+        QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("KeywordLinkInfoRepository.GetByParentKeywordID() - {0}" + Environment.NewLine + "{1}", objException.Message, objException.StackTrace))
       End If
 
     Catch objException As Exception
@@ -100,6 +102,8 @@ Public Class KeywordLinkInfoRepository
         QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("KeywordLinkInfoRepository.GetByParentsKeywordIDs() - Database is locked" + Environment.NewLine + "{0}", objException.StackTrace))
       ElseIf objException.ResultCode = SQLiteErrorCode.Busy Then
         QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("KeywordLinkInfoRepository.GetByParentsKeywordIDs() - Database is busy" + Environment.NewLine + "{0}", objException.StackTrace))
+      Else
+        QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("KeywordLinkInfoRepository.GetByParentsKeywordIDs() - {0}" + Environment.NewLine + "{1}", objException.Message, objException.StackTrace))
       End If
 
     Catch objException As Exception
@@ -136,6 +140,8 @@ Public Class KeywordLinkInfoRepository
         QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("KeywordLinkInfoRepository.GetByChildEntityID() - Database is locked" + Environment.NewLine + "{0}", objException.StackTrace))
       ElseIf objException.ResultCode = SQLiteErrorCode.Busy Then
         QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("KeywordLinkInfoRepository.GetByChildEntityID() - Database is busy" + Environment.NewLine + "{0}", objException.StackTrace))
+      Else
+        QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("KeywordLinkInfoRepository.GetByChildEntityID() - {0}" + Environment.NewLine + "{1}", objException.Message, objException.StackTrace))
       End If
 
     Catch objException As Exception
@@ -182,6 +188,8 @@ Public Class KeywordLinkInfoRepository
         QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("KeywordLinkInfoRepository.GetByEntityIds() - Database is locked" + Environment.NewLine + "{0}", objException.StackTrace))
       ElseIf objException.ResultCode = SQLiteErrorCode.Busy Then
         QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("KeywordLinkInfoRepository.GetByEntityIds() - Database is busy" + Environment.NewLine + "{0}", objException.StackTrace))
+      Else
+        QUAVOVEXLogging.Logging.WriteLogEntry(QUAVOVEXLogging.Logging.enumItemSeverity.Error, String.Format("KeywordLinkInfoRepository.GetByEntityIds() - {0}" + Environment.NewLine + "{1}", objException.Message, objException.StackTrace))
       End If
 
     Catch objException As Exception

@@ -57,4 +57,19 @@ Public Class OpenAndBrowseTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ClauseAndSystemOpenedFromJobFileWithoutKeywordLinksTable_LogTheFailedReads()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            job.Scalar("DROP TABLE LinkKeywordToEntity")
+            spec.CacheAccessor.LoadEntityIntoCache(spec.GetEntityByID(TestJob.ClauseID))
+            spec.CacheAccessor.PrimeSystemAndKeywordLinksForEditor(TestJob.SystemID)
+
+            For Each lookup As String In {"GetByChildEntityID", "GetByParentsKeywordIDs", "GetByEntityIds"}
+                Assert.Contains(job.LoggedProblems, Function(p) p.Contains(lookup & "() - ") AndAlso p.Contains("no such table: LinkKeywordToEntity"))
+            Next
+            spec.Close()
+        End Using
+    End Sub
+
 End Class
