@@ -41,6 +41,8 @@ Public Class DrawingAndDocumentRepository
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Warning, String.Format("DrawingAndDocumentRepository.GetAll() - Database is locked{0}{1}", Environment.NewLine, oEx.StackTrace))
             ElseIf oEx.ResultCode = SQLite.SQLiteErrorCode.Busy Then
                 Logging.WriteLogEntry(Logging.enumItemSeverity.Warning, String.Format("DrawingAndDocumentRepository.GetAll() - Database is busy{0}{1}", Environment.NewLine, oEx.StackTrace))
+            Else
+                Logging.WriteLogEntry(Logging.enumItemSeverity.Warning, String.Format("DrawingAndDocumentRepository.GetAll() - {0}{1}{2}", oEx.Message, Environment.NewLine, oEx.StackTrace))
             End If
         Catch ex As Exception
             Logging.WriteLogEntry(Logging.enumItemSeverity.Warning, String.Format("DrawingAndDocumentRepository.GetAll() - Exception thrown{0}{1}", Environment.NewLine, ex.StackTrace))

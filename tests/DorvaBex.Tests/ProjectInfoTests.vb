@@ -43,6 +43,20 @@ Public Class ProjectInfoTests
     End Sub
 
     <Fact>
+    Public Sub DocumentsReport_FromJobFileWithoutDrawingTables_LogsTheFailedReads()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            job.Scalar("DROP TABLE LinkKeywordToDrawingAndDocument")
+            job.Scalar("DROP TABLE DrawingAndDocument")
+            spec.CacheAccessor.PrimeCacheForDocumentsReport()
+
+            Assert.Contains(job.LoggedProblems, Function(p) p.Contains("DrawingAndDocumentRepository.GetAll() - ") AndAlso p.Contains("no such table: DrawingAndDocument"))
+            Assert.Contains(job.LoggedProblems, Function(p) p.Contains("DrawingAndDocumentLinkInfoRepository.GetAll() - ") AndAlso p.Contains("no such table: LinkKeywordToDrawingAndDocument"))
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Schedule_LinkClause_SaveAll_WritesLinkAndBuildsScheduleXml()
         Using job As New TestJob()
             Dim spec As Specification = job.Open()
