@@ -90,9 +90,10 @@ Partial Public Class CacheAccessor
                 conn.Close()
             End Using
         Catch ex As Exception
-            ' Failures are only logged. The worker sees a normal completion, and the cache
-            ' keeps whatever had loaded.
+            ' Failures are logged and passed on to the worker's caller; the cache keeps
+            ' whatever had loaded.
             Logging.WriteLogEntry(Logging.enumItemSeverity.Error, String.Format("PrimeCache | {0}", ex.Message))
+            Throw ex
         End Try
     End Sub
     ''' <summary>

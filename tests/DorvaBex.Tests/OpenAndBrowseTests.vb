@@ -72,4 +72,18 @@ Public Class OpenAndBrowseTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub JobFolderGoneAfterOpening_LoadsPassTheErrorToTheWorker()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open(prime:=False)
+            IO.Directory.Move(job.Folder, job.Folder & "-gone")
+            Try
+                Assert.Throws(Of CannotAccessSpecLocationException)(Sub() spec.CacheAccessor.PrimeCache(Me, New ComponentModel.DoWorkEventArgs(New CacheListener())))
+            Finally
+                IO.Directory.Move(job.Folder & "-gone", job.Folder)
+            End Try
+            spec.Close()
+        End Using
+    End Sub
+
 End Class
