@@ -2490,6 +2490,7 @@ Partial Public Class CacheAccessor
 
         Catch ex As Exception
             Logging.WriteLogEntry(Logging.enumItemSeverity.Error, String.Format("LoadOutlineInToCache | {0}", ex.Message))
+            Throw ex
         End Try
     End Sub
 

@@ -79,6 +79,7 @@ Public Class OpenAndBrowseTests
             IO.Directory.Move(job.Folder, job.Folder & "-gone")
             Try
                 Assert.Throws(Of CannotAccessSpecLocationException)(Sub() spec.CacheAccessor.PrimeCache(Me, New ComponentModel.DoWorkEventArgs(New CacheListener())))
+                Assert.Throws(Of CannotAccessSpecLocationException)(Sub() spec.CacheAccessor.LoadOutlineSpecIntoCache(Me, New ComponentModel.DoWorkEventArgs(New CacheListener())))
             Finally
                 IO.Directory.Move(job.Folder & "-gone", job.Folder)
             End Try
