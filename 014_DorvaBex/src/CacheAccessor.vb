@@ -1369,6 +1369,8 @@ Partial Public Class CacheAccessor
                 conn.Close()
             End Using
         Catch ex As Exception
+            Logging.WriteLogEntry(Logging.enumItemSeverity.Error, String.Format("PrimeCacheForPublishing | {0}", ex.Message))
+            Throw ex
         End Try
     End Sub
 

@@ -80,6 +80,7 @@ Public Class OpenAndBrowseTests
             Try
                 Assert.Throws(Of CannotAccessSpecLocationException)(Sub() spec.CacheAccessor.PrimeCache(Me, New ComponentModel.DoWorkEventArgs(New CacheListener())))
                 Assert.Throws(Of CannotAccessSpecLocationException)(Sub() spec.CacheAccessor.LoadOutlineSpecIntoCache(Me, New ComponentModel.DoWorkEventArgs(New CacheListener())))
+                Assert.Throws(Of CannotAccessSpecLocationException)(Sub() spec.CacheAccessor.PrimeCacheForPublishing(Me, New ComponentModel.DoWorkEventArgs(New Object() {New CacheListener()})))
             Finally
                 IO.Directory.Move(job.Folder & "-gone", job.Folder)
             End Try
