@@ -394,6 +394,8 @@ Partial Public Class CacheAccessor
                 conn.Close()
             End Using
         Catch ex As Exception
+            Logging.WriteLogEntry(Logging.enumItemSeverity.Error, String.Format("PrimeCacheForProjectNavigatorRefresh | {0}", ex.Message))
+            Throw ex
         End Try
 
     End Sub
