@@ -2865,12 +2865,12 @@ Partial Public Class CacheAccessor
 
             Dim results As List(Of QUAVOVEXSpecObject) = _
                      (From objProvItm As QUAVOVEXSpecObject In _objCache.Item(objType).Values.Cast(Of Object)()
-                                         Where objProvItm.IsInSaveQueue = False
+                                         Where objProvItm.IsInSaveQueue = False AndAlso objProvItm.EntityKey = QUAVOVEXSpecObject.GetEntityKey(Of T)(id)
                                          Select objProvItm).ToList
 
             RemoveMany(results)
         Else
-            _objCache.Remove(objType)
+            _objCache.Item(objType).Remove(QUAVOVEXSpecObject.GetEntityKey(Of T)(id))
         End If
 
     End Sub

@@ -73,6 +73,16 @@ Public Class OpenAndBrowseTests
     End Sub
 
     <Fact>
+    Public Sub ClearCacheOfOneClause_KeepsTheOtherClauses()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            spec.CacheAccessor.ClearCache(Of Entity)(TestJob.ClauseID)
+            Assert.Equal({TestJob.SystemID}, spec.CacheAccessor.Read(Of Entity)().Select(Function(e) e.EntityID).ToArray())
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub JobFolderGoneAfterOpening_LoadsPassTheErrorToTheWorker()
         Using job As New TestJob()
             Dim spec As Specification = job.Open(prime:=False)
