@@ -391,9 +391,13 @@ Partial Public Class Specification
         Return lstActions
     End Function
 
+    ''' <summary>
+    ''' Each key is an item; its value True selects office master actions (source type 2) and
+    ''' False the others (1). Actions on the item or whose parent system is the item match.
+    ''' </summary>
     Public Function GetOutstandingValidateActions(ByVal dicItems As Dictionary(Of Guid, Boolean)) As List(Of ValidateAction)
         Dim objIncompletePollingID As Guid = GetIncompleteValidatePollingIDOrEmpty()
-        Dim lstActions As List(Of ValidateAction) = Me.CacheAccessor.Read(Of ValidateAction)().Where(Function(objAction) Not objAction.Complete.GetValueOrDefault() AndAlso Not objAction.ValidatePollingID.Equals(objIncompletePollingID)).ToList()
+        Dim lstActions As List(Of ValidateAction) = Me.CacheAccessor.Read(Of ValidateAction)().Where(Function(objAction) Not objAction.Complete.GetValueOrDefault() AndAlso Not objAction.ValidatePollingID.Equals(objIncompletePollingID) AndAlso dicItems.Any(Function(kvpItem) objAction.SourceType = If(kvpItem.Value, 2, 1) AndAlso (objAction.ItemID.Equals(kvpItem.Key) OrElse objAction.ParentSystemID.Equals(kvpItem.Key)))).ToList()
         Return lstActions
     End Function
 

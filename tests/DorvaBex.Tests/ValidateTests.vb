@@ -62,6 +62,18 @@ Public Class ValidateTests
     End Sub
 
     <Fact>
+    Public Sub OutstandingActions_OfChosenItems_LeaveOutTheOthers()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim action As ValidateAction = AddOutstandingChange(spec)
+            spec.CacheAccessor.Read(Of ValidateGuidance)().Single().SourceType = 1
+            Assert.Equal({action.ValidateActionID}, spec.GetOutstandingValidateActions(New Dictionary(Of Guid, Boolean) From {{TestJob.SystemID, False}}).Select(Function(a) a.ValidateActionID).ToArray())
+            Assert.Empty(spec.GetOutstandingValidateActions(New Dictionary(Of Guid, Boolean) From {{TestJob.WorkSectionID, False}}))
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OutstandingAction_Rejected_IsSavedRejected()
         Using job As New TestJob()
             Dim spec As Specification = job.Open()
