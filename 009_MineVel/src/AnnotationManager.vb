@@ -203,12 +203,14 @@ Public Class AnnotationManager
         Select Case eType
             Case modAnnot.FileTypes.Scheduler
                 objDoc = New clsSchedDoc(strFileName)
-                objDoc.OpenDoc()
+                If Not objDoc.OpenDoc() Then
+                    Return
+                End If
                 blnIsSchedFile = True
             Case modAnnot.FileTypes.Specifier
                 objDoc = New clsSpecDoc(strFileName)
-                ' If a Specifier or Create document fails to open, the method returns before
-                ' the loop, so every annotation keeps its previous titles.
+                ' If a Scheduler, Specifier or Create document fails to open, the method returns
+                ' before the loop, so every annotation keeps its previous titles.
                 If Not objDoc.OpenDoc() Then
                     Return
                 End If

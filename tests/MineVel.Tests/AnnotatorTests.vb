@@ -428,6 +428,14 @@ Public Class AnnotationManagerTests
     End Sub
 
     <Fact>
+    Public Sub UpdateAnnotationsKeepsTitlesWhenTheScheduleCannotBeOpened()
+        Dim objAnnotations As New Annotations
+        objAnnotations.Add(New Annotation With {.HiddenNumber = "65_2269", .NBSTitle = "old"})
+        Call New AnnotationManager().UpdateAnnotations(Write("Broken.sdl", "not a schedule"), objAnnotations)
+        Assert.Equal("old", objAnnotations.Item(0).NBSTitle)
+    End Sub
+
+    <Fact>
     Public Sub DisplayReportShowsTheAnnotationsOfAReportFile()
         Dim strReport As String = ResourceFile("report.xml",
             "<nbsReport><annotations><annotation><section>F</section><code>10</code><number>110</number><nbsTitle>Clay facing brickwork</nbsTitle></annotation>" &
