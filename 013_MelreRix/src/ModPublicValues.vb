@@ -2443,7 +2443,8 @@ Public Module modPublicValues
     ''' <summary>
     ''' Returns True only when every character is a letter, digit, whitespace or listed punctuation,
     ''' or, with bAllowSymbols, an allowed character from 128 to 254. An empty string gives False
-    ''' because the pattern needs at least one character.
+    ''' because the pattern needs at least one character. With bReplaceInvalidChracters the other
+    ''' characters are removed from strString and the result is True.
     ''' </summary>
     Public Function TextIsValid( _
             ByRef strString As String, _
@@ -2510,15 +2511,15 @@ Public Module modPublicValues
             )
 
 
-        If boolFileNameValid Then
+        If boolFileNameValid OrElse bReplaceInvalidChracters Then
 
-            ' Replacement runs only on text that already matched, and the result is then True
-            ' whatever was removed.
+            ' Replacement removes every character outside the allowed set, and the result is then
+            ' True whatever was removed.
             If bReplaceInvalidChracters Then
                 'Caller wants to replace invalid characters and update the TEXT string with the replaced string
                 strString = System.Text.RegularExpressions.Regex.Replace( _
                                                             strString, _
-                                                            strRegExPattern.Replace("^[A-Z", "^[^A-Z"), _
+                                                            strRegExPattern.Replace("^[A-Z", "[^A-Z").Replace("]+$", "]"), _
                                                             "", _
                                                             System.Text.RegularExpressions.RegexOptions.Multiline Or System.Text.RegularExpressions.RegexOptions.IgnoreCase _
                 )

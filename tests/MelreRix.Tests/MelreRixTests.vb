@@ -106,6 +106,9 @@ Public Class MelreRixTests
     Public Sub TextValidation_ChecksEveryLine()
         Assert.True(TextIsValid("Walls" & vbCrLf & "Cost £5"))
         Assert.False(TextIsValid("Walls" & vbCrLf & "Cost ≈ £5"))
+        Dim strText As String = "Walls" & vbCrLf & "Cost ≈ £5"
+        Assert.True(TextIsValid(strText, True, True))
+        Assert.Equal("Walls" & vbCrLf & "Cost  £5", strText)
     End Sub
 
     <Fact>
