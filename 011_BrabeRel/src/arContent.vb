@@ -48,14 +48,14 @@ Public Class arContent
         If Not objRevisedCollection Is Nothing Then
             ' One counter is shared by all clause numbers, so repeats get suffixes in overall
             ' order. For example, a second "3.1" gets key "3.11", and a later repeat of "4.2" gets
-            ' "4.22".
+            ' "4.22". A suffixed key that is already taken moves on to the next count.
             Dim nCurrentRevisedClauseIndex As Integer = 0
             For Each objClauseItem As clsItemDetails In objRevisedCollection
                 Dim strRevisedKey As String = String.Format("{0}", objClauseItem.UnformattedClauseNumber)
-                If m_colRevisedClauses.Contains(strRevisedKey) Then
+                Do While m_colRevisedClauses.Contains(strRevisedKey)
                     nCurrentRevisedClauseIndex += 1
                     strRevisedKey = String.Format("{0}{1:##}", objClauseItem.UnformattedClauseNumber, nCurrentRevisedClauseIndex)
-                End If
+                Loop
                 m_colRevisedClauses.Add(objClauseItem, strRevisedKey)
             Next
         End If

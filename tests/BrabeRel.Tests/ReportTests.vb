@@ -44,4 +44,16 @@ Public Class ReportTests
         Assert.Contains("Discount", strText)
         Assert.Contains("-500.00", strText)
     End Sub
+
+    <Fact>
+    Public Sub Preview_RevisionHighlights_PrintsAClauseNumberRepeatedBesideItsSuffixedTwin()
+        Dim strFile As String = SpecFile.Write()
+        IO.File.WriteAllText(strFile, SpecFile.SPEC_XML.Replace("</Revision></Worksection>", "</Revision><Revision Code=""B"" Label=""Contract"" Title=""Contract"" DateTime=""2020-02-28"">" &
+            "<Clause id=""3.1"" title=""T"" previousStatus=""1"" status=""1"" userClause=""False""/><Clause id=""3.11"" title=""T"" previousStatus=""1"" status=""1"" userClause=""False""/>" &
+            "<Clause id=""3.1"" title=""T"" previousStatus=""1"" status=""1"" userClause=""False""/></Revision></Worksection>"))
+        Dim objOptions As New clsPrintOptions(bShowClauseRevisionHighlights:=True)
+        Dim objReport As New arMainReport(New SpecData2.Workspace().OpenSpecification(strFile, ""), New Collection From {SpecFile.Section("A", "20")}, Nothing, objOptions)
+        objReport.Run()
+        Assert.Contains("Single stage.", objReport.Document.Text)
+    End Sub
 End Class
