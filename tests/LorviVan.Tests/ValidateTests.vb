@@ -38,6 +38,23 @@ Public Class ValidateTests
     End Sub
 
     <Fact>
+    Public Sub GuidanceStagedForAnAddedItemLeavesItsGuidanceInPlace()
+        Using job As New JobFile
+            For Each strTitle In {"first", "second"}
+                Dim objGuidance = ValidateGuidance.CreateValidateGuidance(Guid.NewGuid)
+                objGuidance.SourceItemID = JobFile.ClauseID
+                objGuidance.ValidateFlagType = 10
+                objGuidance.Title = strTitle
+                Using objContext = ConnectionFactory.GetObjectContext(job.Url)
+                    ValidateGuidanceRepository.AddValidateGuidance(objContext, objGuidance, False)
+                    objContext.SaveChanges()
+                End Using
+            Next
+            Assert.Equal("first", Assert.Single(ValidateGuidanceRepository.GetByItemID(job.Url, JobFile.ClauseID)).Title)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AcceptedActionIsNoLongerOutstanding()
         Using job As New JobFile
             Dim objGuidance = ValidateGuidance.CreateValidateGuidance(Guid.NewGuid)

@@ -59,9 +59,12 @@ Namespace Repositories
                     ' deletion above but not yet saved still count here.
                     Dim bExists As Boolean = (From vg In objContext.ValidateGuidances _
                             Where vg.ValidateFlagType = ValidateActionRepository.ActionType.UPDATE_CI_ADDED And vg.SourceItemID = objValidateGuidance.SourceItemID).Any
-                    ' Returning here also skips SaveChanges. The deletions queued above stay
-                    ' pending in the context and are written only if the caller saves it later.
-                    If bExists = True Then Return
+                    ' Returning here also skips SaveChanges. The deletions queued above are
+                    ' withdrawn, so a caller that saves the context later keeps those records.
+                    If bExists = True Then
+                        lstVG.ForEach(AddressOf objContext.Detach)
+                        Return
+                    End If
                 End If
 
                 objContext.AddToValidateGuidances(objValidateGuidance)
