@@ -90,9 +90,10 @@ Partial Public Class CacheAccessor
                 conn.Close()
             End Using
         Catch ex As Exception
-            ' Failures are only logged. The worker sees a normal completion, and the cache
-            ' keeps whatever had loaded.
+            ' Failures are logged and passed on to the worker's caller; the cache keeps
+            ' whatever had loaded.
             Logging.WriteLogEntry(Logging.enumItemSeverity.Error, String.Format("PrimeCache | {0}", ex.Message))
+            Throw ex
         End Try
     End Sub
     ''' <summary>
@@ -393,6 +394,8 @@ Partial Public Class CacheAccessor
                 conn.Close()
             End Using
         Catch ex As Exception
+            Logging.WriteLogEntry(Logging.enumItemSeverity.Error, String.Format("PrimeCacheForProjectNavigatorRefresh | {0}", ex.Message))
+            Throw ex
         End Try
 
     End Sub
@@ -1368,6 +1371,8 @@ Partial Public Class CacheAccessor
                 conn.Close()
             End Using
         Catch ex As Exception
+            Logging.WriteLogEntry(Logging.enumItemSeverity.Error, String.Format("PrimeCacheForPublishing | {0}", ex.Message))
+            Throw ex
         End Try
     End Sub
 
@@ -2489,6 +2494,7 @@ Partial Public Class CacheAccessor
 
         Catch ex As Exception
             Logging.WriteLogEntry(Logging.enumItemSeverity.Error, String.Format("LoadOutlineInToCache | {0}", ex.Message))
+            Throw ex
         End Try
     End Sub
 
@@ -2859,12 +2865,12 @@ Partial Public Class CacheAccessor
 
             Dim results As List(Of QUAVOVEXSpecObject) = _
                      (From objProvItm As QUAVOVEXSpecObject In _objCache.Item(objType).Values.Cast(Of Object)()
-                                         Where objProvItm.IsInSaveQueue = False
+                                         Where objProvItm.IsInSaveQueue = False AndAlso objProvItm.EntityKey = QUAVOVEXSpecObject.GetEntityKey(Of T)(id)
                                          Select objProvItm).ToList
 
             RemoveMany(results)
         Else
-            _objCache.Remove(objType)
+            _objCache.Item(objType).Remove(QUAVOVEXSpecObject.GetEntityKey(Of T)(id))
         End If
 
     End Sub

@@ -57,4 +57,45 @@ Public Class OpenAndBrowseTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ClauseAndSystemOpenedFromJobFileWithoutKeywordLinksTable_LogTheFailedReads()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            job.Scalar("DROP TABLE LinkKeywordToEntity")
+            spec.CacheAccessor.LoadEntityIntoCache(spec.GetEntityByID(TestJob.ClauseID))
+            spec.CacheAccessor.PrimeSystemAndKeywordLinksForEditor(TestJob.SystemID)
+
+            For Each lookup As String In {"GetByChildEntityID", "GetByParentsKeywordIDs", "GetByEntityIds"}
+                Assert.Contains(job.LoggedProblems, Function(p) p.Contains(lookup & "() - ") AndAlso p.Contains("no such table: LinkKeywordToEntity"))
+            Next
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClearCacheOfOneClause_KeepsTheOtherClauses()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            spec.CacheAccessor.ClearCache(Of Entity)(TestJob.ClauseID)
+            Assert.Equal({TestJob.SystemID}, spec.CacheAccessor.Read(Of Entity)().Select(Function(e) e.EntityID).ToArray())
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub JobFolderGoneAfterOpening_LoadsPassTheErrorToTheWorker()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open(prime:=False)
+            IO.Directory.Move(job.Folder, job.Folder & "-gone")
+            Try
+                Assert.Throws(Of CannotAccessSpecLocationException)(Sub() spec.CacheAccessor.PrimeCache(Me, New ComponentModel.DoWorkEventArgs(New CacheListener())))
+                Assert.Throws(Of CannotAccessSpecLocationException)(Sub() spec.CacheAccessor.LoadOutlineSpecIntoCache(Me, New ComponentModel.DoWorkEventArgs(New CacheListener())))
+                Assert.Throws(Of CannotAccessSpecLocationException)(Sub() spec.CacheAccessor.PrimeCacheForPublishing(Me, New ComponentModel.DoWorkEventArgs(New Object() {New CacheListener()})))
+            Finally
+                IO.Directory.Move(job.Folder & "-gone", job.Folder)
+            End Try
+            spec.Close()
+        End Using
+    End Sub
+
 End Class

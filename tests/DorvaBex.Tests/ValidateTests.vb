@@ -62,6 +62,18 @@ Public Class ValidateTests
     End Sub
 
     <Fact>
+    Public Sub OutstandingActions_OfChosenItems_LeaveOutTheOthers()
+        Using job As New TestJob()
+            Dim spec As Specification = job.Open()
+            Dim action As ValidateAction = AddOutstandingChange(spec)
+            spec.CacheAccessor.Read(Of ValidateGuidance)().Single().SourceType = 1
+            Assert.Equal({action.ValidateActionID}, spec.GetOutstandingValidateActions(New Dictionary(Of Guid, Boolean) From {{TestJob.SystemID, False}}).Select(Function(a) a.ValidateActionID).ToArray())
+            Assert.Empty(spec.GetOutstandingValidateActions(New Dictionary(Of Guid, Boolean) From {{TestJob.WorkSectionID, False}}))
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OutstandingAction_Rejected_IsSavedRejected()
         Using job As New TestJob()
             Dim spec As Specification = job.Open()
@@ -105,6 +117,18 @@ Public Class ValidateTests
             Assert.Equal("<Options poll=""weekly"" />", spec.GetValidateOptionsFromDb())
             Assert.Equal(1L, job.Scalar("SELECT COUNT(*) FROM Options"))
             job.AssertNoProblems()
+            spec.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ValidateOptions_JobFileWithoutOptionsTable_LogsTheFailedRead()
+        Using job As New TestJob()
+            job.Scalar("DROP TABLE Options")
+            Dim spec As Specification = job.Open(prime:=False)
+
+            Assert.Equal("", spec.GetValidateOptionsFromDb())
+            Assert.Contains(job.LoggedProblems, Function(p) p.Contains("no such table: Options"))
             spec.Close()
         End Using
     End Sub
