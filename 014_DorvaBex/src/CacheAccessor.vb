@@ -2860,17 +2860,18 @@ Partial Public Class CacheAccessor
         Dim objType As Type = GetType(T)
 
         If Not _objCache.ContainsKey(objType) Then Exit Sub
+        Dim intKey As Integer = QUAVOVEXSpecObject.GetEntityKey(Of T)(id)
 
         If _objSpec.SaveListManager.HasSaveItemsOfType(objType) Then
 
             Dim results As List(Of QUAVOVEXSpecObject) = _
                      (From objProvItm As QUAVOVEXSpecObject In _objCache.Item(objType).Values.Cast(Of Object)()
-                                         Where objProvItm.IsInSaveQueue = False AndAlso objProvItm.EntityKey = QUAVOVEXSpecObject.GetEntityKey(Of T)(id)
+                                         Where objProvItm.IsInSaveQueue = False AndAlso objProvItm.EntityKey = intKey
                                          Select objProvItm).ToList
 
             RemoveMany(results)
         Else
-            _objCache.Item(objType).Remove(QUAVOVEXSpecObject.GetEntityKey(Of T)(id))
+            _objCache.Item(objType).Remove(intKey)
         End If
 
     End Sub
